@@ -1,0 +1,57 @@
+Partial Class PLink
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabControl1 As TabControl
+    Friend WithEvents TabPage1 As TabPage
+    Friend WithEvents ElementMapsDataGrid As DataGridView
+    Friend WithEvents Label4 As Label
+    Friend WithEvents Label5 As Label
+    Friend WithEvents Label1 As Label
+    Friend WithEvents SelectSecondElementButton As Button
+    Friend WithEvents SelectFirstElementButton As Button
+    Friend WithEvents SelectedElement1TextBox As TextBox
+    Friend WithEvents SelectedElem2TextBox As TextBox
+    Friend WithEvents Specify2ByIDButton As Button
+    Friend WithEvents Specify1ByIDButton As Button
+    Friend WithEvents PickedLinkedElements2CheckBox As CheckBox
+    Friend WithEvents PickLinkedElements1CheckBox As CheckBox
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents RemoveSelectedLinksButton As Button
+    Friend WithEvents UpdateSelectedElementsButton As Button
+    Friend WithEvents SortParametersComboBox As ComboBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents CreateAndSetCurrentButton As Button
+    Friend WithEvents Label12 As Label
+    Friend WithEvents CurrentParamSetComboBox As ComboBox
+    Friend WithEvents ParametersInSetDataGridView As DataGridView
+    Friend WithEvents ImportParamSetsButton As Button
+    Friend WithEvents AddParamsToSetButton As Button
+    Friend WithEvents Label11 As Label
+    Friend WithEvents Label10 As Label
+    Friend WithEvents Label9 As Label
+    Friend WithEvents Label8 As Label
+    Friend WithEvents Link1TextBox As TextBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents Label6 As Label
+    Friend WithEvents Element2ListBox As ListBox
+    Friend WithEvents Element1ListBox As ListBox
+    Friend WithEvents Label14 As Label
+    Friend WithEvents SwapSourceAndDestinationButton As Button
+    Friend WithEvents Label16 As Label
+    Friend WithEvents Label15 As Label
+    Friend WithEvents Link2TextBox As TextBox
+    Friend WithEvents RemoveParamRowsButton As Button
+    Friend WithEvents SaveAsNewSetButton As Button
+    Friend WithEvents ProjectPathLabel As Label
+    Friend WithEvents Label18 As Label
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents AddElement1ParametersToSourceButton As Button
+    Friend WithEvents AddElement2ParametersToDestinationButton As Button
+    Friend WithEvents DeleteParamSetButton As Button
+    Friend WithEvents AddPairAndAssignSetButton As Button
+    Friend WithEvents ParameterMatchesDataGridView As DataGridView
+    Friend WithEvents Label20 As Label
+    Friend WithEvents Label21 As Label
+End Class

@@ -1,0 +1,50 @@
+Partial Class PSched2
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabControl1 As TabControl
+    Friend WithEvents TabPage1 As TabPage
+    Friend WithEvents SelectedParamsDataGrid As DataGridView
+    Friend WithEvents SPListDataGrid As DataGridView
+    Friend WithEvents RemoveFromListButton As Button
+    Friend WithEvents AddToListButton As Button
+    Friend WithEvents NewParamButton As Button
+    Friend WithEvents Label2 As Label
+    Friend WithEvents Label1 As Label
+    Friend WithEvents SPListSearchBox As TextBox
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents SPFileRadioButton As RadioButton
+    Friend WithEvents CurrentDocumentRadioButton As RadioButton
+    Friend WithEvents ScheduleTemplatesRadioButton As RadioButton
+    Friend WithEvents SPBrowseButton As Button
+    Friend WithEvents SPFilePathBox As ComboBox
+    Friend WithEvents ScheduleTypeListBox As ListBox
+    Friend WithEvents ScheduleTypeLabel As Label
+    Friend WithEvents ClearSelectedSPListBox As Button
+    Friend WithEvents ApplySelectedParametersButton As Button
+    Friend WithEvents ExportToFileButton As Button
+    Friend WithEvents DeleteFromSourceButton As Button
+    Friend WithEvents IndividualCategorySelectionCheckBox As CheckBox
+    Friend WithEvents TemplateBrowseButton As Button
+    Friend WithEvents CurrentTemplateFileBox As ComboBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label4 As Label
+    Friend WithEvents Label5 As Label
+    Friend WithEvents SaveTemplateButton As Button
+    Friend WithEvents WaitLabel As Label
+    Friend WithEvents CreateBackupButton As Button
+    Friend WithEvents Label6 As Label
+    Friend WithEvents ProcessFolderOfFamiliesButton As Button
+    Friend WithEvents Label7 As Label
+    Friend WithEvents AddToSelectedElementsButton As Button
+    Friend WithEvents ProjectGroupBox As GroupBox
+    Friend WithEvents ListBoxSchedules As ListBox
+    Friend WithEvents ProjectParamsRadioButton As RadioButton
+    Friend WithEvents ScheduledParamsRadioButton As RadioButton
+    Friend WithEvents SelectedElemsRadioButton As RadioButton
+    Friend WithEvents DontSetFormulasCheckBox As CheckBox
+    Friend WithEvents SetScheduledElementsButton As Button
+    Friend WithEvents SetSelectedFamiliesButton As Button
+    Friend WithEvents SelectedFamiliesListBox As ListBox
+    Friend WithEvents NoFoundParametersLabel As Label
+    Friend WithEvents ExtractValuesCheckBox As CheckBox
+End Class

@@ -1,0 +1,57 @@
+Partial Class ProjectSetup
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents DGV1ViewType As DataGridViewTextBoxColumn
+    Friend WithEvents DGV1RVTFilePath As DataGridViewTextBoxColumn
+    Friend WithEvents InsertViewsSearchTimer As Timer
+    Friend WithEvents CheckBoxConvertPathAndVersion As CheckBox
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents Panel6 As Panel
+    Friend WithEvents Panel5 As Panel
+    Friend WithEvents Panel2 As Panel
+    Friend WithEvents Splitter1 As Splitter
+    Friend WithEvents Panel7 As Panel
+    Friend WithEvents Panel4 As Panel
+    Friend WithEvents MissingFileLabel As Label
+    Friend WithEvents DataGridViewInsertViewsSelected As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn11 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn12 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn15 As DataGridViewTextBoxColumn
+    Friend WithEvents SavePresetButton As Button
+    Friend WithEvents CheckBoxShowPreviews As CheckBox
+    Friend WithEvents ApplySelectedParametersButton As Button
+    Friend WithEvents Label23 As Label
+    Friend WithEvents Splitter2 As Splitter
+    Friend WithEvents Panel3 As Panel
+    Friend WithEvents Label27 As Label
+    Friend WithEvents ComboBoxSheetParams As ComboBox
+    Friend WithEvents TabPage8 As TabPage
+    Friend WithEvents GroupBox9 As GroupBox
+    Friend WithEvents GroupBox10 As GroupBox
+    Friend WithEvents WorksetsAppendLinkButton As Button
+    Friend WithEvents WorksetsLinkDataGridView As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn23 As DataGridViewTextBoxColumn
+    Friend WithEvents WorksetsEditInExcelButton As Button
+    Friend WithEvents WorksetsReloadFromExcelButton As Button
+    Friend WithEvents WorksetsApplyChangesButton As Button
+    Friend WithEvents WorksetsDiscardButton As Button
+    Friend WithEvents WorksetsDataGridView As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn16 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn22 As DataGridViewTextBoxColumn
+    Friend WithEvents ViewUserGuideButton As Button
+    Friend WithEvents OnlyRoomsOfSamePhaseCheckBox As CheckBox
+    Friend WithEvents LevelNameToComeAfterCheckBox As CheckBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents LevelNameToComeAfterCheckBox2 As CheckBox
+    Friend WithEvents DependentViewsSearchTextBox As TextBox
+    Friend WithEvents Label28 As Label
+    Friend WithEvents DependentSearchTimer As Timer
+    Friend WithEvents ButtonListSheetRevisionClouds As Button
+    Friend WithEvents PhasedSpacesLinkLabel As LinkLabel
+    Friend WithEvents ViewsPerLevelName As DataGridViewTextBoxColumn
+    Friend WithEvents ViewsPerLevelSubDiscipline As DataGridViewTextBoxColumn
+    Friend WithEvents ViewsPerLevelTemplate1 As DataGridViewComboBoxColumn
+    Friend WithEvents ViewsPerLevelTemplate2 As DataGridViewComboBoxColumn
+    Friend WithEvents ViewsPerLevelTemplate3 As DataGridViewComboBoxColumn
+    Friend WithEvents ViewsPerLevelTemplate4 As DataGridViewTextBoxColumn
+End Class

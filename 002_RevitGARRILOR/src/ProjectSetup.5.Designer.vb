@@ -1,0 +1,56 @@
+Partial Class ProjectSetup
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabControl1 As TabControl
+    Friend WithEvents TabPage1 As TabPage
+    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents TabPage3 As TabPage
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents CreateNewScopeBoxButton As Button
+    Friend WithEvents CopyScopeBoxesButton As Button
+    Friend WithEvents NoneScopeBoxesButton As Button
+    Friend WithEvents AllScopeBoxesButton As Button
+    Friend WithEvents ScopeBoxesInLinkCheckedListBox As CheckedListBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents BatchCopyFromLinkedButton As Button
+    Friend WithEvents LinkedItemsCheckedListBox As CheckedListBox
+    Friend WithEvents IsRoomBoundingComboBox As ComboBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents Label1 As Label
+    Friend WithEvents LinkedModelComboBox As ComboBox
+    Friend WithEvents ScopeBoxDataGrid As DataGridView
+    Friend WithEvents RenameScopeBoxesButton As Button
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents CreateSpacesButton As Button
+    Friend WithEvents CreateSpacesIfDontExistCheckBox As CheckBox
+    Friend WithEvents PurgeExistingSpacesCheckBox As CheckBox
+    Friend WithEvents CopyLinkedSpacesRadio As RadioButton
+    Friend WithEvents CopyLinkedRoomsRadio As RadioButton
+    Friend WithEvents UnplacedRoomsDataGrid As DataGridView
+    Friend WithEvents ScopeBoxName As DataGridViewTextBoxColumn
+    Friend WithEvents NewName As DataGridViewTextBoxColumn
+    Friend WithEvents Label4 As Label
+    Friend WithEvents SpacesAutoCreateRadioButton As RadioButton
+    Friend WithEvents UpdateSpaceNamesButton As Button
+    Friend WithEvents CreateUnplacedRoomsButton As Button
+    Friend WithEvents TabPage4 As TabPage
+    Friend WithEvents LinkedDependentViewsForReferenceDataGridView As DataGridView
+    Friend WithEvents LinkedDepViewName As DataGridViewTextBoxColumn
+    Friend WithEvents LinkedDepViewScopeBox As DataGridViewTextBoxColumn
+    Friend WithEvents LinkedDepViewScale As DataGridViewTextBoxColumn
+    Friend WithEvents LinkedDepViewDependency As DataGridViewTextBoxColumn
+    Friend WithEvents SelectParentViewsDataGridView As DataGridView
+    Friend WithEvents GroupBox6 As GroupBox
+    Friend WithEvents CreateDependentsFromScopeBoxButton As Button
+    Friend WithEvents DepScopeNamingLabel As Label
+    Friend WithEvents SelectScopeBoxLabel As Label
+    Friend WithEvents ProjectScopeBoxesCheckedListBox As CheckedListBox
+    Friend WithEvents DependentNamesDataGridView As DataGridView
+    Friend WithEvents SheetsToCreateNumber As DataGridViewTextBoxColumn
+    Friend WithEvents SheetsToCreateName As DataGridViewTextBoxColumn
+    Friend WithEvents SelectParentLabel As Label
+    Friend WithEvents RemoveDependentsButton As Button
+    Friend WithEvents DepLinkNamingLabel As Label
+End Class

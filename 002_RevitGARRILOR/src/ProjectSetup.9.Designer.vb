@@ -1,0 +1,54 @@
+Partial Class ProjectSetup
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ParentElemIDColumn As DataGridViewTextBoxColumn
+    Friend WithEvents Label7 As Label
+    Friend WithEvents ManageViewsSearchTextBox As TextBox
+    Friend WithEvents Label8 As Label
+    Friend WithEvents RevisionToManageComboBox As ComboBox
+    Friend WithEvents ComputeSelectedButton As Button
+    Friend WithEvents ResetOnViewTabButton As Button
+    Friend WithEvents Label9 As Label
+    Friend WithEvents BrowseOnViewTabButton As Button
+    Friend WithEvents SelectedTemplateOnViewTabComboBox As ComboBox
+    Friend WithEvents DataGridViewTextBoxColumn2 As DataGridViewTextBoxColumn
+    Friend WithEvents DependentViewExtentsColumn As DataGridViewTextBoxColumn
+    Friend WithEvents WatchVideoButton As Button
+    Friend WithEvents Label10 As Label
+    Friend WithEvents SearchTimer1 As Timer
+    Friend WithEvents ProgressCancelButton As Button
+    Friend WithEvents LanguageOptionsButton As Button
+    Friend WithEvents ButtonSaveAsPrintSheetSet As Button
+    Friend WithEvents ManageSheetsSearchBox As TextBox
+    Friend WithEvents Label12 As Label
+    Friend WithEvents SheetsSearchTimer As Timer
+    Friend WithEvents WebBrowser1 As WebBrowser
+    Friend WithEvents LabelNumSelectedViews As Label
+    Friend WithEvents LabelNumSelectedSheets As Label
+    Friend WithEvents ButtonMinAnnotationCrop As Button
+    Friend WithEvents CheckBoxUseCurrentModelForLink As CheckBox
+    Friend WithEvents TabPage7 As TabPage
+    Friend WithEvents ListBoxInsertViewsPresets As ListBox
+    Friend WithEvents GroupBox7 As GroupBox
+    Friend WithEvents ButtonSelectRVTFile As Button
+    Friend WithEvents TextBoxRVTFilePath As TextBox
+    Friend WithEvents RadioButtonRVTFile As RadioButton
+    Friend WithEvents RadioButtonPresets As RadioButton
+    Friend WithEvents Label21 As Label
+    Friend WithEvents InsertViewsSearchBox As TextBox
+    Friend WithEvents DataGridInsertViewList As DataGridView
+    Friend WithEvents Label18 As Label
+    Friend WithEvents Label20 As Label
+    Friend WithEvents DeletePresetButton As Button
+    Friend WithEvents RenameButton As Button
+    Friend WithEvents PresetsFileBrowseButton As Button
+    Friend WithEvents CurrentPresetsFileBox As ComboBox
+    Friend WithEvents DeleteFromSourceButton As Button
+    Friend WithEvents RemoveFromListButton As Button
+    Friend WithEvents ClearSelectedSPListBox As Button
+    Friend WithEvents AddToListButton As Button
+    Friend WithEvents Label22 As Label
+    Friend WithEvents WebBrowser2 As WebBrowser
+    Friend WithEvents Label26 As Label
+    Friend WithEvents DGV1ViewName As DataGridViewTextBoxColumn
+End Class

@@ -1,0 +1,56 @@
+Partial Class ViewAndSheetCreatorWEditor
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents ViewSheetsTemplateTabControl As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents ViewsPerProjectDataGrid As DataGridView
+    Friend WithEvents ViewsPerLevelDataGrid As DataGridView
+    Friend WithEvents Label2 As Label
+    Friend WithEvents Label1 As Label
+    Friend WithEvents LevelDataGrid As DataGridView
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label4 As Label
+    Friend WithEvents SheetsPerProjectDataGrid As DataGridView
+    Friend WithEvents SheetsPerLevelDataGrid As DataGridView
+    Friend WithEvents ResetLabel As Label
+    Friend WithEvents SaveToTemplateButton As Button
+    Friend WithEvents ReloadTemplateButton As Button
+    Friend WithEvents Sheet2Label As Label
+    Friend WithEvents ResetButton As Button
+    Friend WithEvents BrowseButton As Button
+    Friend WithEvents SelectedTemplateTextBox As TextBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents Label8 As Label
+    Friend WithEvents TemplateEditToggle As CheckBox
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents ClearButton As Button
+    Friend WithEvents ManualRadioButton As RadioButton
+    Friend WithEvents GenerateRadioButton As RadioButton
+    Friend WithEvents Label9 As Label
+    Friend WithEvents Label6 As Label
+    Friend WithEvents Label5 As Label
+    Friend WithEvents SheetsToCreateDataGrid As DataGridView
+    Friend WithEvents ViewsToCreateDataGrid As DataGridView
+    Friend WithEvents ReloadListsButton As Button
+    Friend WithEvents EditListsButton As Button
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents YOffsetTextBox As TextBox
+    Friend WithEvents XOffsetTextBox As TextBox
+    Friend WithEvents YLabel As Label
+    Friend WithEvents XLabel As Label
+    Friend WithEvents ViewSheetProgressLabel As Label
+    Friend WithEvents ViewSheetProgressBar As ProgressBar
+    Friend WithEvents LockViewTemplateCheckBox As CheckBox
+    Friend WithEvents CreateViewsSheetsButton As Button
+    Friend WithEvents TitleBlockComboBox As ComboBox
+    Friend WithEvents TitleblockLabel As Label
+    Friend WithEvents CreateViewsCheckBox As CheckBox
+    Friend WithEvents CreateSheetsCheckBox As CheckBox
+    Friend WithEvents PlaceViewOnSheetCheckBox As CheckBox
+    Friend WithEvents SheesPerProjectNumber As DataGridViewTextBoxColumn
+    Friend WithEvents SheetsPerProjectName As DataGridViewTextBoxColumn
+End Class
