@@ -115,19 +115,6 @@ Partial Public Class ProjectSetup
         End Try
     End Sub
 
-
-    ''' <summary>
-    ''' Two user32 overloads share one entry point. ExactSpelling means the export name is used
-    ''' exactly as written. Only the IntPtr overload is called in this form.
-    ''' </summary>
-    <System.Runtime.InteropServices.DllImport("user32", CharSet:=System.Runtime.InteropServices.CharSet.Ansi, SetLastError:=True, ExactSpelling:=True)>
-    Public Shared Function SetForegroundWindow(ByVal hWnd As Long) As Long
-    End Function
-
-    <System.Runtime.InteropServices.DllImport("user32", CharSet:=System.Runtime.InteropServices.CharSet.Ansi, SetLastError:=True, ExactSpelling:=True)>
-    Public Shared Function SetForegroundWindow(ByVal hwnd As IntPtr) As Long
-    End Function
-
     Private Sub ReloadViewsToCreateFromExcelButton_Click(sender As Object, e As EventArgs) Handles ReloadViewsToCreateFromExcelButton.Click
         Try
             'Reload the list and Datagrid from Excel 

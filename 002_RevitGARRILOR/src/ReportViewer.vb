@@ -137,6 +137,7 @@ Partial Public Class ReportViewer
         Me.Controls.Add(Me.PrintPreviewButton)
         Me.Controls.Add(Me.PrintButton)
         Me.Controls.Add(Me.WebBrowser1)
+        InitializeClashSheetsButton()
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "ReportViewer"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
@@ -163,7 +164,6 @@ Partial Public Class ReportViewer
     Private ListOfLinkedDocs As New DocumentSet
     Private MyApp As UIApplication
     Private MyUIDoc As UIDocument
-    Private MyDoc As Document
     Private ListOFIssueStrings As New List(Of IssueStringPair)
     ''' <summary>
     ''' Needs a UIApplication with an active UI document, since the active document is read straight

@@ -1,4 +1,4 @@
-Imports rv = PSched2
+Imports rv = Revit.GARRILOR.PSched2
 Public Class SPNewDialog
     ''' <summary>
     ''' Holds the parameter built by OK; it stays at its prior value when the dialog is closed with

@@ -218,76 +218,6 @@ Public Class RFOptionsForm
         NameOnlyFromFullPath = FileFullPath.Substring(LastIndex, Len(FileFullPath) - LastIndex)
     End Function
 
-    ''' <summary>
-    ''' Stores one setting as a line "[ParameterName]=ValueToWrite". In an existing file, the first
-    ''' line containing that bracketed key followed by "=" is replaced whole, or else the line is
-    ''' appended. A missing file is created holding just this line. Either way the file is written
-    ''' as UTF-16 (Encoding.Unicode), and the result is True whenever no exception escapes.
-    ''' </summary>
-    Public Function WriteorCreateValueAndIni(ByVal IniFilePath As String, ByVal ParameterName As String, ByVal ValueToWrite As String) As Boolean
-        'does the INI file exist already? Has our paramter already a definition? Then change value! If Not, add param and value to end of ini
-        Dim TempArray() As String
-
-        Dim ContentList As New List(Of String)
-
-        If File.Exists(IniFilePath) = True Then
-
-            'the ini file already exists..
-            'read it
-            TempArray = File.ReadAllLines(IniFilePath)
-            ' The lines are copied into a growable list so one can be appended or replaced.
-            ' Clearing TempArray only blanks the old array, which is reassigned before the write.
-            Dim InfoSource As New List(Of String)(TempArray) 'copy everything to this
-
-            'use this new list as content source
-            ContentList.AddRange(InfoSource)
-            Array.Clear(TempArray, 0, TempArray.Length)
-            Dim i As Integer
-
-            'now look for our parameter and its value
-            'we have our text data in ContentList now
-            'our INI has to look like this:
-            '[parameterdefinition]=value
-            Dim PosDef As Integer = -1
-            Dim m As Integer = 0
-
-            ' InStr returns 0 when the key is absent, which If treats as False. The brackets and
-            ' "=" stop "Name" from matching "[NameX]=". Only the first match is changed, so a
-            ' later duplicate line keeps its old value.
-            For i = 0 To ContentList.Count - 1
-                'search the parameter position in our array
-                If InStr(ContentList(i), "[" & ParameterName & "]=") Then
-                    PosDef = i
-                    Exit For
-                End If
-            Next
-
-            If PosDef = -1 Then
-                ' Inserting at Count appends the new setting after every existing line.
-                ContentList.Insert(ContentList.Count, "[" & ParameterName & "]" & "=" & ValueToWrite)
-            Else
-                'we did find our parameter, so we change the value by replacing the complete line
-                ContentList(PosDef) = "[" & ParameterName & "]" & "=" & ValueToWrite
-
-            End If
-
-            'write back
-            TempArray = ContentList.ToArray
-            File.WriteAllLines(IniFilePath, TempArray, Encoding.Unicode)
-            WriteorCreateValueAndIni = True
-        Else
-            'Ini doesn't exist
-
-            'Create Param and fill in value
-            ContentList.Add("[" & ParameterName & "]" & "=" & ValueToWrite)
-
-            'now save the array
-            TempArray = ContentList.ToArray
-            File.WriteAllLines(IniFilePath, TempArray, Encoding.Unicode)
-            WriteorCreateValueAndIni = True
-
-        End If
-    End Function
 
     ''' <summary>
     ''' Only fills the path box; nothing is written until Save or Save As. The start folder is
@@ -503,42 +433,6 @@ Public Class RFOptionsForm
 
     End Sub
 
-    ''' <summary>
-    ''' Returns "" when the file does not exist or the key is absent. Dir returns "" for a path with
-    ''' no match, which serves as the existence test.
-    ''' </summary>
-    Public Function ReadValueFromIni(ByVal ParameterName As String, ByVal INIPathToRead As String) As String
-        Dim TempArray() As String
-        ReadValueFromIni = ""
-
-        If Dir(INIPathToRead) <> "" Then
-            Dim ContentList As New List(Of String)
-
-            'read ini file
-            TempArray = File.ReadAllLines(INIPathToRead)
-            Dim InfoSource As New List(Of String)(TempArray) 'copy everything to this
-
-            'use this new list as content source
-            ContentList.AddRange(InfoSource)
-            Array.Clear(TempArray, 0, TempArray.Length)
-            Dim i As Integer
-
-
-            'now search for our parameter and get its value
-            For i = 0 To ContentList.Count - 1
-                'search the parameter position in our array
-                If InStr(ContentList(i), "[" & ParameterName & "]=") Then
-                    ' Mid is 1-based, and "[" + name + "]=" is Len(name)+3 characters long, so the
-                    ' value starts at Len(name)+4. For "[ToolBarName]=RF Tools" that is 11+4 = 15,
-                    ' giving "RF Tools". This assumes the key opens the line, as
-                    ' WriteorCreateValueAndIni writes it.
-                    ReadValueFromIni = Mid(ContentList(i), Len(ParameterName) + 4)
-                    Exit For
-                End If
-            Next i
-        End If
-        Return ReadValueFromIni
-    End Function
 
     ''' <summary>
     ''' Locks the options while the network file governs them and reloads them from that file when a

@@ -10,12 +10,8 @@ Imports System.IO
 ''' shown. Callers set MyDoc and MyListOfSheets before the sheet export runs, and must make the
 ''' export button visible, because the designer hides it.
 ''' </summary>
-Public Class ReportViewer
+Partial Public Class ReportViewer
 
-    Private StringToWrite As String
-    Private DoneInitializing As Boolean = False
-    Private MyApp As UIApplication
-    Private MyUIDoc As UIDocument
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Property MyDoc As Document
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
@@ -27,69 +23,8 @@ Public Class ReportViewer
     ''' </summary>
     Public Sub New(ReceivedString As String, ReceivedRevitData As ExternalCommandData)
 
-        ' This call is required by the designer.
-        InitializeComponent()
+        Me.New(ReceivedString, ReceivedRevitData.Application)
 
-        ' Add any initialization after the InitializeComponent() call.
-
-        MyApp = ReceivedRevitData.Application
-
-        DoneInitializing = True
-        StringToWrite = ReceivedString
-
-    End Sub
-
-    Public Sub New(ReceivedString As String, ReceivedUIApplication As UIApplication)
-
-        ' This call is required by the designer.
-        InitializeComponent()
-
-        ' Add any initialization after the InitializeComponent() call.
-
-        MyApp = ReceivedUIApplication
-
-        DoneInitializing = True
-        StringToWrite = ReceivedString
-
-    End Sub
-
-    ''' <summary>
-    ''' Hides the browser while loading. It opens a fresh blank document and writes the string, then
-    ''' also assigns DocumentText, which loads the same HTML again.
-    ''' </summary>
-    Private Sub WriteHTML(ReceivedString As String)
-
-        WebBrowser1.Hide()
-
-        WebBrowser1.Navigate("about:blank")
-        WebBrowser1.Document.OpenNew(True)
-        WebBrowser1.Document.Write(ReceivedString)
-
-        WebBrowser1.DocumentText = ReceivedString
-
-        WebBrowser1.Show()
-
-    End Sub
-
-    Private Sub PrintButton_Click(sender As Object, e As EventArgs) Handles PrintButton.Click
-        WebBrowser1.ShowPrintDialog()
-    End Sub
-
-
-    Private Sub PrintPreviewButton_Click(sender As Object, e As EventArgs) Handles PrintPreviewButton.Click
-        WebBrowser1.ShowPrintPreviewDialog()
-
-
-    End Sub
-
-    Private Sub ReportViewer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-
-    End Sub
-
-    Private Sub ReportViewer_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
-        ' The HTML is written here, on Shown, rather than in a constructor, so the browser is
-        ' filled only once the form is on screen.
-        WriteHTML(StringToWrite)
     End Sub
 
     Private Sub PrintClashSheetsButton_Click(sender As Object, e As EventArgs) Handles PrintClashSheetsButton.Click
@@ -110,7 +45,8 @@ Public Class ReportViewer
         result = Dialog.ShowDialog
         If result = DialogResult.OK Then
             Try
-                Dim MyQuickClash As New QuickClash
+                ' QuickClash is in 2027ParameterXfmr, which builds on this library, so it is loaded by name.
+                Dim MyQuickClash As Object = Reflection.Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(GetType(ReportViewer).Assembly.Location), "2027ParameterXfmr.dll")).CreateInstance("Revit.GARRILOR.QuickClash")
                 MyQuickClash.PrintClashSheets(MyListOfSheets, MyDoc, Dialog.FileName)
 
                 ' The PDF is opened only if the export actually produced the file.

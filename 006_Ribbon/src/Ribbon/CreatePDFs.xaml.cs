@@ -35,7 +35,6 @@ using System.Windows.Input;
 using System.Windows.Media;
 using System.Windows.Media.Animation;
 using System.Windows.Threading;
-using static MyExtensionApp.PushPinRevitExport;
 using Point = System.Windows.Point;
 using Binding = System.Windows.Data.Binding;
 

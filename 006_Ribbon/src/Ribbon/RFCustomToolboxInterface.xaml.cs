@@ -2325,7 +2325,7 @@ namespace Ribbon
                     if (file.ToLower().Contains("settings.txt"))
                     {
                         //Read settings file
-                        var FolderItem = FileRoutines.GetToolboxEditItemFromIni(file);
+                        var FolderItem = FileRoutines.GetToolboxEditItemFromIni<ToolboxEditItem>(file);
                         // A settings file of another type does not end the search; later matching
                         // files in the same folder are still tried.
                         if (FolderItem.ItemType?.ToLower() == "tab")
@@ -2353,7 +2353,7 @@ namespace Ribbon
                                     if (file3.ToLower().Contains("settings.txt"))
                                     {
                                         //Read settings file
-                                        var FolderItem2 = FileRoutines.GetToolboxEditItemFromIni(file3);
+                                        var FolderItem2 = FileRoutines.GetToolboxEditItemFromIni<ToolboxEditItem>(file3);
                                         if (FolderItem2.ItemType?.ToLower() == "panel")
                                         {
                                             var PanelItem = new Revit.GARRILOR.PanelDefinition();
@@ -2379,7 +2379,7 @@ namespace Ribbon
                                                     if (file4.ToLower().Contains("settings.txt"))
                                                     {
                                                         //Read settings file
-                                                        var FolderItem3 = FileRoutines.GetToolboxEditItemFromIni(file4);
+                                                        var FolderItem3 = FileRoutines.GetToolboxEditItemFromIni<ToolboxEditItem>(file4);
                                                         if (FolderItem3.ItemType?.ToLower() == "button")
                                                         {
                                                             var ButtonItem = new Revit.GARRILOR.ButtonDefinition();
@@ -2482,7 +2482,7 @@ namespace Ribbon
                                                                     if (file5.ToLower().Contains("settings.txt"))
                                                                     {
                                                                         //Read settings file
-                                                                        var FolderItem4 = FileRoutines.GetToolboxEditItemFromIni(file5);
+                                                                        var FolderItem4 = FileRoutines.GetToolboxEditItemFromIni<ToolboxEditItem>(file5);
                                                                         if (FolderItem4.ItemType?.ToLower() == "button")
                                                                         {
                                                                             var ButtonItem2 = new Revit.GARRILOR.ButtonDefinition();

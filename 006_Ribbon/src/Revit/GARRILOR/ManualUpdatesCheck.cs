@@ -145,6 +145,14 @@ namespace Revit.GARRILOR
             return Autodesk.Revit.UI.Result.Succeeded;
 
         }
+
+        /// <summary>
+        /// The toolbox's "getupdates" tool runs the same check.
+        /// </summary>
+        public void ExecuteCustomToolbox(string message, UIApplication uiapp)
+        {
+            Execute(null, ref message, null);
+        }
     }
 
 }

@@ -195,7 +195,7 @@ namespace Revit.GARRILOR
                         {
 
                             Family ff;
-                            thedoc.LoadFamily(ReceivedRFCustomToolboxEventData.Path, new FamilyFoundOption(), out ff);
+                            thedoc.LoadFamily(ReceivedRFCustomToolboxEventData.Path, new LoadFamilyOption(), out ff);
                             myFS  = new FilteredElementCollector(thedoc)
                       .OfClass(typeof(FamilySymbol))
                       .Where(elem => elem.Name == ReceivedRFCustomToolboxEventData.FamilyTypeName && ((FamilySymbol)elem).FamilyName == MyFamilyName.Replace(".rfa", ""))
@@ -209,7 +209,7 @@ namespace Revit.GARRILOR
                             // Loads just the named type from the file. The out value is then
                             // replaced by a fresh query with the same filter, so only a symbol
                             // whose family name equals the file name is kept.
-                            thedoc.LoadFamilySymbol(ReceivedRFCustomToolboxEventData.Path, ReceivedRFCustomToolboxEventData.FamilyTypeName, new FamilyFoundOption(), out myFS);
+                            thedoc.LoadFamilySymbol(ReceivedRFCustomToolboxEventData.Path, ReceivedRFCustomToolboxEventData.FamilyTypeName, new LoadFamilyOption(), out myFS);
 
                             myFS = new FilteredElementCollector(thedoc)
                       .OfClass(typeof(FamilySymbol))
@@ -732,7 +732,7 @@ namespace Revit.GARRILOR
         }
 
         /// <summary>
-        /// Reads the whole file at Path as C# source and gives it to CompilerRunner2 together with
+        /// Reads the whole file at Path as C# source and gives it to CompilerRunner together with
         /// the UI application. A missing file or any thrown exception is reported in a WPF message
         /// box.
         /// </summary>
@@ -752,7 +752,7 @@ namespace Revit.GARRILOR
                 try
                 {
                     // Call the function with a single string of C# code
-                    string resultComp = CompilerRunner2.CompileAndRunCSharpCode(File.ReadAllText(ReceivedRFCustomToolboxEventData.Path), GlobalUIApp);
+                    string resultComp = CompilerRunner.CompileAndRunCSharpCode(File.ReadAllText(ReceivedRFCustomToolboxEventData.Path), GlobalUIApp);
                 }
                 catch (System.Exception crossEx)
                 {
@@ -1042,6 +1042,7 @@ namespace Revit.GARRILOR
                     break;
 
                 case "getupdates":
+                    useDLL = "Ribbon.dll";
                     ReceivedRFCustomToolboxEventData.DLLClassName = "Revit.GARRILOR.ManualUpdatesCheck";
                     break;
 
@@ -1171,7 +1172,7 @@ namespace Revit.GARRILOR
         public static Dictionary<string, PostableCommand> PostableCommandLookup = new Dictionary<string, PostableCommand>
         {
            
-            {"Generic Annotation", (PostableCommand)33221 }, //PlaceGenericAnnotation, 
+            {"Generic Annotations", (PostableCommand)33221 }, //PlaceGenericAnnotation, 
             {"Detail Items", (PostableCommand)33424 }, //PlaceComponent
             {"Air Terminals", (PostableCommand)37005 }, //PlaceDuctTerminal, 
             {"Areas", (PostableCommand)33720}, //AreaTagByFace, 

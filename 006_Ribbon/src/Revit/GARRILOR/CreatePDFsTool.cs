@@ -1,0 +1,25 @@
+/*
+ * Opens the CreatePDFs window for the active model, from a ribbon button or from the toolbox's "createpdfs"
+ * tool; the window hands its export to the ribbon the host started.
+ */
+using Autodesk.Revit.Attributes;
+using Autodesk.Revit.DB;
+using Autodesk.Revit.UI;
+
+namespace Revit.GARRILOR
+{
+    [Transaction(TransactionMode.Manual), Regeneration(RegenerationOption.Manual), Journaling(JournalingMode.UsingCommandData)]
+    public class CreatePDFsTool : IExternalCommand
+    {
+        public Result Execute(ExternalCommandData revit, ref string message, ElementSet elements)
+        {
+            ExecuteCustomToolbox("RFProjects", revit.Application);
+            return Result.Succeeded;
+        }
+
+        public void ExecuteCustomToolbox(string message, UIApplication uiapp)
+        {
+            new Ribbon.CreatePDFs(uiapp, message, GARRILORRibbon.Current).ShowDialog();
+        }
+    }
+}

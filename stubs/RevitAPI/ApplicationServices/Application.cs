@@ -1,0 +1,33 @@
+// Stand-in for the host API's Application: the session, its version and the models it has open.
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using Autodesk.Revit.DB;
+namespace Autodesk.Revit.ApplicationServices
+{
+    public class Application
+    {
+        internal readonly List<Document> Open = new List<Document>();
+        public string VersionNumber => "2027";
+        public string VersionName => "Autodesk Revit 2027";
+        public string VersionBuild => "27.0.0.0";
+        public string SubVersionNumber => "2027.0";
+        public string Username { get; set; } = System.Environment.UserName;
+        public string Language => "English_USA";
+        public string SharedParametersFilename { get; set; } = "";
+        public DocumentSet Documents => new DocumentSet(Open);
+        /// <summary>The shared-parameter file SharedParametersFilename names; null when it isn't one.</summary>
+        public DefinitionFile OpenSharedParameterFile() => DefinitionFile.Open(SharedParametersFilename);
+        public event System.EventHandler<DB.Events.DocumentChangedEventArgs> DocumentChanged;
+        internal void RaiseDocumentChanged(Document doc, string transactionName) => DocumentChanged?.Invoke(this, new DB.Events.DocumentChangedEventArgs(doc, new List<string> { transactionName }));
+        /// <summary>Opens a model file (always the stand-in's XML, whatever its extension).</summary>
+        public Document OpenDocumentFile(string fileName)
+        {
+            var known = Open.FirstOrDefault(d => d.ModelFile == Path.GetFullPath(fileName));
+            if (known != null) return known;
+            var doc = Document.Load(this, fileName);
+            Open.Add(doc);
+            return doc;
+        }
+    }
+}

@@ -1,0 +1,11 @@
+// Stand-in for the host API's ElementCategoryFilter.
+namespace Autodesk.Revit.DB
+{
+    public class ElementCategoryFilter : ElementFilter
+    {
+        readonly BuiltInCategory bic;
+        public ElementCategoryFilter(BuiltInCategory category) { bic = category; }
+        public ElementCategoryFilter(BuiltInCategory category, bool inverted) { bic = category; Inverted = inverted; }
+        internal override bool Passes(Element e) => (e.Bic == bic) != Inverted;
+    }
+}

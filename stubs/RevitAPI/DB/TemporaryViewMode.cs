@@ -1,0 +1,2 @@
+// Stand-in for the host API's TemporaryViewMode.
+namespace Autodesk.Revit.DB { public enum TemporaryViewMode { TemporaryViewProperties } }

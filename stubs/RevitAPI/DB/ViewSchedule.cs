@@ -1,0 +1,9 @@
+// Stand-in for the host API's ViewSchedule: a schedule view.
+namespace Autodesk.Revit.DB
+{
+    public class ViewSchedule : View
+    {
+        public ScheduleDefinition Definition => new ScheduleDefinition(Get("scheduleCategory") == null ? ElementId.InvalidElementId
+            : new ElementId((BuiltInCategory)System.Enum.Parse(typeof(BuiltInCategory), Get("scheduleCategory"))));
+    }
+}

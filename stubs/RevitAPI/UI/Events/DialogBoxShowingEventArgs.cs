@@ -1,0 +1,12 @@
+// Stand-in for the host API's DialogBoxShowingEventArgs: a dialog the host is about to show; a handler may answer it.
+using System;
+namespace Autodesk.Revit.UI.Events
+{
+    public class DialogBoxShowingEventArgs : EventArgs
+    {
+        public DialogBoxShowingEventArgs(string dialogId) { DialogId = dialogId; }
+        public string DialogId { get; }
+        public int OverrideResultValue { get; private set; }
+        public bool OverrideResult(int resultCode) { OverrideResultValue = resultCode; return true; }
+    }
+}
