@@ -31,11 +31,11 @@ Imports System.Windows
 Public Class CSRunner : Implements Autodesk.Revit.UI.IExternalCommand
     Public Function Execute(revit As ExternalCommandData,
                      ByRef message As String,
-                     elements As ElementSet) As Autodesk.Revit.UI.Result _
+                     elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result _
                      Implements IExternalCommand.Execute
 
         ' Focus is put on the open-path button before the form is shown modally.
-        Dim MyCSRunnerForm As New CSharpRunner(revit, "RFProjects")
+        Dim MyCSRunnerForm As New CSharpRunner(revit, "JalvoZo")
         MyCSRunnerForm.OpenCSPathButton.Select()
         MyCSRunnerForm.ShowDialog()
         ' Runs only after ShowDialog returns, so it reads the form's fields once the user has
@@ -52,15 +52,15 @@ Public Class CSRunner : Implements Autodesk.Revit.UI.IExternalCommand
     Public Sub ExecuteCustomToolbox(ByVal Message As String, ByVal revitUIApp As UIApplication)
         If Message.Contains("RFCustomToolbox") Then
             If Message.Contains(Process.GetCurrentProcess.Id.ToString()) Then
-                Dim MyCSRunnerForm As New CSharpRunner(revitUIApp, "RFProjects")
+                Dim MyCSRunnerForm As New CSharpRunner(revitUIApp, "JalvoZo")
                 MyCSRunnerForm.OpenCSPathButton.Select()
                 MyCSRunnerForm.ShowDialog()
                 Call CSRunnerNextTasks(MyCSRunnerForm, revitUIApp)
             Else
-                MessageBox.Show("Revit Call Error", "Revit Call Error")
+                System.Windows.Forms.MessageBox.Show("Revit Call Error", "Revit Call Error")
             End If
         Else
-            MessageBox.Show("Error in Tool Request", "Error in Tool Request")
+            System.Windows.Forms.MessageBox.Show("Error in Tool Request", "Error in Tool Request")
         End If
 
     End Sub

@@ -177,7 +177,7 @@ Public Class Create3DViews
                 'User draws new custom selection box
                 'Modeless message to explain user instructions
                 'Show result. Very IMPORTANT to Show and use positioning below so mouse clicks can pass thru the modeless message box
-                Dim userInstructions = New ModelessMessage("Click and drag to select a region" & vbCrLf & vbCrLf & "Note: This message can be ignored and will automatically close.", "Select Region for 3D Section", 0.75, ModelessMessage.TopBottom.Bottom)
+                Dim userInstructions = New ModelessMessage("Click and drag to select a region" & vbCrLf & vbCrLf & "Note: This message can be ignored and will automatically close.", "Select Region for 3D Section", 0.75, 3)
                 ' A Manual start position is needed for the Location set below to take effect.
                 userInstructions.StartPosition = FormStartPosition.Manual
                 Try

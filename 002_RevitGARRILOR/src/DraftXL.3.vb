@@ -59,7 +59,7 @@ Partial Public Class DraftXL
                     ' numerator, 2 denominator, 3 units, 4 width scale, 5 height, 6 textbox width,
                     ' 7 view scale, 8 thin, 9 thick, 10 shading, 11 colors, 12 medium, 13
                     ' read-only.
-                    Dim DraftXLSettingsArray() As String = DraftXLSettings.Split(vbTab, StringSplitOptions.None)
+                    Dim DraftXLSettingsArray() As String = DraftXLSettings.Split({vbTab}, StringSplitOptions.None)
                     ' Fields 0 to 10 must be present. With fewer, the out-of-range index goes to
                     ' the outer Catch, the error box appears, and any boxes already set keep their
                     ' new values.

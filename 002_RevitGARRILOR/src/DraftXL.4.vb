@@ -27,11 +27,6 @@ Partial Public Class DraftXL
 
 
     ''' <summary>
-    ''' Win32 call used to bring this form to the front before and after the Excel work.
-    ''' </summary>
-    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Long
-
-    ''' <summary>
     ''' Runs one project entry end to end: read commands from Excel, remove duplicates and merge
     ''' lines twice, optionally write a DXF file, then draw on a Revit drafting view and realign its
     ''' text.

@@ -44,14 +44,14 @@ Partial Public Class DraftXL
             mExcelApplication = FileRoutines.ExcelHelper.GetExcelApplicationForOpenWorkbook(strXlsFile)
 
             If mExcelApplication Is Nothing Then
-                Dim excelType As Type = Type.GetTypeFromProgID("Excel.Application")
-                If excelType Is Nothing Then
+                ' Made through its ProgId by CreateObject (Type.GetTypeFromProgID has no COM to ask under Mono).
+                mExcelApplication = CreateObject("Excel.Application")
+                If mExcelApplication Is Nothing Then
                     ' The thrown code is the same one handled by the class-not-registered case in
                     ' the catch block below, so a missing ProgID reaches the user as the "Excel
                     ' Not Installed" message.
                     Throw New COMException("Excel is not installed or may need to use the Office Online Repair in Control Panel to correct the Windows Registry.", &H80040154)
                 End If
-                mExcelApplication = Activator.CreateInstance(excelType)
                 weOwnExcel = True
             End If
 

@@ -305,7 +305,7 @@ Partial Public Class DraftXL
             schemaBuilder.SetWriteAccessLevel(Autodesk.Revit.DB.ExtensibleStorage.AccessLevel.Vendor)
 
             ' Set its vendor Id.
-            schemaBuilder.SetVendorId("ADDN")
+            schemaBuilder.SetVendorId("RUSH")
 
             ' Create a field to store a string.
             Dim fieldBuilder As Autodesk.Revit.DB.ExtensibleStorage.FieldBuilder

@@ -646,7 +646,7 @@ Partial Public Class DraftXL
                                 End SyncLock
                                 ProgressBar1.Refresh()
                                 Windows.Forms.Application.DoEvents()
-                                Threading.Thread.Sleep(100)
+                                System.Threading.Thread.Sleep(100)
                             End If
                         Loop
 
@@ -698,6 +698,87 @@ Partial Public Class DraftXL
 
         Return MyListOfDrawingCommands
     End Function
+
+    ''' <summary>
+    ''' Reads the cells of an Excel range (late bound) into drawing commands, in inches from the sheet's top-left
+    ''' corner with Y negative downwards: an MText for each cell text (over its merged block), a Line for each
+    ''' bordered edge (Input7: 1 thin, 2 medium, 3 thick, 4 double) and a Rectangle for each filled cell. Points
+    ''' are scaled so that the base font size becomes the set text height, times the view scale and cell factors.
+    ''' Options left empty (the threaded calls) are the form's global ones.
+    ''' </summary>
+    Private Function GetDrawingCommandsFromExcelRange(ByVal XLRange As Object, ByVal IsMultiThread As Boolean, ByVal CurrentXLImportOptions As XLImportOptions) As List(Of DrawingCommand)
+        Dim Opt As XLImportOptions = If(CurrentXLImportOptions.FontSize Is Nothing, GlobalXLImportOptions, CurrentXLImportOptions)
+        Dim TextHeight As Double = If(Opt.InchesVsMm = "mm", CDbl(Opt.FontSizeNumerator), CDbl(Opt.FontSizeNumerator) / CDbl(Opt.FontDenominator))
+        Dim PerPoint As Double = If(Opt.InchesVsMm = "mm", TextHeight / 25.4, TextHeight) / CDbl(Opt.FontSize) * CDbl(Opt.ViewScaleFactor)
+        Dim Kx As Double = PerPoint * CDbl(Opt.CellWidthScale), Ky As Double = PerPoint * CDbl(Opt.CellHeight)
+        Dim N = Function(Value As Double) CStr(Math.Round(Value, 6))
+        Dim Commands As New List(Of DrawingCommand)
+        For R As Integer = 1 To XLRange.Rows.Count
+            For C As Integer = 1 To XLRange.Columns.Count
+                Dim Cell As Object = XLRange.Cells(R, C)
+                Dim L As Double = Cell.Left * Kx, Rt As Double = (Cell.Left + Cell.Width) * Kx
+                Dim T As Double = -Cell.Top * Ky, B As Double = -(Cell.Top + Cell.Height) * Ky
+                Dim Edges As Double(,) = {{8, L, T, Rt, T}, {9, L, B, Rt, B}, {7, L, T, L, B}, {10, Rt, T, Rt, B}}
+                For E As Integer = 0 To 3
+                    Dim Edge As Object = Cell.Borders(CInt(Edges(E, 0)))
+                    Dim Kind As Integer = If(Edge.LineStyle = -4142, 0, If(Edge.LineStyle = -4119, 4, If(Edge.Weight = -4138, 2, If(Edge.Weight = 4, 3, 1))))
+                    If Kind > 0 Then Commands.Add(New DrawingCommand With {.TypeName = "Line", .Input1 = N(Edges(E, 1)), .Input2 = N(Edges(E, 2)), .Input3 = N(Edges(E, 3)), .Input4 = N(Edges(E, 4)), .Input5 = CStr(Edge.Color), .Input6 = "0", .Input7 = CStr(Kind)})
+                Next
+                If Cell.Interior.Pattern <> -4142 Then
+                    Commands.Add(New DrawingCommand With {.TypeName = "Rectangle", .Input1 = N(L), .Input2 = N(T), .Input3 = N(T - B), .Input4 = N(Rt - L), .Input5 = CStr(Cell.Interior.Color), .Input6 = "", .Input7 = "0", .Input8 = "0", .Input9 = "0", .Input10 = "0", .Input11 = "True"})
+                End If
+                Dim Text As String = CStr(Cell.Text)
+                If Text <> "" Then
+                    ' The text fills its merged block: the column of the justification code is 1 left, 2 right, 3 centre
+                    ' (numbers right when general), its row 0 top, 1 middle, 2 bottom; the insertion is that anchor.
+                    Dim Area As Object = Cell.MergeArea
+                    Dim AL As Double = Area.Left * Kx, AR As Double = (Area.Left + Area.Width) * Kx
+                    Dim AT As Double = -Area.Top * Ky, AB As Double = -(Area.Top + Area.Height) * Ky
+                    Dim H As Integer = Cell.HorizontalAlignment, V As Integer = Cell.VerticalAlignment, O As Integer = Cell.Orientation
+                    Dim Col As Integer = If(H = -4108, 3, If(H = -4152 Or (H = 1 And IsNumeric(Text)), 2, 1))
+                    Dim Row As Integer = If(V = -4160, 0, If(V = -4108, 1, 2))
+                    Dim F As Object = Cell.Font
+                    Commands.Add(New DrawingCommand With {.TypeName = "MText", .Input1 = N(If(Col = 1, AL, If(Col = 2, AR, (AL + AR) / 2))), .Input2 = N(If(Row = 0, AT, If(Row = 1, (AT + AB) / 2, AB))),
+                        .Input3 = N(F.Size / CDbl(Opt.FontSize) * TextHeight), .Input4 = N((AR - AL) * CDbl(Opt.TextBoxWidth)), .Input5 = CStr(Row * 3 + Col),
+                        .Input6 = CStr(If(Math.Abs(O) <= 90, O, 0)), .Input7 = Text, .Input8 = CStr(F.Bold), .Input9 = CStr(F.Italic), .Input10 = CStr(F.Underline <> -4142),
+                        .Input11 = CStr(F.Name), .Input12 = N(AT), .Input13 = N(AB), .Input14 = N(AL), .Input15 = N(AR), .Input16 = CStr(F.Color)})
+                End If
+            Next
+            SyncLock _lockObject
+                ProgCurrent += 1
+            End SyncLock
+        Next
+        Return Commands
+    End Function
+
+    ''' <summary>The history entry a grid row shows (its columns after the status one, in the file's order).</summary>
+    Private Function GetDraftXLProjectFileFromSelectedDataGridRow(ByVal Row As DataGridViewRow) As DraftXLProjectFile
+        Dim V = Function(Index As Integer) CStr(If(Row.Cells(Index).Value, ""))
+        Return New DraftXLProjectFile With {.Source = V(1), .Range = V(2), .RevitView = V(3), .CADFile = V(4), .DateUpdated = V(5),
+            .FontBaseSize = V(6), .FontNumerator = V(7), .FontDenominator = V(8), .FontUnits = V(9), .CellWidthScale = V(10),
+            .CellHeightScale = V(11), .TextboxWidthScale = V(12), .ViewFactorScale = V(13), .LineStyleThin = V(14),
+            .LineStyleMedium = V(15), .LineStyleThick = V(16), .UseShading = V(17), .UseColors = V(18)}
+    End Function
+
+    ''' <summary>
+    ''' Deletes the (non-template) drafting view of that name, first leaving it when it is the active view, as the
+    ''' host cannot delete the view it shows.
+    ''' </summary>
+    Private Sub DeleteDraftingView(ByVal MyDoc As Document, ByVal MyUIDoc As UIDocument, ByVal ViewName As String)
+        For Each DraftingView As ViewDrafting In New FilteredElementCollector(MyDoc).OfClass(GetType(ViewDrafting))
+            If DraftingView.IsTemplate Or DraftingView.Name <> ViewName Then Continue For
+            If MyDoc.ActiveView.Id = DraftingView.Id Then
+                Dim OtherView = MyUIDoc.GetOpenUIViews().FirstOrDefault(Function(v) v.ViewId <> DraftingView.Id)
+                If OtherView IsNot Nothing Then MyUIDoc.ActiveView = MyDoc.GetElement(OtherView.ViewId)
+            End If
+            Using DeleteTransaction As New Transaction(MyDoc, "Delete drafting view")
+                DeleteTransaction.Start()
+                MyDoc.Delete(DraftingView.Id)
+                DeleteTransaction.Commit()
+            End Using
+            Exit For
+        Next
+    End Sub
 
 #End Region
 

@@ -30,7 +30,7 @@ Partial Public Class DraftXL
     Friend WithEvents Label12 As Label
     Friend WithEvents UseExcelColorsCheckBox As CheckBox
     Friend WithEvents TextBoxSearch As TextBox
-    Friend WithEvents SearchTimer1 As Timer
+    Friend WithEvents SearchTimer1 As System.Windows.Forms.Timer
     Friend WithEvents LabelSearch As Label
     Friend WithEvents CheckBoxUseMultipleThreads As CheckBox
     Friend WithEvents ApplyChangesButton As Button

@@ -39,13 +39,13 @@ Imports System.Runtime.InteropServices
 				etf.ShowDialog()
 
 			Else
-				MessageBox.Show("Revit Call Error", "Revit Call Error")
+				System.Windows.Forms.MessageBox.Show("Revit Call Error", "Revit Call Error")
 			End If
 
 		Else
 			' This runs when the request lacks the toolbox marker, before the process id is
 			' checked.
-			MessageBox.Show("Error in Tool Request", "Error in Tool Request")
+			System.Windows.Forms.MessageBox.Show("Error in Tool Request", "Error in Tool Request")
 		End If
 
 	End Sub

@@ -39,6 +39,11 @@ Partial Public Class ElementTagger
     ''' the instance of a given linked document.
     ''' </summary>
     Private ListOfLinkedModelElements As IList(Of Element)
+    Private components As System.ComponentModel.IContainer
+    ''' <summary>The command data, kept only by the command constructor.</summary>
+    Private revit As ExternalCommandData
+    ''' <summary>Set by Cancel while tags are being made; the tag loop stops at its next check.</summary>
+    Private HasCancelled As Boolean
 
     Private Sub RunStartupTasks()
         'Determine My Documents path
@@ -127,7 +132,7 @@ Partial Public Class ElementTagger
         If Not File.Exists(MyTemplatesFilePath) Then
             'Generate a new templates file
             Try
-                FileIO.FileSystem.CreateDirectory(FolderFromFileName(MyTemplatesFilePath))
+                FileIO.FileSystem.CreateDirectory(RFTranslate.FolderFromFileName(MyTemplatesFilePath))
                 File.WriteAllBytes(MyTemplatesFilePath, My.Resources.ElementTaggerTemplates)
             Catch ex As Exception
                 MsgBox("Unable to find or create templates file: " & MyTemplatesFilePath, 0, "Missing File")
@@ -226,7 +231,7 @@ Partial Public Class ElementTagger
                         End If
 
                         'Process each line
-                        Dim LineContents As String() = AllLinesFromFile(i).Split(vbTab, StringSplitOptions.None)
+                        Dim LineContents As String() = AllLinesFromFile(i).Split({vbTab}, StringSplitOptions.None)
                         If LineContents(0) = "TagPreset" Then
                             Dim ThisTagCreationProperty As New TagCreationProperty
                             ThisTagCreationProperty.PresetName = LineContents(1)
@@ -346,7 +351,7 @@ Partial Public Class ElementTagger
         Dim TextLinesArray As String()
         Dim TextLines As New List(Of String)
 
-        For Each Tag In AllTagCreationProperties
+        For Each Tag As TagCreationProperty In AllTagCreationProperties
             Dim NewLine As String = ""
             ' Boolean fields are joined in as "True" or "False", which CBool reads back. The five
             ' tabs at the end add five empty fields after column 37, and the reader ignores them.

@@ -484,74 +484,7 @@ Partial Public Class ElementTagger
         ' This literal entry in the checked list stands for the form's live controls. When it is
         ' checked, a property is built from them and used like a preset.
         If CheckedListBoxTags.CheckedItems.Contains("<Current Selected Settings>") Then
-            Dim MyTagCreationProperty As New TagCreationProperty
-            MyTagCreationProperty.Category = ComboBoxCategory.Text
-            MyTagCreationProperty.FamilyType = ComboBoxTagType.Text
-            MyTagCreationProperty.HasLeader = CheckBoxLeader.Checked
-            If RadioButtonAttachedEnd.Checked Then
-                ' These strings are compared again in the tag loop. Any value other than "Attached
-                ' End" gives a free-end leader.
-                MyTagCreationProperty.LeaderType = "Attached End"
-            Else
-                MyTagCreationProperty.LeaderType = "Free End"
-            End If
-
-            MyTagCreationProperty.OffsetFrom = ComboBoxOffsetFrom.Text
-            MyTagCreationProperty.OffsetUnits = ComboBoxUnits.Text
-            ' Offsets, factors and the base scale are copied as raw text. Parsing happens wherever
-            ' the property is used.
-            MyTagCreationProperty.OffsetX = TextBoxOffsetX.Text
-            MyTagCreationProperty.OffsetXOperand = ComboBoxOffsetXOperation.Text
-
-            MyTagCreationProperty.OffsetXParameter = TextBoxOffsetXParameter.Text
-            MyTagCreationProperty.XFactor = TextBoxFactorX.Text
-
-
-            MyTagCreationProperty.OffsetY = TextBoxOffsetY.Text
-            MyTagCreationProperty.OffsetYOperand = ComboBoxOffsetYOperation.Text
-
-            MyTagCreationProperty.OffsetYParameter = TextBoxOffsetYParameter.Text
-            MyTagCreationProperty.Yfactor = TextBoxFactorY.Text
-
-
-            ' Only the exact text "Vertical" gives a vertical tag in the tag loop. Anything else
-            ' is treated as horizontal.
-            MyTagCreationProperty.Orientation = ComboBoxOrientation.Text
-            MyTagCreationProperty.RelativeToRotation = CheckBoxRelativeRotation.Checked
-
-            MyTagCreationProperty.OnlyTagIf = CheckBoxOnlyTagIf.Checked
-
-            MyTagCreationProperty.Param1 = TextBoxParam1.Text
-            MyTagCreationProperty.Param1Operator = ComboBoxCompareOperator1.Text
-            MyTagCreationProperty.CompareValue1 = TextBoxValueToCheck1.Text
-            MyTagCreationProperty.Param2 = TextBoxParam2.Text
-            MyTagCreationProperty.Param2Operator = ComboBoxCompareOperator2.Text
-            MyTagCreationProperty.CompareValue2 = TextBoxValueToCheck2.Text
-
-            MyTagCreationProperty.Rotation180DegreeLimit = CheckBox180degreeLimit.Checked
-            MyTagCreationProperty.RotationSameSideLimit = CheckBoxSameSideLimit.Checked
-            MyTagCreationProperty.ParametersAreDistanceType = CheckBoxParametersAreDistanceType.Checked
-
-            MyTagCreationProperty.UseScaleFactor = CheckBoxScale.Checked
-            MyTagCreationProperty.BaseScaleFactor = TextBoxBaseScale.Text
-
-            ' Records whether the OR radio button is chosen for combining the parameter
-            ' conditions.
-            MyTagCreationProperty.UseORforParams = RadioButtonOR.Checked
-
-            ' Resolves the tag type the same way as for the presets. A Nothing result means this
-            ' entry never produces tags.
-            MyTagCreationProperty.TypeID = GetTagIDFromLoadedTags(MyTagCreationProperty)
-
-            MyTagCreationProperty.Param3 = TextBoxParam3.Text
-            MyTagCreationProperty.Param3Operator = ComboBoxCompareOperator3.Text
-            MyTagCreationProperty.CompareValue3 = TextBoxValueToCheck3.Text
-            MyTagCreationProperty.Param4 = TextBoxParam4.Text
-            MyTagCreationProperty.Param4Operator = ComboBoxCompareOperator4.Text
-            MyTagCreationProperty.CompareValue4 = TextBoxValueToCheck4.Text
-
-            TagCreationCollection.Add(MyTagCreationProperty)
-
+            TagCreationCollection.Add(GetCurrentSettings())
         End If
 
         ' One transaction holds every tag made in this run, so the run is a single undo step named
@@ -748,5 +681,78 @@ Partial Public Class ElementTagger
 
     End Sub
 
+
+    ''' <summary>
+    ''' A tag property built from the form's live controls, as the "&lt;Current Selected Settings&gt;" entry
+    ''' and the preset save use it.
+    ''' </summary>
+    Private Function GetCurrentSettings() As TagCreationProperty
+        Dim MyTagCreationProperty As New TagCreationProperty
+        MyTagCreationProperty.Category = ComboBoxCategory.Text
+        MyTagCreationProperty.FamilyType = ComboBoxTagType.Text
+        MyTagCreationProperty.HasLeader = CheckBoxLeader.Checked
+        If RadioButtonAttachedEnd.Checked Then
+            ' These strings are compared again in the tag loop. Any value other than "Attached
+            ' End" gives a free-end leader.
+            MyTagCreationProperty.LeaderType = "Attached End"
+        Else
+            MyTagCreationProperty.LeaderType = "Free End"
+        End If
+
+        MyTagCreationProperty.OffsetFrom = ComboBoxOffsetFrom.Text
+        MyTagCreationProperty.OffsetUnits = ComboBoxUnits.Text
+        ' Offsets, factors and the base scale are copied as raw text. Parsing happens wherever
+        ' the property is used.
+        MyTagCreationProperty.OffsetX = TextBoxOffsetX.Text
+        MyTagCreationProperty.OffsetXOperand = ComboBoxOffsetXOperation.Text
+
+        MyTagCreationProperty.OffsetXParameter = TextBoxOffsetXParameter.Text
+        MyTagCreationProperty.XFactor = TextBoxFactorX.Text
+
+
+        MyTagCreationProperty.OffsetY = TextBoxOffsetY.Text
+        MyTagCreationProperty.OffsetYOperand = ComboBoxOffsetYOperation.Text
+
+        MyTagCreationProperty.OffsetYParameter = TextBoxOffsetYParameter.Text
+        MyTagCreationProperty.Yfactor = TextBoxFactorY.Text
+
+
+        ' Only the exact text "Vertical" gives a vertical tag in the tag loop. Anything else
+        ' is treated as horizontal.
+        MyTagCreationProperty.Orientation = ComboBoxOrientation.Text
+        MyTagCreationProperty.RelativeToRotation = CheckBoxRelativeRotation.Checked
+
+        MyTagCreationProperty.OnlyTagIf = CheckBoxOnlyTagIf.Checked
+
+        MyTagCreationProperty.Param1 = TextBoxParam1.Text
+        MyTagCreationProperty.Param1Operator = ComboBoxCompareOperator1.Text
+        MyTagCreationProperty.CompareValue1 = TextBoxValueToCheck1.Text
+        MyTagCreationProperty.Param2 = TextBoxParam2.Text
+        MyTagCreationProperty.Param2Operator = ComboBoxCompareOperator2.Text
+        MyTagCreationProperty.CompareValue2 = TextBoxValueToCheck2.Text
+
+        MyTagCreationProperty.Rotation180DegreeLimit = CheckBox180degreeLimit.Checked
+        MyTagCreationProperty.RotationSameSideLimit = CheckBoxSameSideLimit.Checked
+        MyTagCreationProperty.ParametersAreDistanceType = CheckBoxParametersAreDistanceType.Checked
+
+        MyTagCreationProperty.UseScaleFactor = CheckBoxScale.Checked
+        MyTagCreationProperty.BaseScaleFactor = TextBoxBaseScale.Text
+
+        ' Records whether the OR radio button is chosen for combining the parameter
+        ' conditions.
+        MyTagCreationProperty.UseORforParams = RadioButtonOR.Checked
+
+        ' Resolves the tag type the same way as for the presets. A Nothing result means this
+        ' entry never produces tags.
+        MyTagCreationProperty.TypeID = GetTagIDFromLoadedTags(MyTagCreationProperty)
+
+        MyTagCreationProperty.Param3 = TextBoxParam3.Text
+        MyTagCreationProperty.Param3Operator = ComboBoxCompareOperator3.Text
+        MyTagCreationProperty.CompareValue3 = TextBoxValueToCheck3.Text
+        MyTagCreationProperty.Param4 = TextBoxParam4.Text
+        MyTagCreationProperty.Param4Operator = ComboBoxCompareOperator4.Text
+        MyTagCreationProperty.CompareValue4 = TextBoxValueToCheck4.Text
+        Return MyTagCreationProperty
+    End Function
 
 End Class

@@ -212,6 +212,221 @@ Partial Public Class ElementTagger
         End Try
     End Sub
 
+    Private Sub ButtonCheckAll_Click(sender As Object, e As EventArgs) Handles ButtonCheckAll.Click
+        For i = 0 To CheckedListBoxTags.Items.Count - 1
+            CheckedListBoxTags.SetItemChecked(i, True)
+        Next
+    End Sub
+
+    Private Sub ButtonCheckNone_Click(sender As Object, e As EventArgs) Handles ButtonCheckNone.Click
+        For i = 0 To CheckedListBoxTags.Items.Count - 1
+            CheckedListBoxTags.SetItemChecked(i, False)
+        Next
+    End Sub
+
+    Private Sub CancelButton_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
+        HasCancelled = True
+    End Sub
+
+    ''' <summary>
+    ''' The preset row behind the selected tag line: the first row, among the presets selected, with that
+    ''' description. Item 0, the current-settings line, has none.
+    ''' </summary>
+    Private Function SelectedTagProperty() As Integer
+        If CheckedListBoxTags.SelectedIndex < 1 Then Return -1
+        Return AllTagCreationProperties.FindIndex(Function(P) ListBoxPresets.SelectedItems.Contains(P.PresetName) And P.TagPresetDescription = CheckedListBoxTags.SelectedItem.ToString)
+    End Function
+
+    ''' <summary>
+    ''' Asks for a preset name and a tag description (the name dialog, offering the presets there are), starting
+    ''' from the given ones. Returns False when cancelled.
+    ''' </summary>
+    Private Function AskPresetAndDescription(ByRef PresetName As String, ByRef TagDescription As String) As Boolean
+        Dim NameDialog As New ElementTaggerNameDialog
+        NameDialog.ComboBoxPreset.Items.AddRange(ListOfPresetNames.ToArray)
+        NameDialog.ComboBoxPreset.Text = PresetName
+        NameDialog.TextBoxTagDescription.Text = TagDescription
+        NameDialog.SelectedCancel = True
+        NameDialog.ShowDialog()
+        If NameDialog.SelectedCancel Then Return False
+        PresetName = NameDialog.SelectedPresetName
+        TagDescription = NameDialog.SelectedTagDescription
+        Return True
+    End Function
+
+    ''' <summary>Writes the presets file and shows the presets again, with the given one selected.</summary>
+    Private Sub SavePresetsAndRefresh(PresetToSelect As String)
+        ListOfPresetNames = AllTagCreationProperties.Select(Function(P) P.PresetName).Distinct().ToList()
+        WriteTextFileFromPresets()
+        DoneInitializing = False
+        SetListBoxesFromPresets(PresetToSelect)
+        RefreshTagListFromSelectedPreset()
+        DoneInitializing = True
+    End Sub
+
+    ''' <summary>
+    ''' Saves the current settings as a tag of a preset: a tag with the same preset name and description is
+    ''' replaced, any other is added.
+    ''' </summary>
+    Private Sub ButtonSaveToPreset_Click(sender As Object, e As EventArgs) Handles ButtonSaveToPreset.Click
+        Dim PresetName As String = If(ListBoxPresets.SelectedItem Is Nothing OrElse ListBoxPresets.SelectedItem.ToString = "<None>", "", ListBoxPresets.SelectedItem.ToString)
+        Dim TagDescription As String = ComboBoxTagType.Text
+        If Not AskPresetAndDescription(PresetName, TagDescription) Then Exit Sub
+        Dim NewProperty As TagCreationProperty = GetCurrentSettings()
+        NewProperty.PresetName = PresetName
+        NewProperty.TagPresetDescription = TagDescription
+        AllTagCreationProperties.Remove(NewProperty)
+        AllTagCreationProperties.Add(NewProperty)
+        LabelCustomActive.Visible = False
+        SavePresetsAndRefresh(PresetName)
+    End Sub
+
+    ''' <summary>Gives the selected tag another preset name and description.</summary>
+    Private Sub RenameButton_Click(sender As Object, e As EventArgs) Handles RenameButton.Click
+        Dim Index As Integer = SelectedTagProperty()
+        If Index < 0 Then
+            MsgBox("Please select a preset tag to rename.", MsgBoxStyle.ApplicationModal, "Rename")
+            Exit Sub
+        End If
+        Dim Renamed As TagCreationProperty = AllTagCreationProperties(Index)
+        If Not AskPresetAndDescription(Renamed.PresetName, Renamed.TagPresetDescription) Then Exit Sub
+        AllTagCreationProperties(Index) = Renamed
+        SavePresetsAndRefresh(Renamed.PresetName)
+    End Sub
+
+    ''' <summary>Removes the selected tag from its preset; a preset left without tags goes too.</summary>
+    Private Sub DeleteFromSourceButton_Click(sender As Object, e As EventArgs) Handles DeleteFromSourceButton.Click
+        Dim Index As Integer = SelectedTagProperty()
+        If Index < 0 Then
+            MsgBox("Please select a preset tag to delete.", MsgBoxStyle.ApplicationModal, "Delete From Preset")
+            Exit Sub
+        End If
+        Dim PresetName As String = AllTagCreationProperties(Index).PresetName
+        AllTagCreationProperties.RemoveAt(Index)
+        SavePresetsAndRefresh(PresetName)
+    End Sub
+
+    ''' <summary>Deletes the selected presets, with all their tags, once confirmed.</summary>
+    Private Sub DeleteTemplateButton_Click(sender As Object, e As EventArgs) Handles DeleteTemplateButton.Click
+        Dim Presets As List(Of String) = ListBoxPresets.SelectedItems.Cast(Of String).Where(Function(P) P <> "<None>").ToList()
+        If Presets.Count = 0 Then Exit Sub
+        If MsgBox("Delete preset(s): " & String.Join(", ", Presets) & "?", MsgBoxStyle.YesNo Or MsgBoxStyle.ApplicationModal, "Delete Presets") <> MsgBoxResult.Yes Then Exit Sub
+        AllTagCreationProperties.RemoveAll(Function(P) Presets.Contains(P.PresetName))
+        SavePresetsAndRefresh("<None>")
+    End Sub
+
+    Private Sub ListBoxPresets_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBoxPresets.SelectedIndexChanged
+        If DoneInitializing Then RefreshTagListFromSelectedPreset()
+    End Sub
+
+    ''' <summary>Shows the settings of the selected preset tag in the setting controls.</summary>
+    Private Sub CheckedListBoxTags_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CheckedListBoxTags.SelectedIndexChanged
+        Dim Index As Integer = SelectedTagProperty()
+        If Index < 0 Then Exit Sub
+        Dim P As TagCreationProperty = AllTagCreationProperties(Index)
+        Dim WasInitialized As Boolean = DoneInitializing
+        DoneInitializing = False
+        ComboBoxCategory.Text = P.Category
+        ComboBoxTagType.Text = P.FamilyType
+        CheckBoxLeader.Checked = P.HasLeader
+        RadioButtonAttachedEnd.Checked = P.LeaderType = "Attached End"
+        RadioButtonFreeEnd.Checked = P.LeaderType <> "Attached End"
+        ComboBoxOffsetFrom.Text = P.OffsetFrom
+        ComboBoxUnits.Text = P.OffsetUnits
+        TextBoxOffsetX.Text = P.OffsetX
+        ComboBoxOffsetXOperation.Text = P.OffsetXOperand
+        TextBoxOffsetXParameter.Text = P.OffsetXParameter
+        TextBoxFactorX.Text = P.XFactor
+        TextBoxOffsetY.Text = P.OffsetY
+        ComboBoxOffsetYOperation.Text = P.OffsetYOperand
+        TextBoxOffsetYParameter.Text = P.OffsetYParameter
+        TextBoxFactorY.Text = P.Yfactor
+        ComboBoxOrientation.Text = P.Orientation
+        CheckBoxRelativeRotation.Checked = P.RelativeToRotation
+        CheckBoxOnlyTagIf.Checked = P.OnlyTagIf
+        TextBoxParam1.Text = P.Param1 : ComboBoxCompareOperator1.Text = P.Param1Operator : TextBoxValueToCheck1.Text = P.CompareValue1
+        TextBoxParam2.Text = P.Param2 : ComboBoxCompareOperator2.Text = P.Param2Operator : TextBoxValueToCheck2.Text = P.CompareValue2
+        TextBoxParam3.Text = P.Param3 : ComboBoxCompareOperator3.Text = P.Param3Operator : TextBoxValueToCheck3.Text = P.CompareValue3
+        TextBoxParam4.Text = P.Param4 : ComboBoxCompareOperator4.Text = P.Param4Operator : TextBoxValueToCheck4.Text = P.CompareValue4
+        CheckBox180degreeLimit.Checked = P.Rotation180DegreeLimit
+        CheckBoxSameSideLimit.Checked = P.RotationSameSideLimit
+        CheckBoxParametersAreDistanceType.Checked = P.ParametersAreDistanceType
+        CheckBoxScale.Checked = P.UseScaleFactor
+        TextBoxBaseScale.Text = P.BaseScaleFactor
+        RadioButtonOR.Checked = P.UseORforParams
+        RadioButtonAND.Checked = Not P.UseORforParams
+        LabelCustomActive.Visible = False
+        DoneInitializing = WasInitialized
+    End Sub
+
+    ''' <summary>
+    ''' Another presets file was chosen: it becomes the one in use (the one before is kept as the previous one in
+    ''' the settings) and its presets are read.
+    ''' </summary>
+    Private Sub CurrentTemplateFileBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CurrentTemplateFileBox.SelectedIndexChanged
+        If Not DoneInitializing OrElse CurrentTemplateFileBox.Text = MyTemplatesFilePath Then Exit Sub
+        Dim UserPath As String = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)
+        Dim RFSettingsFilePath As String = RFToolsFilesPath & "RFSettings.ini"
+        FileRoutines.WriteorCreateValueAndIni(RFSettingsFilePath, "ElementTaggerTemplatePreviousPath", MyTemplatesFilePath.Replace(UserPath, "%UserProfile%"))
+        MyTemplatesFilePath = CurrentTemplateFileBox.Text
+        FileRoutines.WriteorCreateValueAndIni(RFSettingsFilePath, "ElementTaggerTemplatePath", MyTemplatesFilePath.Replace(UserPath, "%UserProfile%"))
+        ReadElementTaggerPresetsFromTextFile(MyTemplatesFilePath)
+        DoneInitializing = False
+        SetListBoxesFromPresets("<None>")
+        RefreshTagListFromSelectedPreset()
+        DoneInitializing = True
+    End Sub
+
+    ''' <summary>
+    ''' Picks another presets file, such as one on a shared drive; a file that does not exist yet starts as a
+    ''' copy of the presets in use.
+    ''' </summary>
+    Private Sub TemplateBrowseButton_Click(sender As Object, e As EventArgs) Handles TemplateBrowseButton.Click
+        Dim Dialog As New SaveFileDialog With {.Filter = "Element Tagger Presets|*.txt", .OverwritePrompt = False, .FileName = IO.Path.GetFileName(MyTemplatesFilePath)}
+        If Dialog.ShowDialog() <> DialogResult.OK Then Exit Sub
+        If Not IO.File.Exists(Dialog.FileName) Then WriteTextFileFromPresetsTo(Dialog.FileName)
+        If Not CurrentTemplateFileBox.Items.Contains(Dialog.FileName) Then CurrentTemplateFileBox.Items.Add(Dialog.FileName)
+        CurrentTemplateFileBox.SelectedItem = Dialog.FileName
+    End Sub
+
+    Private Sub WriteTextFileFromPresetsTo(FilePath As String)
+        Dim InUse As String = CurrentTemplateFileBox.Text
+        CurrentTemplateFileBox.Text = FilePath
+        WriteTextFileFromPresets()
+        CurrentTemplateFileBox.Text = InUse
+    End Sub
+
+    ''' <summary>Takes the tag's offsets from a sample: an element picked, then the point where its tag should go.</summary>
+    Private Sub ButtonSelectSample_Click(sender As Object, e As EventArgs) Handles ButtonSelectSample.Click
+        Try
+            Dim Sample As Element = MyDoc.GetElement(MyUIDoc.Selection.PickObject(Selection.ObjectType.Element, "Select a sample element"))
+            Dim TagPoint As XYZ = MyUIDoc.Selection.PickPoint("Select the tag location")
+            Dim Origin As XYZ = CType(Sample.Location, LocationPoint).Point
+            ComboBoxUnits.Text = "ft"
+            TextBoxOffsetX.Text = Math.Round(TagPoint.X - Origin.X, 4).ToString
+            TextBoxOffsetY.Text = Math.Round(TagPoint.Y - Origin.Y, 4).ToString
+        Catch ex As Exception
+            MsgBox("Unable to take a sample offset: " & ex.Message, MsgBoxStyle.ApplicationModal, "Select Sample Offset")
+        End Try
+    End Sub
+
+    ''' <summary>A change of what is tagged shows the number of selected elements again.</summary>
+    Private Sub TagScope_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButtonAllInView.CheckedChanged, RadioButtonCurrentSelection.CheckedChanged, RadioButtonSelectMultipleViews.CheckedChanged
+        If DoneInitializing Then LabelNumElementsSelected.Text = MyUIDoc.Selection.GetElementIds.Count & " Elements in Selection"
+    End Sub
+
+    ''' <summary>
+    ''' Turns an offset in the units picked in ComboBoxUnits ("ft", "inches", "m", "mm") into feet.
+    ''' </summary>
+    Private Function ConvertSelectedUnitsToFeet(ByVal Units As String, ByVal Value As Double) As Double
+        Select Case Units
+            Case "inches" : Return Value / 12
+            Case "m" : Return Value / 0.3048
+            Case "mm" : Return Value / 304.8
+            Case Else : Return Value
+        End Select
+    End Function
+
 
     ''' <summary>
     ''' One saved tag preset. Offsets, factors, scale and compare values are kept as the text the

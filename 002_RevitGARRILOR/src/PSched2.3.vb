@@ -450,7 +450,7 @@ Partial Public Class PSched2
             End If
         Next
         ' The rows are sorted ascending on the first column, which is the parameter name.
-        SPListDataGrid.Sort(SPListDataGrid.Columns.GetFirstColumn(DataGridViewElementStates.None), System.ComponentModel.ListSortDirection.Ascending)
+        SPListDataGrid.Sort(SPListDataGrid.Columns(0), System.ComponentModel.ListSortDirection.Ascending)
     End Sub
 
     Private Sub GetCurrentParameterListFromSelectedElements()

@@ -125,8 +125,8 @@ Partial Public Class PSched2
 	''' Interface-typed list fields start as Nothing, and any Count or Add on them before assignment
 	''' throws NullReferenceException.
 	''' </summary>
-	Private SPFilesListFromTemplate As IList(Of String)
-	Private SPFilesListFromCurrentSession As IList(Of String)
+	Private SPFilesListFromTemplate As IList(Of String) = New List(Of String)
+	Private SPFilesListFromCurrentSession As IList(Of String) = New List(Of String)
 	''' <summary>
 	''' These three are COM interop references into a running Excel instance, and the workbook and
 	''' worksheet belong to the application object.
@@ -139,25 +139,25 @@ Partial Public Class PSched2
 	''' The three ParameterInfo lists share one element type, so entries can be copied between them
 	''' as they are.
 	''' </summary>
-	Dim CurrentParameterList As IList(Of ParameterInfo)
-	Dim SelectedParameterList As IList(Of ParameterInfo)
-	Dim AllParametersFromTemplateList As IList(Of ParameterInfo)
-	Dim CurrentTemplateList As IList(Of String)
+	Dim CurrentParameterList As IList(Of ParameterInfo) = New List(Of ParameterInfo)
+	Dim SelectedParameterList As IList(Of ParameterInfo) = New List(Of ParameterInfo)
+	Dim AllParametersFromTemplateList As IList(Of ParameterInfo) = New List(Of ParameterInfo)
+	Dim CurrentTemplateList As IList(Of String) = New List(Of String)
 	''' <summary>
 	''' ForgeTypeId is the Revit API identifier type for specs and groups, used here as the value
 	''' type keyed by String.
 	''' </summary>
-	Dim LegacyDataTypeDictionary As Dictionary(Of String, ForgeTypeId)
+	Dim LegacyDataTypeDictionary As New Dictionary(Of String, ForgeTypeId)
 	''' <summary>
 	''' This dictionary and the next are opposite lookups, String to ForgeTypeId and ForgeTypeId to
 	''' String, so a round trip depends on both holding matching pairs.
 	''' </summary>
-	Dim ForgeNameToDataTypeDictionary As Dictionary(Of String, ForgeTypeId)
-	Dim ForgeDataTypeToNameDictionary As Dictionary(Of ForgeTypeId, String)
+	Dim ForgeNameToDataTypeDictionary As New Dictionary(Of String, ForgeTypeId)
+	Dim ForgeDataTypeToNameDictionary As New Dictionary(Of ForgeTypeId, String)
 	''' <summary>
 	''' The group-name pair repeats the same two-way layout as the data-type pair above it.
 	''' </summary>
-	Dim ForgeGroupNameToDataTypeDictionary As Dictionary(Of String, ForgeTypeId)
-	Dim ForgeDataTypeToGroupNameDictionary As Dictionary(Of ForgeTypeId, String)
+	Dim ForgeGroupNameToDataTypeDictionary As New Dictionary(Of String, ForgeTypeId)
+	Dim ForgeDataTypeToGroupNameDictionary As New Dictionary(Of ForgeTypeId, String)
 
 End Class

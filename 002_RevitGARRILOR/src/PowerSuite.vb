@@ -6,7 +6,7 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Text
 Imports Microsoft.Win32
-Imports BradeRia.GeneralTools
+Imports Revit.GARRILOR.GeneralTools
 
 ''' <summary>
 ''' Manual transaction mode leaves transactions to the command itself; this one opens none, because

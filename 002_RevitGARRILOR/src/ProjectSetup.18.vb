@@ -60,6 +60,87 @@ Partial Public Class ProjectSetup
         Return matchedViewport
     End Function
 
+    ''' <summary>
+    ''' Writes the edited (red) cells of the Manage Views grid to their views and viewports, as Apply Changes does for
+    ''' sheets: name, sheet (the view moves to it at the same place; "---" or blank takes it off), scope box, scale,
+    ''' phase, phase filter, viewport anchor and X/Y, title on sheet, viewport type and the view title's line and
+    ''' offsets. Views owned by another user, and values that can't be set, are listed and skipped.
+    ''' </summary>
+    Private Sub ManageViewsApplyChangesButton_Click(sender As Object, e As EventArgs) Handles ManageViewsApplyChangesButton.Click
+        Dim ErrorMessages As New List(Of String)
+        Dim viewports As List(Of Element) = New FilteredElementCollector(MyDoc).OfClass(GetType(Viewport)).ToElements()
+        Dim IdOfNamed = Function(Candidates As IEnumerable(Of Element), Name As String) As ElementId
+                            Dim Found As Element = Candidates.FirstOrDefault(Function(Candidate) Candidate.Name = Name)
+                            Return If(Found Is Nothing, ElementId.InvalidElementId, Found.Id)
+                        End Function
+        Dim ApplyTransaction As New Transaction(MyDoc, "Set View Parameter Values")
+        ApplyTransaction.Start()
+        For Each row As DataGridViewRow In ManageViewsDataGridView.Rows
+            If row.Cells(0).Value Is Nothing OrElse row.Cells(0).Value.ToString = "" Then Continue For
+            Dim CurrentView As View = TryCast(MyDoc.GetElement(New ElementId(CInt(row.Cells(0).Value))), View)
+            If CurrentView Is Nothing Then Continue For
+            If MyDoc.IsWorkshared AndAlso WorksharingUtils.GetCheckoutStatus(MyDoc, CurrentView.Id) = CheckoutStatus.OwnedByOtherUser Then
+                ErrorMessages.Add("View: " & CurrentView.Name & " is owned by another user and was skipped. Current owner is " & WorksharingUtils.GetWorksharingTooltipInfo(MyDoc, CurrentView.Id).Owner)
+                Continue For
+            End If
+            Dim CurrentViewport As Viewport = GetMatchedViewport(row, Nothing, CurrentView, viewports)
+            For Each MyCell As DataGridViewCell In row.Cells
+                If MyCell.Style.ForeColor <> System.Drawing.Color.Red Then Continue For
+                Dim NewValue As String = If(MyCell.Value, "").ToString
+                Try
+                    Select Case MyCell.ColumnIndex
+                        Case 1 'View Name
+                            CurrentView.Name = NewValue
+                        Case 2 'Sheet Number
+                            Dim Center As XYZ = If(CurrentViewport Is Nothing, New XYZ(1.5, 1, 0), CurrentViewport.GetBoxCenter)
+                            If CurrentViewport IsNot Nothing Then MyDoc.Delete(CurrentViewport.Id)
+                            CurrentViewport = Nothing
+                            Dim NewSheet As ViewSheet = New FilteredElementCollector(MyDoc).OfClass(GetType(ViewSheet)).Cast(Of ViewSheet).FirstOrDefault(Function(S) S.SheetNumber = NewValue)
+                            If NewSheet IsNot Nothing Then CurrentViewport = Viewport.Create(MyDoc, NewSheet.Id, CurrentView.Id, Center)
+                        Case 3 'Scope Box
+                            CurrentView.Parameter(BuiltInParameter.VIEWER_VOLUME_OF_INTEREST_CROP).Set(IdOfNamed(ReturnElementCollectionFromCategory(BuiltInCategory.OST_VolumeOfInterest, MyDoc), NewValue))
+                        Case 4 'Scale
+                            CurrentView.Scale = CInt(NewValue)
+                        Case 7 'Phase
+                            CurrentView.Parameter(BuiltInParameter.VIEW_PHASE).Set(IdOfNamed(New FilteredElementCollector(MyDoc).OfClass(GetType(Phase)), NewValue))
+                        Case 8 'Phase Filter
+                            CurrentView.Parameter(BuiltInParameter.PHASE_FILTER).Set(IdOfNamed(New FilteredElementCollector(MyDoc).OfClass(GetType(PhaseFilter)), NewValue))
+                        Case 9 'Viewport Anchor
+                            CurrentView.Parameter(BuiltInParameter.VIEWPORT_ATTACHED_TO_VIEW).SetValueString(NewValue)
+                        Case 10 'Viewport X
+                            CurrentView.Parameter(BuiltInParameter.VIEWPORT_ATTACHED_ANCHOR_VIEW).Set(ConvertProjectUnitsToFeet(CDbl(NewValue)))
+                        Case 11 'Viewport Y
+                            CurrentView.Parameter(BuiltInParameter.VIEWPORT_ATTACHED_ANCHOR_DETAIL_NUM).Set(ConvertProjectUnitsToFeet(CDbl(NewValue)))
+                        Case 12 'Title On Sheet
+                            CurrentView.Parameter(BuiltInParameter.VIEW_DESCRIPTION).Set(NewValue)
+                        Case 13 'Viewport Type
+                            CurrentViewport.ChangeTypeId(IdOfNamed(CurrentViewport.GetValidTypes.Select(Function(Id) MyDoc.GetElement(Id)), NewValue))
+                        Case 14 'View Title Line Length
+                            CurrentViewport.LabelLineLength = CDbl(NewValue)
+                        Case 15 'View Title Offset X
+                            CurrentViewport.LabelOffset = New XYZ(CDbl(NewValue), CurrentViewport.LabelOffset.Y, 0)
+                        Case 16 'View Title Offset Y
+                            CurrentViewport.LabelOffset = New XYZ(CurrentViewport.LabelOffset.X, CDbl(NewValue), 0)
+                    End Select
+                    MyCell.Style.ForeColor = System.Drawing.Color.Empty
+                Catch ex As Exception
+                    ErrorMessages.Add("View: " & CurrentView.Name & ", " & ManageViewsDataGridView.Columns(MyCell.ColumnIndex).HeaderText & " was not set: " & ex.Message)
+                End Try
+            Next
+        Next
+        ApplyTransaction.Commit()
+        HaveAppliedChanges = True
+        ManageViewsDiscardButton.BackColor = Nothing
+        ManageViewsApplyChangesButton.BackColor = Nothing
+        RefreshProjectViewsLists(ManageViewportLocationsCheckBox.Checked)
+        If ErrorMessages.Count > 0 Then
+            Dim ErrorForm As New ErrorViewer
+            ErrorForm.CircuitsListBox.Items.AddRange(ErrorMessages.ToArray)
+            ErrorForm.ShowDialog()
+        End If
+        MsgBox("Done setting parameters.", MsgBoxStyle.ApplicationModal, "Modify Views")
+    End Sub
+
     Private Sub SeeLinkedViewsCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles SeeLinkedViewsCheckBox.CheckedChanged
         ' Changes made while the form is still loading are ignored, so layout and visibility
         ' are only adjusted after the user acts.

@@ -365,7 +365,7 @@ Partial Public Class ProjectSetup
 
                 MsgBox("Completed delete.", vbApplicationModal, "Delete Elements")
 
-            Case DialogResult.TryAgain
+            Case CType(10, DialogResult) ' TryAgain
 
         End Select
 

@@ -17,8 +17,6 @@ Imports System.Runtime.InteropServices
 Partial Public Class ProjectSetup
     Inherits System.Windows.Forms.Form
 
-    Dim CurrentListOfInsertViewsAvailable As New List(Of Autodesk.Revit.DB.View)
-
     Dim MyDocsPath As String 'will equal "C:\Users\<user>\My Documents" or whatever it "My Documents" for that user is, even if it is redirected to some other drive
     Dim RFToolsFilesPath As String 'this is the folder where settings are stored relative to the specific user
     Dim MyTemplatesFilePath As String 'this is the full path to the Excel workbook with preset configurations for each project
@@ -497,7 +495,7 @@ Partial Public Class ProjectSetup
     ''' DoubleBuffered is a protected member of Control, so it is set through reflection with
     ''' NonPublic to cut flicker when the grid redraws.
     ''' </summary>
-    Private Sub SetDataGridViewBuffer(ByVal MyDataGridView As Windows.Forms.DataGridView)
+    Private Sub SetDataGridViewBuffer(ByVal MyDataGridView As System.Windows.Forms.DataGridView)
         ' Set Private instance to buffer if asked.
         Dim dgvType As Type = MyDataGridView.GetType()
         Dim pi As System.Reflection.PropertyInfo = dgvType.GetProperty("DoubleBuffered", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic)

@@ -27,7 +27,7 @@ Partial Public Class ProjectSetup
             Dim SelectedCellFormattedValue As String
             SelectedCell = ManageSheetsDataGridView.Rows(i).Cells(1) 'Sheet number column
             SelectedCellFormattedValue = ManageSheetsDataGridView.Rows(i).Cells(1).Value.ToString
-            If SelectedCell.Style.ForeColor = Color.Red Then
+            If SelectedCell.Style.ForeColor = System.Drawing.Color.Red Then
                 'Yes look for existing numbers
                 Dim j As Integer = 0
                 ' Exit For stops at the first other row that matches, so each edited row queues at
@@ -137,7 +137,7 @@ Partial Public Class ProjectSetup
                     ' Only cells whose fore colour is red count as edited. A Nothing value is
                     ' written as an empty string.
                     For Each MyCell As DataGridViewCell In row.Cells
-                        If MyCell.Style.ForeColor = Color.Red Then
+                        If MyCell.Style.ForeColor = System.Drawing.Color.Red Then
                             CurrentSheentParameter = MyCell.Value
                             If CurrentSheentParameter Is Nothing Then
                                 CurrentSheentParameter = ""
@@ -267,7 +267,7 @@ Partial Public Class ProjectSetup
                                     ' Clearing the colour marks the cell as applied. It is reached
                                     ' only when nothing above threw and the sheet was not skipped,
                                     ' so failed cells stay red.
-                                    MyCell.Style.ForeColor = Color.Empty
+                                    MyCell.Style.ForeColor = System.Drawing.Color.Empty
                                 Catch ex As Exception
                                     Dim ErrorMessageVariable As String
                                     ErrorMessageVariable = ""

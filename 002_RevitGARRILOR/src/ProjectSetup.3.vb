@@ -295,7 +295,7 @@ Partial Public Class ProjectSetup
                         Dim FoundSheet As ViewSheet = Nothing
                         If ComputeViewportLocations = True Then
                             'find sheet with this view
-                            FoundSheet = tools.GetSheetForView(LinkedModelDoc, FilteredSheetCollectionList, viewx.Id)
+                            FoundSheet = GetSheetForView(LinkedModelDoc, FilteredSheetCollectionList, viewx.Id)
                             If FoundSheet IsNot Nothing Then
                                 'get viewport on this sheet:
                                 ViewportLabel = FoundSheet.Name
@@ -307,13 +307,13 @@ Partial Public Class ProjectSetup
                                     If vp.ViewId = viewx.Id Then
                                         Try
                                             Dim Location = elem.Parameter(Autodesk.Revit.DB.BuiltInParameter.VIEWPORT_BOX_CENTER_X)
-                                            If Location IsNot Nothing Then ViewportXLocation = tools.ConvertFeetToProjectUnits(Location.AsDouble).ToString
+                                            If Location IsNot Nothing Then ViewportXLocation = ConvertFeetToProjectUnits(Location.AsDouble).ToString
 
                                             Dim ScaleVal = elem.Parameter(Autodesk.Revit.DB.BuiltInParameter.VIEW_SCALE)
                                             If ScaleVal IsNot Nothing Then ViewportScale = ScaleVal.AsValueString
 
                                             Dim RotationVal = elem.Parameter(Autodesk.Revit.DB.BuiltInParameter.VIEWPORT_ROTATION)
-                                            If RotationVal IsNot Nothing Then ViewportAngleRot = tools.ConvertFeetToProjectUnits(RotationVal.AsDouble).ToString
+                                            If RotationVal IsNot Nothing Then ViewportAngleRot = ConvertFeetToProjectUnits(RotationVal.AsDouble).ToString
                                         Catch ex As Exception
                                             Dim test = ""
                                         End Try

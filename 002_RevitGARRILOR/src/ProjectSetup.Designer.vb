@@ -571,10 +571,10 @@ Partial Class ProjectSetup
         Me.UnplacedRoomsDataGrid.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        Me.UnplacedRoomsDataGrid.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.AllCells
         Me.UnplacedRoomsDataGrid.BackgroundColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
         Me.UnplacedRoomsDataGrid.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.UnplacedRoomsDataGrid.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.SheetsToCreateNumber, Me.SheetsToCreateName})
+        Me.UnplacedRoomsDataGrid.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.AllCells
         Me.UnplacedRoomsDataGrid.Location = New System.Drawing.Point(19, 29)
         Me.UnplacedRoomsDataGrid.Margin = New System.Windows.Forms.Padding(4, 3, 4, 3)
         Me.UnplacedRoomsDataGrid.Name = "UnplacedRoomsDataGrid"

@@ -414,7 +414,7 @@ Partial Public Class ProjectSetup
         ElseIf projectunits = UnitTypeId.MetersCentimeters Then
             Return FeetInput * 0.3048
         ElseIf projectunits = UnitTypeId.Feet Then
-            Return FeetInput * 12
+            Return FeetInput
         ElseIf projectunits = UnitTypeId.FeetFractionalInches Then
             Return FeetInput * 1
         ElseIf projectunits = UnitTypeId.FractionalInches Then
@@ -445,7 +445,7 @@ Partial Public Class ProjectSetup
         ElseIf projectunits = UnitTypeId.MetersCentimeters Then
             Return FeetInput / 0.3048
         ElseIf projectunits = UnitTypeId.Feet Then
-            Return FeetInput / 12
+            Return FeetInput
         ElseIf projectunits = UnitTypeId.FeetFractionalInches Then
             Return FeetInput * 1
         ElseIf projectunits = UnitTypeId.FractionalInches Then

@@ -92,9 +92,9 @@ Public Class RFTranslate
             Dim myCell = TranslateDataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
             If myCell IsNot Nothing Then
                 'Flag cell if value has changed
-                myCell.Style.ForeColor = Color.Red
-                Me.DiscardChangesButton.BackColor = Color.LightPink
-                Me.SaveChangesButton.BackColor = Color.LightGreen
+                myCell.Style.ForeColor = System.Drawing.Color.Red
+                Me.DiscardChangesButton.BackColor = System.Drawing.Color.LightPink
+                Me.SaveChangesButton.BackColor = System.Drawing.Color.LightGreen
             End If
         End If
     End Sub
@@ -137,9 +137,9 @@ Public Class RFTranslate
                             If senderGrid.Rows(selectedSheetcells(s).RowIndex).Cells(selectedSheetcells(s).ColumnIndex).ReadOnly = False Then
                                 senderGrid.Rows(selectedSheetcells(s).RowIndex).Cells(selectedSheetcells(s).ColumnIndex).Value = valueString
                                 'Flag cell if value has changed
-                                senderGrid.Rows(selectedSheetcells(s).RowIndex).Cells(selectedSheetcells(s).ColumnIndex).Style.ForeColor = Color.Red
-                                Me.DiscardChangesButton.BackColor = Color.LightPink
-                                Me.SaveChangesButton.BackColor = Color.LightGreen
+                                senderGrid.Rows(selectedSheetcells(s).RowIndex).Cells(selectedSheetcells(s).ColumnIndex).Style.ForeColor = System.Drawing.Color.Red
+                                Me.DiscardChangesButton.BackColor = System.Drawing.Color.LightPink
+                                Me.SaveChangesButton.BackColor = System.Drawing.Color.LightGreen
                             End If
                         Catch ex As Exception
                             Dim ErrString As String = ""
@@ -289,7 +289,7 @@ Public Class RFTranslate
 
         'show something happened
         If SearchTextBox.Text <> "" Then
-            SearchTextBox.BackColor = Color.LightGoldenrodYellow
+            SearchTextBox.BackColor = System.Drawing.Color.LightGoldenrodYellow
         Else
             SearchTextBox.BackColor = System.Drawing.Color.Empty
         End If
@@ -299,7 +299,7 @@ Public Class RFTranslate
     Private Sub CloseButton_Click(sender As Object, e As EventArgs) Handles CloseButton.Click
 
         'Test if unsaved changes using back color
-        If SaveChangesButton.BackColor = Color.LightGreen Then
+        If SaveChangesButton.BackColor = System.Drawing.Color.LightGreen Then
             Dim Response As DialogResult = MessageBox.Show(TranslateThisText("Do you want to save your changes before exiting?"), TranslateThisText("Save Changes?"), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
             If Response = DialogResult.Yes Then
                 SaveChangesRoutine()
@@ -319,8 +319,8 @@ Public Class RFTranslate
         ' resetting the button colors clears the unsaved state.
         FillGridFromMaps()
         'Update back color
-        Me.DiscardChangesButton.BackColor = Color.Empty
-        Me.SaveChangesButton.BackColor = Color.Empty
+        Me.DiscardChangesButton.BackColor = System.Drawing.Color.Empty
+        Me.SaveChangesButton.BackColor = System.Drawing.Color.Empty
 
     End Sub
 
@@ -340,8 +340,8 @@ Public Class RFTranslate
         'Test each line
         Dim FoundAtLeastOneNewLine As Boolean = False
         For Each myRow As DataGridViewRow In TranslateDataGridView.Rows
-            If myRow.Cells(3).Style.ForeColor = Color.Red _
-                Or myRow.Cells(2).Style.ForeColor = Color.Red Then
+            If myRow.Cells(3).Style.ForeColor = System.Drawing.Color.Red _
+                Or myRow.Cells(2).Style.ForeColor = System.Drawing.Color.Red Then
                 FoundAtLeastOneNewLine = True
                 ' Remove drops whatever list entry counts as equal to the new map, and Add appends
                 ' the new one. Which entry is replaced therefore depends on TranslationMap
@@ -356,9 +356,9 @@ Public Class RFTranslate
                 'Add new or existing
                 GlobalTranslationMaps.Add(myTranslationMap)
                 'Update backcolor to remove
-                myRow.Cells(2).Style.ForeColor = Color.Empty
+                myRow.Cells(2).Style.ForeColor = System.Drawing.Color.Empty
                 ' Clearing the red marks stops a later save from collecting the same rows again.
-                myRow.Cells(3).Style.ForeColor = Color.Empty
+                myRow.Cells(3).Style.ForeColor = System.Drawing.Color.Empty
             End If
         Next
 
@@ -366,8 +366,8 @@ Public Class RFTranslate
         If FoundAtLeastOneNewLine Then WriteTextFileFromMaps()
 
         'Update back color
-        Me.DiscardChangesButton.BackColor = Color.Empty
-        Me.SaveChangesButton.BackColor = Color.Empty
+        Me.DiscardChangesButton.BackColor = System.Drawing.Color.Empty
+        Me.SaveChangesButton.BackColor = System.Drawing.Color.Empty
 
     End Sub
 
@@ -562,7 +562,7 @@ Public Class RFTranslate
     '''</summary>
     '''<param name="FileFullPath"></param>
     '''<returns></returns>
-    Private Function FolderFromFileName(ByVal FileFullPath As String) As String
+    Public Shared Function FolderFromFileName(ByVal FileFullPath As String) As String
 
         'Destination Folder
         Dim FileNameIndex As Integer = FileFullPath.LastIndexOfAny("\")

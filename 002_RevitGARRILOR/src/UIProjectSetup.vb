@@ -339,6 +339,14 @@ Partial Public Class ProjectSetup
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' The elements of the collector that pass the filter, less the ids given to leave out (none when Nothing).
+    ''' </summary>
+    Private Function GetElementsFromCollection(Collector As FilteredElementCollector, Filter As ElementFilter, ExcludedIds As ICollection(Of ElementId)) As ICollection(Of Element)
+        If ExcludedIds IsNot Nothing AndAlso ExcludedIds.Count > 0 Then Collector = Collector.Excluding(ExcludedIds)
+        Return Collector.WherePasses(Filter).ToElements()
+    End Function
+
 #Region "Support Classes"
     ''' <summary>
     ''' Groups a source document with the views and group types selected to be copied from it.

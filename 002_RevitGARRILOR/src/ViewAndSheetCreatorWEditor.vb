@@ -51,6 +51,14 @@ Partial Public Class ViewAndSheetCreatorWEditor
   Friend WithEvents GoToListsTabButton As System.Windows.Forms.Button
   Friend WithEvents ResetLevelsButton As System.Windows.Forms.Button
 
+  ''' <summary>The command data and the session, and the template lists and level map this editor fills.</summary>
+  Dim revit As ExternalCommandData
+  Dim MyApp As UIApplication
+  Dim MyUIDoc As UIDocument
+  Dim ViewsPerLevel, ViewsPerProject As List(Of ViewInfoToCreate)
+  Dim SheetsPerLevel, SheetsPerProject As List(Of SheetInfoToCreate)
+  Dim LevelsInProject As List(Of LevelMap)
+
   ''' <summary>
   ''' Stores the command data before InitializeComponent runs, and sets DoneInitializing only after
   ''' the designer setup returns. MyDoc is assigned further down, and SetupLevelMapper reads it

@@ -291,4 +291,241 @@ Public Module FileRoutines
         Return Item
     End Function
 
+    ''' <summary>
+    ''' Opens a file, a folder, a web address or a mailto: link with whatever the system opens it with.
+    ''' </summary>
+    Public Sub OpenPathOrWebLink(ByVal PathOrLink As String)
+        Process.Start(PathOrLink)
+    End Sub
+
+    ''' <summary>
+    ''' Adds one line, the date and time, a tab and the entry, to a log file, creating the file when missing.
+    ''' </summary>
+    Public Sub WriteorCreateLog(ByVal LogFilePath As String, ByVal LogEntry As String)
+        File.AppendAllText(LogFilePath, DateTime.Now.ToString() & vbTab & LogEntry & vbCrLf, Text.Encoding.Unicode)
+    End Sub
+
+    ''' <summary>
+    ''' The task schedulers are programs in the Updates folder beside these libraries: each is copied to
+    ''' Documents\RFTools Files\JalbeNix (so the installed one stays free to update) and started from there.
+    ''' </summary>
+    Private Sub CopyAndOpenProgram(ByVal ProgramFileName As String)
+        Dim LocalPath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\RFTools Files\JalbeNix\" & ProgramFileName
+        File.Copy(Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), "Updates", ProgramFileName), LocalPath, True)
+        OpenPathOrWebLink(LocalPath)
+    End Sub
+
+    ''' <summary>
+    ''' Takes a finished task out of the JalbeNix task list: the first line equal to TaskLine is removed and the
+    ''' rest written back (UTF-16, as the task list is written).
+    ''' </summary>
+    Public Sub RemoveLineFromJalbeNixFile(ByVal TaskFilePath As String, ByVal TaskLine As String)
+        If Not File.Exists(TaskFilePath) Then Exit Sub
+        Dim Lines As New List(Of String)(File.ReadAllLines(TaskFilePath))
+        If Lines.Remove(TaskLine) Then File.WriteAllLines(TaskFilePath, Lines, Encoding.Unicode)
+    End Sub
+
+    Public Sub CopyAndOpenRFAutomator()
+        CopyAndOpenProgram("RFAutomator.exe")
+    End Sub
+
+    Public Sub CopyAndOpenCyneVan()
+        CopyAndOpenProgram("CyneVan.exe")
+    End Sub
+
+
+    ''' <summary>
+    ''' One entry of the translation table: the English text of a control or message, its translation into a
+    ''' language, and the user's own improvement of that translation. Entries are equal when their language and
+    ''' text are, so an edited entry replaces the one it edits.
+    ''' </summary>
+    Public Class TranslationMap
+        Public Language As String
+        Public Text As String
+        Public Translation As String
+        Public MyTranslationImprovement As String
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Return TypeOf obj Is TranslationMap AndAlso CType(obj, TranslationMap).Language = Language AndAlso CType(obj, TranslationMap).Text = Text
+        End Function
+        Public Overrides Function GetHashCode() As Integer
+            Return (Language & vbTab & Text).GetHashCode()
+        End Function
+    End Class
+
+    Public GlobalTranslationMaps As List(Of TranslationMap)
+    ''' <summary>The translation table's file: Documents\RFTools Files\RFTranslations.txt unless set otherwise.</summary>
+    Public TranslationsFilePath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\RFTools Files\RFTranslations.txt"
+    Public PreferredLanguage As String = "English"
+
+    ''' <summary>English and every language the table has.</summary>
+    Public ReadOnly Property ListOfLanguages As List(Of String)
+        Get
+            Dim Languages As New List(Of String) From {"English"}
+            If GlobalTranslationMaps IsNot Nothing Then Languages.AddRange(GlobalTranslationMaps.Select(Function(m) m.Language).Where(Function(l) Not Languages.Contains(l)).Distinct())
+            Return Languages
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Reads the translation table (UTF-16 text): a "PreferredLanguage", tab, language line, then one line per entry:
+    ''' language, text, translation and improvement, tab separated. A missing file gives an empty table.
+    ''' </summary>
+    Public Sub ReadTranslationMapsFromTextFile(ByVal FilePath As String)
+        GlobalTranslationMaps = New List(Of TranslationMap)
+        If Not File.Exists(FilePath) Then Exit Sub
+        For Each Line As String In File.ReadAllLines(FilePath)
+            Dim Fields As String() = (Line & vbTab & vbTab & vbTab).Split(CChar(vbTab))
+            If Fields(0) = "PreferredLanguage" Then
+                If Fields(1) <> "" Then PreferredLanguage = Fields(1)
+            ElseIf Fields(0) <> "" And Fields(1) <> "" Then
+                Dim Map As New TranslationMap With {.Language = Fields(0), .Text = Fields(1), .Translation = Fields(2), .MyTranslationImprovement = Fields(3)}
+                GlobalTranslationMaps.Remove(Map)
+                GlobalTranslationMaps.Add(Map)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Writes the preferred language and the table to TranslationsFilePath.</summary>
+    Public Sub WriteTextFileFromMaps()
+        Directory.CreateDirectory(Path.GetDirectoryName(TranslationsFilePath))
+        Dim Lines As New List(Of String) From {"PreferredLanguage" & vbTab & PreferredLanguage}
+        For Each Map In If(GlobalTranslationMaps, New List(Of TranslationMap))
+            Lines.Add(Map.Language & vbTab & Map.Text & vbTab & Map.Translation & vbTab & Map.MyTranslationImprovement)
+        Next
+        File.WriteAllLines(TranslationsFilePath, Lines, Text.Encoding.Unicode)
+    End Sub
+
+    ''' <summary>The text in the preferred language (the user's improvement first), or the text itself when the table has none.</summary>
+    Public Function TranslateThisText(ByVal TextToTranslate As String) As String
+        If GlobalTranslationMaps Is Nothing Then ReadTranslationMapsFromTextFile(TranslationsFilePath)
+        If PreferredLanguage = "English" Or String.IsNullOrEmpty(TextToTranslate) Then Return TextToTranslate
+        Dim Index As Integer = GlobalTranslationMaps.IndexOf(New TranslationMap With {.Language = PreferredLanguage, .Text = TextToTranslate})
+        If Index < 0 Then Return TextToTranslate
+        Dim Map As TranslationMap = GlobalTranslationMaps(Index)
+        Return If(Map.MyTranslationImprovement <> "", Map.MyTranslationImprovement, If(Map.Translation <> "", Map.Translation, TextToTranslate))
+    End Function
+
+    ''' <summary>
+    ''' Translates the captions of a form and of all its controls (labels, buttons, boxes, tabs, grid column headers;
+    ''' not what the user types or picks). ReadTranslations reads the table from its file first (on opening a form);
+    ''' otherwise the table in memory is used (after editing it).
+    ''' </summary>
+    Public Sub TranslateThisForm(ByVal FormToTranslate As System.Windows.Forms.Control, ByVal ReadTranslations As Boolean)
+        If ReadTranslations Or GlobalTranslationMaps Is Nothing Then ReadTranslationMapsFromTextFile(TranslationsFilePath)
+        If TypeOf FormToTranslate Is System.Windows.Forms.Form Or TypeOf FormToTranslate Is System.Windows.Forms.Label Or TypeOf FormToTranslate Is System.Windows.Forms.ButtonBase Or
+            TypeOf FormToTranslate Is System.Windows.Forms.GroupBox Or TypeOf FormToTranslate Is System.Windows.Forms.TabPage Then
+            Dim Translated As String = TranslateThisText(FormToTranslate.Text)
+            If Translated <> FormToTranslate.Text Then FormToTranslate.Text = Translated
+        End If
+        For Each Child As System.Windows.Forms.Control In FormToTranslate.Controls
+            TranslateThisForm(Child, False)
+        Next
+        If TypeOf FormToTranslate Is System.Windows.Forms.DataGridView Then
+            For Each Column As System.Windows.Forms.DataGridViewColumn In CType(FormToTranslate, System.Windows.Forms.DataGridView).Columns
+                Column.HeaderText = TranslateThisText(Column.HeaderText)
+            Next
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Rewrites a project path on a data1 share (\\server\data1\...) to the same folder in the company's DFS
+    ''' namespace (\\garnetra\dfs\data1\...); other paths are returned as they are.
+    ''' </summary>
+    Public Function ConvertNetworkProjectPathToGarnetraDFSPath(ByVal PathToConvert As String) As String
+        Dim Index As Integer = PathToConvert.ToLower().IndexOf("\data1\")
+        Return If(Index < 0, PathToConvert, "\\garnetra\dfs" & PathToConvert.Substring(Index))
+    End Function
+
+    ''' <summary>
+    ''' The nearest reachable copy of a network resource: the path itself when it can be reached, else its DFS
+    ''' namespace path when that can; otherwise the path unchanged.
+    ''' </summary>
+    Public Function ConvertPathToClosestTTNetworkResource(ByVal PathToConvert As String) As String
+        If String.IsNullOrEmpty(PathToConvert) OrElse File.Exists(PathToConvert) OrElse Directory.Exists(PathToConvert) Then Return PathToConvert
+        Dim DfsPath As String = ConvertNetworkProjectPathToGarnetraDFSPath(PathToConvert)
+        Return If(File.Exists(DfsPath) OrElse Directory.Exists(DfsPath), DfsPath, PathToConvert)
+    End Function
+
+    ''' <summary>
+    ''' Writes a fresh Updates\Updates2027.ini in the per-user bundle (the file the updater reads): each of the six
+    ''' libraries at the base version 1.0.0.00, the one the updater takes for a missing file.
+    ''' </summary>
+    Public Sub CreateNewUpdateIni()
+        Dim UpdatesFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Autodesk\Revit\Addins\" & VersionYear & "\LorvoVex" & VersionYear & ".bundle\Contents\Updates\"
+        Directory.CreateDirectory(UpdatesFolder)
+        Dim Keys() As String = {VersionYear & "ParameterXfmr", VersionYear & "AddIns", VersionYear & "Bridge", VersionYear & "Ribbon", "CodeAnalysis_CSharp", "CodeAnalysis"}
+        File.WriteAllLines(UpdatesFolder & "Updates" & VersionYear & ".ini", Array.ConvertAll(Keys, Function(k) "[" & k & "]=1.0.0.00"), Text.Encoding.Unicode)
+    End Sub
+
+    ''' <summary>Sets one "[key]=value" line of an update .ini file, as WriteorCreateValueAndIni does.</summary>
+    Public Sub WriteValueToIni(ByVal IniFilePath As String, ByVal ParameterName As String, ByVal ValueToWrite As String)
+        WriteorCreateValueAndIni(IniFilePath, ParameterName, ValueToWrite)
+    End Sub
+
+    ''' <summary>
+    ''' A path on a mapped network drive as its UNC path ("Z:\Jobs" -> "\\server\share\Jobs"), from the drive's
+    ''' RemotePath that Windows keeps under HKEY_CURRENT_USER\Network; any other path comes back unchanged.
+    ''' </summary>
+    Public Function GetUNCPath(ByVal sFilePath As String) As String
+        If sFilePath Is Nothing OrElse sFilePath.Length < 2 OrElse sFilePath.Chars(1) <> ":"c Then Return sFilePath
+        Dim RemotePath As Object = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Network\" & sFilePath.Chars(0), "RemotePath", Nothing)
+        Return If(RemotePath Is Nothing, sFilePath, RemotePath.ToString().TrimEnd("\"c) & sFilePath.Substring(2))
+    End Function
+
+    ''' <summary>
+    ''' Late-bound helpers for Excel automation (Excel is reached by ProgId, with no interop types needed).
+    ''' </summary>
+    Public Class ExcelHelper
+        ''' <summary>The Excel that already has this workbook open (found through its file moniker), or Nothing.</summary>
+        Public Shared Function GetExcelApplicationForOpenWorkbook(ByVal WorkbookPath As String) As Object
+            Try
+                Return Marshal.BindToMoniker(WorkbookPath).Application
+            Catch
+                Return Nothing
+            End Try
+        End Function
+
+        ''' <summary>The workbook of that path among those the Excel has open, or Nothing.</summary>
+        Public Shared Function TryFindOpenWorkbook(ByVal ExcelApplication As Object, ByVal WorkbookPath As String) As Object
+            Try
+                For Each Workbook As Object In ExcelApplication.Workbooks
+                    If String.Equals(CStr(Workbook.FullName), Path.GetFullPath(WorkbookPath), StringComparison.OrdinalIgnoreCase) Then Return Workbook
+                Next
+            Catch
+            End Try
+            Return Nothing
+        End Function
+
+        ''' <summary>Sets a property, ignoring one this Excel version lacks or refuses.</summary>
+        Public Shared Sub SafeSet(ByVal Target As Object, ByVal PropertyName As String, ByVal Value As Object)
+            Try
+                CallByName(Target, PropertyName, CallType.Let, Value)
+            Catch
+            End Try
+        End Sub
+
+        Public Shared Function InvokePropGet(ByVal Target As Object, ByVal PropertyName As String, ByVal Args As Object()) As Object
+            Return CallByName(Target, PropertyName, CallType.Get, If(Args, New Object() {}))
+        End Function
+
+        ''' <summary>Releases a COM object's reference at once (nothing to do for a plain object).</summary>
+        Public Shared Sub FinalReleaseCom(ByVal Target As Object)
+            Try
+                If Target IsNot Nothing AndAlso Marshal.IsComObject(Target) Then Marshal.FinalReleaseComObject(Target)
+            Catch
+            End Try
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' A company setting (a network folder...): from the network settings file that Documents\RFTools Files\RFSettings.ini
+    ''' names, else from that file itself; "" when neither has it.
+    ''' </summary>
+    Public Function GetValueFromIni(ByVal ParameterName As String) As String
+        Dim MyIniPath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\RFTools Files\RFSettings.ini"
+        Dim NetworkSettingsFile As String = ReadValueFromIni("NetworkSettingsFilePath", MyIniPath)
+        Dim Value As String = If(NetworkSettingsFile <> "", ReadValueFromIni(ParameterName, NetworkSettingsFile), "")
+        Return If(Value <> "", Value, ReadValueFromIni(ParameterName, MyIniPath))
+    End Function
+
 End Module

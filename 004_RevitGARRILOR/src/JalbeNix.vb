@@ -953,7 +953,6 @@ Public Class JalbeNix
                         End Using
 
                     ElseIf AutomationTask.Tool = "Open Project Folder" Then
-                        MsgBox("Got To open folder Function")
                         Dim RFProjFolder As String
                         ' Uses the active document rather than CurrentModel; since this branch
                         ' runs only when the model opened, the active document is the one
@@ -964,10 +963,9 @@ Public Class JalbeNix
                         ' GeneralTools supplies the project folder for this document; a Nothing
                         ' result is passed to Explorer as an empty argument.
                         RFProjFolder = MyGeneralTools.GetOrSetCentralSharedFilesFolderPath(myDoc)
-                        ' ArgumentList hands the folder over as one argument and quotes it as
-                        ' needed, so a path with spaces reaches Explorer as a single path.
+                        ' The folder is quoted so a path with spaces reaches Explorer as a single path.
                         Dim ExplorerStartInfo As New ProcessStartInfo("C:\WINDOWS\explorer.exe")
-                        ExplorerStartInfo.ArgumentList.Add(If(RFProjFolder, ""))
+                        ExplorerStartInfo.Arguments = """" & If(RFProjFolder, "") & """"
                         ExplorerStartInfo.WindowStyle = ProcessWindowStyle.Normal
                         Process.Start(ExplorerStartInfo)
 

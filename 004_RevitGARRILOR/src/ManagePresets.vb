@@ -98,7 +98,7 @@ Public Class ManagePresets
         ' The stored line looks like "[ParameterTransformerPreset:Name]=Name<TAB>cats<TAB>...".
         ' Eight values joined by seven tabs, plus seven trailing tabs, give fifteen tab-separated
         ' fields; the readers use only indexes 0 to 7.
-        WriteorCreateValueAndIni(INIPathToWrite, "ParameterTransformerPreset:" & MyPreset.TemplateName, MyPreset.TemplateName & vbTab & _
+        FileRoutines.WriteorCreateValueAndIni(INIPathToWrite, "ParameterTransformerPreset:" & MyPreset.TemplateName, MyPreset.TemplateName & vbTab & _
                                  MyPreset.ListOfCategories & vbTab & _
                                  MyPreset.IncludeFilter & vbTab & _
                                  MyPreset.RunFilter & vbTab & _

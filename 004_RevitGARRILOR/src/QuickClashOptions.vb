@@ -1810,13 +1810,14 @@ Public Class QuickClashOptions
         Dim TempHTMLstring As String = GenerateHTMLFromCurrentClashes()
         Dim NewForm As New ReportViewer(TempHTMLstring, MyApp)
         NewForm.Text = "RF Display Clashes Detailed Results"
+        ' The button is the viewer's own (Friend in 2027AddIns), so it is reached through the form's controls.
         If NumberOfSheetsInReport > 0 Then
             If NumberOfSheetsInReport = 1 Then
-                NewForm.PrintClashSheetsButton.Text = "Print 1 Sheet Shown in Report"
+                NewForm.Controls("PrintClashSheetsButton").Text = "Print 1 Sheet Shown in Report"
             Else
-                NewForm.PrintClashSheetsButton.Text = "Print " & NumberOfSheetsInReport & " Sheets Shown in Report"
+                NewForm.Controls("PrintClashSheetsButton").Text = "Print " & NumberOfSheetsInReport & " Sheets Shown in Report"
             End If
-            NewForm.PrintClashSheetsButton.Visible = True
+            NewForm.Controls("PrintClashSheetsButton").Visible = True
             NewForm.MyDoc = MyDoc
             NewForm.MyListOfSheets = ListOfSheetsToPrint
         End If

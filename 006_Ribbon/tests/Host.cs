@@ -4,17 +4,19 @@ using Autodesk.Revit.DB;
 using Autodesk.Revit.UI;
 using Revit.GARRILOR;
 
+// The host keeps one session at a time (its console, raised events and started ribbon): the tests run in turn.
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
+
 namespace Ribbon.Tests
 {
-    /// <summary>What a toolbox click does: hands the button to the toolbox handler and raises the ribbon's event
-    /// (an External Tools entry of the test manifest, so that the host runs it as a command).</summary>
-    public class ToolboxClick : IExternalCommand
+    /// <summary>What a WPF window of the ribbon does on a click (an External Tools entry of the test manifest, so that
+    /// the host runs it as a command, then the events it raised).</summary>
+    public class WindowClick : IExternalCommand
     {
-        internal static ButtonDefinition Button;
+        internal static Action<UIApplication> Does;
         public Result Execute(ExternalCommandData revit, ref string message, ElementSet elements)
         {
-            GARRILORRibbon.Current.ToolboxHandler.ReceivedRFCustomToolboxEventData = Button;
-            GARRILORRibbon.Current.GettingAnEventFromRFCustomToolbox.Raise();
+            Does(revit.Application);
             return Result.Succeeded;
         }
     }
@@ -40,7 +42,7 @@ namespace Ribbon.Tests
         {
             var manifest = Path.Combine(Out, "Ribbon.Tests.addin");
             File.WriteAllText(manifest, File.ReadAllText(Path.Combine(Out, "LorvoVex2027.addin")).Replace("</RevitAddIns>",
-                "<AddIn Type=\"Command\"><Text>Toolbox Click</Text><Assembly>Ribbon.Tests.dll</Assembly><FullClassName>Ribbon.Tests.ToolboxClick</FullClassName></AddIn></RevitAddIns>"));
+                "<AddIn Type=\"Command\"><Text>Window Click</Text><Assembly>Ribbon.Tests.dll</Assembly><FullClassName>Ribbon.Tests.WindowClick</FullClassName></AddIn></RevitAddIns>"));
             var writer = new StringWriter();
             var previous = Console.Out;
             Console.SetOut(writer);
@@ -49,10 +51,30 @@ namespace Ribbon.Tests
             return writer.ToString();
         }
 
-        public static string Click(string model, ButtonDefinition button)
+        public static string Window(string model, Action<UIApplication> does)
         {
-            ToolboxClick.Button = button;
-            return Run(model, "Toolbox Click");
+            WindowClick.Does = does;
+            return Run(model, "Window Click");
+        }
+
+        /// <summary>A toolbox button's click: the button goes to the toolbox handler and the ribbon's event is raised;
+        /// then, if given, what the user does next (an event raised after it).</summary>
+        public static string Click(string model, ButtonDefinition button, IExternalEventHandler then = null) => Window(model, app =>
+        {
+            GARRILORRibbon.Current.ToolboxHandler.ReceivedRFCustomToolboxEventData = button;
+            GARRILORRibbon.Current.GettingAnEventFromRFCustomToolbox.Raise();
+            if (then != null) ExternalEvent.Create(then).Raise();
+        });
+
+        /// <summary>Runs with the shell stand-in (stubs/Shell) on the path; gives what it was asked to open.</summary>
+        public static string Opened(Func<string> run)
+        {
+            var log = Temp("opened.txt", "");
+            Environment.SetEnvironmentVariable("RFHOST_OPENED", log);
+            var path = Environment.GetEnvironmentVariable("PATH");
+            Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(Out, "../stubs/Shell")) + ":" + path);
+            try { run(); for (int i = 0; i < 50 && new FileInfo(log).Length == 0; i++) System.Threading.Thread.Sleep(100); return File.ReadAllText(log); }
+            finally { Environment.SetEnvironmentVariable("PATH", path); }
         }
     }
 }

@@ -33,6 +33,8 @@ namespace RevitHost
 
         public static int Run(string model, string button, string manifest = null)
         {
+            // The tools' WebBrowser windows get their page engine from the stand-in (stubs/WebBrowser, mono-webkit).
+            Environment.SetEnvironmentVariable("MONO_BROWSER_ENGINE", "webkit");
             var app = new Autodesk.Revit.ApplicationServices.Application();
             var uiapp = new UIApplication(app);
             uiapp.Active = app.OpenDocumentFile(model);
@@ -73,7 +75,12 @@ namespace RevitHost
             // As the host's idle loop: run raised external events while the tools' modeless windows stay open.
             do
             {
-                while (ExternalEvent.Raised.Count > 0) ExternalEvent.Raised.Dequeue().Execute(uiapp);
+                while (ExternalEvent.Raised.Count > 0)
+                {
+                    var handler = ExternalEvent.Raised.Dequeue();
+                    try { handler.Execute(uiapp); }
+                    catch (Exception ex) { Console.WriteLine($"{handler.GetName()}: {ex.GetBaseException().GetType().Name}: {ex.GetBaseException().Message}"); }
+                }
                 Application.DoEvents();
                 if (Application.OpenForms.Count > 0) System.Threading.Thread.Sleep(20);
             } while (Application.OpenForms.Count > 0 || ExternalEvent.Raised.Count > 0);

@@ -20,6 +20,8 @@ intptr_t SendMessage(intptr_t hwnd, int msg, int wParam, intptr_t lParam) { retu
 int ShowWindow(intptr_t hwnd, int cmd) { return 1; }
 int MoveWindow(intptr_t hwnd, int x, int y, int w, int h, int repaint) { return 1; }
 int EnumWindows(WNDENUMPROC proc, intptr_t lParam) { proc(HWND_SELF, lParam); return 1; }
+/* The program's window has no child windows. */
+int EnumChildWindows(intptr_t parent, WNDENUMPROC proc, intptr_t lParam) { return 0; }
 int SetProcessWorkingSetSize(intptr_t process, int min, int max) { return 1; }
 
 int GetWindowRect(intptr_t hwnd, int32_t *rect)

@@ -39,6 +39,27 @@ namespace Microsoft.Office.Interop.Excel
             set => Area.Style.NumberFormat.Format = value;
         }
         public void Select() { }
+
+        // Layout and formats of the top-left cell, in points as Excel gives them (a column of width w characters is
+        // w * 7 + 5 pixels of 0.75 pt). Calls are serialized per workbook, as Excel serves its callers one at a time.
+        T Read<T>(Func<IXLCell, T> f) { lock (Worksheet.Parent) return f(Cell(Row, Column)); }
+        static double ColumnPoints(IXLWorksheet ws, int c) => ws.Column(c).IsHidden ? 0 : Math.Truncate(ws.Column(c).Width * 7 + 5) * 0.75;
+        public string Text => Read(c => c.GetFormattedString());
+        public double Left { get { lock (Worksheet.Parent) { double x = 0; for (int c = 1; c < Column; c++) x += ColumnPoints(Worksheet.Sheet, c); return x; } } }
+        public double Top { get { lock (Worksheet.Parent) { double y = 0; for (int r = 1; r < Row; r++) y += Worksheet.Sheet.Row(r).Height; return y; } } }
+        public double Width { get { lock (Worksheet.Parent) { double w = 0; for (int c = Column; c <= LastColumn; c++) w += ColumnPoints(Worksheet.Sheet, c); return w; } } }
+        public double Height { get { lock (Worksheet.Parent) { double h = 0; for (int r = Row; r <= LastRow; r++) h += Worksheet.Sheet.Row(r).Height; return h; } } }
+        /// <summary>The merged block the cell belongs to, or the cell itself.</summary>
+        public Range MergeArea => Read(c => c.IsMerged() ? Worksheet.Area(c.MergedRange().RangeAddress) : new Range(Worksheet, Row, Column, Row, Column));
+        /// <summary>xlGeneral (1), xlLeft (-4131), xlCenter (-4108) or xlRight (-4152).</summary>
+        public int HorizontalAlignment => Read(c => { var h = c.Style.Alignment.Horizontal; return h == XLAlignmentHorizontalValues.Left ? -4131 : h == XLAlignmentHorizontalValues.Right ? -4152 : h == XLAlignmentHorizontalValues.General ? 1 : -4108; });
+        /// <summary>xlTop (-4160), xlCenter (-4108) or xlBottom (-4107).</summary>
+        public int VerticalAlignment => Read(c => { var v = c.Style.Alignment.Vertical; return v == XLAlignmentVerticalValues.Top ? -4160 : v == XLAlignmentVerticalValues.Center ? -4108 : -4107; });
+        /// <summary>Text angle in degrees (up positive), or xlVertical (-4166) for stacked letters.</summary>
+        public int Orientation => Read(c => { var t = c.Style.Alignment.TextRotation; return t <= 90 ? t : t <= 180 ? 90 - t : -4166; });
+        public Font Font => Read(c => new Font(c.Style.Font));
+        public Borders Borders => Read(c => new Borders(c.Style.Border));
+        public Interior Interior => Read(c => new Interior(c.Style.Fill));
         /// <summary>Empties the cells and drops their formats.</summary>
         public void Clear() => Area.Clear();
         /// <summary>Deletes the cells and moves those below up.</summary>

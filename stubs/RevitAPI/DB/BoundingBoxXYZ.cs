@@ -6,5 +6,6 @@ namespace Autodesk.Revit.DB
         public XYZ Min { get; set; }
         public XYZ Max { get; set; }
         public bool Enabled { get; set; } = true;
+        public Transform Transform { get; set; } = Transform.Identity;
     }
 }

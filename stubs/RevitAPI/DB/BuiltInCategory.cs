@@ -15,7 +15,7 @@ namespace Autodesk.Revit.DB
         OST_DuctTerminal = -2000009,
         OST_ElectricalCircuit = -2000010,
         OST_ElectricalEquipment = -2000011,
-        OST_ElectricalFixtureTags = -2000012,
+        OST_ElectricalFixtureTags = -2005004,
         OST_ElectricalFixtures = -2000013,
         OST_Furniture = -2000014,
         OST_GenericAnnotation = -2000015,
@@ -52,5 +52,8 @@ namespace Autodesk.Revit.DB
         OST_Walls = -2000046,
         OST_Windows = -2000047,
         OST_Wire = -2000048,
+        OST_TextNotes = -2000300,
+        OST_MultiCategoryTags = -2000301,
+        OST_WindowTags = -2000302,
     }
 }

@@ -1,13 +1,27 @@
 // Stand-in for the host API's Category: named from its BuiltInCategory ("OST_ElectricalFixtures" -> "Electrical Fixtures").
+using System.Linq;
 using System.Text.RegularExpressions;
 namespace Autodesk.Revit.DB
 {
     public class Category
     {
         internal Category(BuiltInCategory bic) { BuiltInCategory = bic; }
+        internal Document Doc; internal GraphicsStyle Style;
         public BuiltInCategory BuiltInCategory { get; }
-        public ElementId Id => new ElementId(BuiltInCategory);
-        public string Name => NameOf(BuiltInCategory);
+        public ElementId Id => Style?.Id ?? new ElementId(BuiltInCategory);
+        public string Name => Style?.Name ?? NameOf(BuiltInCategory);
+        /// <summary>Model categories take project parameters; annotation (tag) categories don't.</summary>
+        public bool AllowsBoundParameters => !Name.EndsWith("Tags");
+        public bool IsTagCategory => Name.EndsWith("Tags");
+        /// <summary>Tags, annotations and the project's own categories (views, sheets, levels...) aren't model categories.</summary>
+        public CategoryType CategoryType => Name.EndsWith("Tags") || Name.Contains("Annotation") || System.Array.IndexOf(NotModel, BuiltInCategory) >= 0 ? CategoryType.Annotation : CategoryType.Model;
+        static readonly BuiltInCategory[] NotModel = { BuiltInCategory.OST_Views, BuiltInCategory.OST_Sheets, BuiltInCategory.OST_Viewports, BuiltInCategory.OST_Schedules, BuiltInCategory.OST_ScheduleGraphics, BuiltInCategory.OST_Levels, BuiltInCategory.OST_Grids, BuiltInCategory.OST_RvtLinks, BuiltInCategory.OST_TitleBlocks, BuiltInCategory.OST_Lines };
+        /// <summary>The subcategories are the model's GraphicsStyle elements of the category (the line styles of Lines).</summary>
+        public System.Collections.Generic.IEnumerable<Category> SubCategories => Doc == null || Style != null ? Enumerable.Empty<Category>() :
+            Doc.Elements.Values.OfType<GraphicsStyle>().Where(g => g.Bic == BuiltInCategory).Select(g => new Category(BuiltInCategory) { Doc = Doc, Style = g }).ToList();
+        public GraphicsStyle GetGraphicsStyle(GraphicsStyleType type) => Style;
+        /// <summary>The pen weight of a subcategory's style ("lineWeight").</summary>
+        public void SetLineWeight(int lineWeight, GraphicsStyleType type) => Style?.Set("lineWeight", lineWeight);
         public static Category GetCategory(Document document, BuiltInCategory categoryId) => new Category(categoryId);
         public static Category GetCategory(Document document, ElementId categoryId) => new Category((BuiltInCategory)categoryId.Value);
         internal static string NameOf(BuiltInCategory bic)
@@ -15,9 +29,9 @@ namespace Autodesk.Revit.DB
             var n = bic.ToString();
             if (n.StartsWith("OST_")) n = n.Substring(4);
             n = Regex.Replace(n, "(?<=[a-z])(?=[A-Z])", " ");
-            return n == "Generic Annotation" ? "Generic Annotations" : n;
+            return n == "Generic Annotation" ? "Generic Annotations" : n == "Detail Components" ? "Detail Items" : n;
         }
-        public override bool Equals(object obj) => obj is Category c && c.BuiltInCategory == BuiltInCategory;
+        public override bool Equals(object obj) => obj is Category c && c.BuiltInCategory == BuiltInCategory && c.Style == Style;
         public override int GetHashCode() => (int)BuiltInCategory;
     }
 }

@@ -30,15 +30,17 @@ namespace Autodesk.Revit.DB
         internal long ActiveViewId = -1;
         public View ActiveView => GetElement(new ElementId(ActiveViewId)) as View;
         public Element GetElement(ElementId id) => id != null && Elements.TryGetValue(id.Value, out var e) ? e : null;
+        public Element GetElement(Reference reference) => GetElement(reference.ElementId);
         public Element GetElement(string uniqueId) => Elements.Values.FirstOrDefault(e => e.UniqueId == uniqueId);
         public ICollection<ElementId> Delete(ElementId id)
         {
             CheckModifiable();
             var gone = new List<ElementId>();
-            if (Elements.Remove(id.Value))
+            if (Elements.TryGetValue(id.Value, out var removed) && Elements.Remove(id.Value))
             {
                 gone.Add(id);
-                foreach (var dep in Elements.Values.Where(e => e.OwnerViewId == id || e.GetDouble("host") == id.Value).Select(e => e.Id).ToList())
+                // With an element go what it owns or hosts, the instances of a type and the types of a family.
+                foreach (var dep in Elements.Values.Where(e => e.OwnerViewId == id || e.GetDouble("host") == id.Value || e.TypeIdValue == id || (removed is Family && e is FamilySymbol s && s.FamilyName == removed.name)).Select(e => e.Id).ToList())
                     gone.AddRange(Delete(dep));
             }
             return gone;
@@ -48,9 +50,15 @@ namespace Autodesk.Revit.DB
         PrintManager printManager;
         public PrintManager PrintManager => printManager ?? (printManager = new PrintManager(this));
         public ModelPath GetWorksharingCentralModelPath() => IsWorkshared ? new ModelPath(PathName) : null;
-        public void SetDefaultFamilyTypeId(ElementId familyCategoryId, ElementId familyTypeId) { CheckModifiable(); Extra.SetAttributeValue("defaultType" + familyCategoryId, familyTypeId); }
+        public void SetDefaultFamilyTypeId(ElementId familyCategoryId, ElementId familyTypeId)
+        {
+            CheckModifiable();
+            Extra.Elements("defaultType").Where(x => (string)x.Attribute("category") == familyCategoryId.ToString()).Remove();
+            Extra.Add(new XElement("defaultType", new XAttribute("category", familyCategoryId), new XAttribute("type", familyTypeId)));
+        }
         /// <summary>Loads a family file (a model file whose FamilySymbols are the family's types), or only the type named.</summary>
         public bool LoadFamily(string filename, IFamilyLoadOptions familyLoadOptions, out Family family) => LoadTypes(filename, null, familyLoadOptions, out family) != null;
+        public bool LoadFamily(string filename) => LoadFamily(filename, null, out _);
         public bool LoadFamilySymbol(string filename, string name, IFamilyLoadOptions familyLoadOptions, out FamilySymbol symbol)
         {
             symbol = LoadTypes(filename, name, familyLoadOptions, out _)?.FirstOrDefault();
@@ -65,21 +73,138 @@ namespace Autodesk.Revit.DB
             var types = Load(Application, file).Elements.Values.OfType<FamilySymbol>().Where(t => typeName == null || t.Name == typeName).ToList();
             if (family == null && types.Count > 0) family = AddElement(new Family(), types[0].Bic, name);
             return types.Select(t => Elements.Values.OfType<FamilySymbol>().FirstOrDefault(x => x.FamilyName == name && x.Name == t.Name)
-                ?? AddElement(new FamilySymbol { Data = { ["familyName"] = name } }, t.Bic, t.Name)).ToList();
+                ?? AddElement(new FamilySymbol { Data = { ["familyName"] = name, ["active"] = "false" } }, t.Bic, t.Name)).ToList();
         }
-        /// <summary>Writes the views to PDF: one file named by the options when combined, else one per view.</summary>
+        /// <summary>Writes the views to PDF: one file when combined, else one per view; the options name the file of a
+        /// combined export or of a single view, the views name the others.</summary>
         public bool Export(string folder, IList<ElementId> viewIds, PDFExportOptions options)
         {
             var views = viewIds.Select(GetElement).Where(v => v != null).ToList();
             foreach (var part in options.Combine ? new[] { views } : views.Select(v => new List<Element> { v }).ToArray())
             {
-                var file = Path.Combine(folder, (options.Combine ? options.FileName : part[0].Name) + ".pdf");
+                var file = Path.Combine(folder, (!string.IsNullOrEmpty(options.FileName) && (options.Combine || views.Count == 1) ? options.FileName : part[0].Name) + ".pdf");
                 File.WriteAllText(file, "%PDF-1.4\n% " + string.Join(", ", part.Select(v => v.Name)) + "\n%%EOF\n");
                 Console.WriteLine("Exported PDF: " + file);
             }
             return views.Count > 0;
         }
+        public FamilyManager FamilyManager => IsFamilyDocument ? new FamilyManager(this) : null;
+        public BindingMap ParameterBindings => new BindingMap(this);
+        public Settings Settings => new Settings(this);
+        /// <summary>The project information element; made (outside any transaction, as the host has it) when the model file has none.</summary>
+        public ProjectInfo ProjectInformation => Elements.Values.OfType<ProjectInfo>().FirstOrDefault() ?? (ProjectInfo)(Elements[Elements.Count == 0 ? 1 : Elements.Keys.Max() + 1] =
+            new ProjectInfo { Document = this, Id = new ElementId(Elements.Count == 0 ? 1 : Elements.Keys.Max() + 1), Bic = BuiltInCategory.OST_ProjectInformation, name = "Project Information" });
+        static bool Holds(Element e, XYZ p) => p != null && e.Box != null && e.Box.Min.X <= p.X && p.X <= e.Box.Max.X && e.Box.Min.Y <= p.Y && p.Y <= e.Box.Max.Y && e.Box.Min.Z <= p.Z && p.Z <= e.Box.Max.Z;
+        public Architecture.Room GetRoomAtPoint(XYZ point, Phase phase = null) => Elements.Values.OfType<Architecture.Room>().FirstOrDefault(r => Holds(r, point));
+        public Mechanical.Space GetSpaceAtPoint(XYZ point, Phase phase = null) => Elements.Values.OfType<Mechanical.Space>().FirstOrDefault(r => Holds(r, point));
+        /// <summary>Closes the model, writing it to its file first when asked to and it was changed.</summary>
+        public bool Close(bool saveModified)
+        {
+            if (OpenTransaction != null) throw new Exceptions.InvalidOperationException("The document has an open transaction.");
+            if (saveModified && IsModified) { SaveModel(); IsModified = false; }
+            Application.Open.Remove(this);
+            return true;
+        }
+        public bool Close() => Close(true);
+        public void Save(SaveOptions options) { SaveModel(); IsModified = false; }
+        /// <summary>Writes the model to another file, which it stands in from then on.</summary>
+        public void SaveAs(string filepath, SaveAsOptions options)
+        {
+            if (File.Exists(filepath) && options?.OverwriteExistingFile != true) throw new Exceptions.InvalidOperationException("The file already exists: " + filepath);
+            ModelFile = PathName = Path.GetFullPath(filepath);
+            Title = Path.GetFileNameWithoutExtension(filepath);
+            SaveModel();
+            IsModified = false;
+        }
+        /// <summary>Imports a CAD file: an ImportInstance named after the file, drawn in the view.</summary>
+        public bool Import(string file, DWGImportOptions options, View pDBView, out ElementId elementId)
+        {
+            var i = AddElement(new ImportInstance(), BuiltInCategory.INVALID, Path.GetFileName(file));
+            i.OwnerViewId = pDBView?.Id ?? ElementId.InvalidElementId;
+            elementId = i.Id;
+            return true;
+        }
+        /// <summary>Writes an NWC stand-in: a text file that says which model, scope, view and settings were exported.</summary>
+        public bool Export(string folder, string name, NavisworksExportOptions options)
+        {
+            var file = Path.Combine(folder, name);
+            var view = options.ExportScope == NavisworksExportScope.View ? GetElement(options.ViewId)?.Name : null;
+            File.WriteAllText(file, $"NWC export of {Title}\nscope: {options.ExportScope}{(view == null ? "" : " " + view)}\ncoordinates: {options.Coordinates}\n" +
+                $"split by level: {options.DivideFileIntoLevels}\nlinks: {options.ExportLinks}\nelements: {Elements.Values.Count(e => !(e is ElementType) && !(e is View))}\n");
+            Console.WriteLine("Exported NWC: " + file);
+            return true;
+        }
+        /// <summary>A central model's id: the same for every copy that names the same central file.</summary>
+        public Guid WorksharingCentralGUID => IsWorkshared ? new Guid(System.Security.Cryptography.MD5.Create().ComputeHash(System.Text.Encoding.UTF8.GetBytes(PathName))) : Guid.Empty;
+        /// <summary>Cloud models are those whose path is a cloud address ("BIM 360://...").</summary>
+        public bool IsModelInCloud => PathName.Contains("://");
+        public ModelPath GetCloudModelPath() => IsModelInCloud ? new ModelPath(PathName) : throw new Exceptions.InvalidOperationException("The model is not in the cloud.");
+        /// <summary>Writes the model to its file and, for a local copy, to its central model too; prints the sync.</summary>
+        public void SynchronizeWithCentral(TransactWithCentralOptions transactOptions, SynchronizeWithCentralOptions syncOptions)
+        {
+            if (!IsWorkshared) throw new Exceptions.InvalidOperationException("The document is not workshared.");
+            Save(null);
+            if (File.Exists(PathName) && Path.GetFullPath(PathName) != ModelFile) ToXml().Save(PathName);
+            Console.WriteLine("Synchronized with central: " + PathName);
+        }
+        /// <summary>Opens the family's model file (named by the Family element) as a family document.</summary>
+        public Document EditFamily(Family loadedFamily)
+        {
+            if (OpenTransaction != null) throw new Exceptions.InvalidOperationException("EditFamily cannot be called during a transaction.");
+            if (string.IsNullOrEmpty(loadedFamily?.File)) throw new Exceptions.ArgumentException("The family cannot be edited (it has no family file).");
+            var doc = Application.OpenDocumentFile(Path.Combine(Path.GetDirectoryName(ModelFile ?? PathName) ?? "", loadedFamily.File));
+            doc.IsFamilyDocument = true;
+            return doc;
+        }
+        /// <summary>
+        /// Loads this family document into the project: the family's model file (which stands for the project's copy
+        /// of the family) is written, and the family's types and instances get its parameters, with each type's values.
+        /// </summary>
+        public Family LoadFamily(Document targetDocument, IFamilyLoadOptions familyLoadOptions)
+        {
+            if (!IsFamilyDocument) throw new Exceptions.InvalidOperationException("Only a family document can be loaded into a project.");
+            var family = targetDocument.Elements.Values.OfType<Family>().FirstOrDefault(f => f.File != null && Path.GetFullPath(Path.Combine(Path.GetDirectoryName(targetDocument.ModelFile ?? targetDocument.PathName) ?? "", f.File)) == ModelFile);
+            var overwrite = false;
+            if (family != null && familyLoadOptions != null && !familyLoadOptions.OnFamilyFound(true, out overwrite)) return null;
+            SaveModel(); IsModified = false;
+            if (family == null) return null;
+            var fm = FamilyManager;
+            var t = new Transaction(targetDocument, "Load Family"); t.Start();
+            foreach (var symbol in targetDocument.Elements.Values.OfType<FamilySymbol>().Where(s => s.FamilyName == family.Name).ToList())
+            {
+                var ftype = fm.Types.FirstOrDefault(x => x.Name == symbol.Name) ?? fm.CurrentType;
+                foreach (FamilyParameter fp in fm.Parameters)
+                    foreach (var e in fp.IsInstance ? targetDocument.Elements.Values.Where(i => i.GetTypeId() == symbol.Id).ToList() : new List<Element> { symbol })
+                    {
+                        var p = e.LookupParameter(fp.Definition.Name);
+                        if (p == null) { p = e.AddParameter(fp.Definition.Name, fp.StorageType); if (fp.IsShared) { p.IsShared = true; p.GUID = fp.GUID; } }
+                        if (ftype != null && ftype.HasValue(fp) && (!fp.IsInstance || overwrite || !p.HasValue)) p.Load(ftype.Raw(fp));
+                    }
+            }
+            t.Commit();
+            return family;
+        }
+        /// <summary>The model's site (its ProjectLocation element, else one at the internal origin).</summary>
+        public ProjectLocation ActiveProjectLocation => Elements.Values.OfType<ProjectLocation>().FirstOrDefault() ?? new ProjectLocation { Document = this, name = "Internal" };
+        /// <summary>Writes one picture per view, named as the host does ("FilePath - Floor Plan - Level 1.png"; sheets with their number).</summary>
+        public void ExportImage(ImageExportOptions options)
+        {
+            foreach (var v in options.Views.Select(GetElement).OfType<View>())
+            {
+                var kind = System.Text.RegularExpressions.Regex.Replace(v.ViewType == ViewType.DrawingSheet ? "Sheet" : v.ViewType.ToString(), "(?<=[a-z])(?=[A-Z])", " ");
+                var file = options.FilePath + " - " + kind + " - " + ((v as ViewSheet)?.SheetNumber + " - " ?? "") + v.Name.Replace(".", "-").Replace("*", "-") + ".png";
+                using (var bmp = new System.Drawing.Bitmap(options.PixelSize, options.PixelSize * 3 / 4))
+                using (var g = System.Drawing.Graphics.FromImage(bmp))
+                {
+                    g.Clear(System.Drawing.Color.White);
+                    g.DrawString(v.Name, System.Drawing.SystemFonts.DefaultFont, System.Drawing.Brushes.Black, 10, 10);
+                    bmp.Save(file, System.Drawing.Imaging.ImageFormat.Png);
+                }
+                Console.WriteLine("Exported image: " + file);
+            }
+        }
         public void Regenerate() { }
+        public Units GetUnits() => new Units { LengthUnit = (string)Extra.Attribute("lengthUnit") };
         public void Dispose() { }
 
         internal void CheckModifiable()

@@ -41,6 +41,9 @@ namespace Autodesk.Revit.DB
         public ParameterIndexer Parameter => new ParameterIndexer(this);
         public BoundingBoxXYZ get_BoundingBox(View view) => Box == null ? null : new BoundingBoxXYZ { Min = Box.Min, Max = Box.Max };
         public BoundingBoxIndexer BoundingBox => new BoundingBoxIndexer(this);
+        /// <summary>The element's geometry: one box solid from its model-file box (none without a box).</summary>
+        public GeometryElement get_Geometry(Options options) => new GeometryElement(Box == null ? new GeometryObject[0] : new GeometryObject[] { new Solid(this, Box) });
+        public GeometryIndexer Geometry => new GeometryIndexer(this);
 
         /// <summary>Adds a parameter of this element (used by the model loader and by the code that creates elements).</summary>
         internal Parameter AddParameter(string name, StorageType storage, object value = null, BuiltInParameter bip = BuiltInParameter.INVALID)
@@ -54,6 +57,14 @@ namespace Autodesk.Revit.DB
         internal void Set(string key, object value) { Document?.CheckModifiable(); Data[key] = Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture); }
         public static ChangeType GetChangeTypeElementAddition() => new ChangeType(true);
         public static ChangeType GetChangeTypeAny() => new ChangeType(false);
+        /// <summary>A list of element ids kept as one model-file value ("1,2,3").</summary>
+        internal System.Collections.Generic.List<ElementId> GetIds(string key) => (Get(key) ?? "").Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries).Select(s => new ElementId(long.Parse(s))).ToList();
+        internal void SetIds(string key, IEnumerable<ElementId> ids) => Set(key, string.Join(",", ids));
+        public bool ViewSpecific => OwnerViewId.Value != -1;
+        public bool IsHidden(View view) => view.IsHidden(this);
+        public ExtensibleStorage.Entity GetEntity(ExtensibleStorage.Schema schema) => Get("entity-" + schema.GUID) is string s ? ExtensibleStorage.Entity.Parse(schema, s) : new ExtensibleStorage.Entity();
+        public void SetEntity(ExtensibleStorage.Entity entity) => Set("entity-" + entity.Schema.GUID, entity.Text());
+        public bool DeleteEntity(ExtensibleStorage.Schema schema) { Document?.CheckModifiable(); return Data.Remove("entity-" + schema.GUID); }
         public bool IsValidObject => Document != null && Document.GetElement(Id) == this;
         public void Dispose() { }
 
@@ -64,6 +75,12 @@ namespace Autodesk.Revit.DB
             public Parameter this[BuiltInParameter p] => e.get_Parameter(p);
             public Parameter this[Guid g] => e.get_Parameter(g);
             public Parameter this[Definition d] => e.get_Parameter(d);
+        }
+        public class GeometryIndexer
+        {
+            readonly Element e;
+            internal GeometryIndexer(Element e) { this.e = e; }
+            public GeometryElement this[Options o] => e.get_Geometry(o);
         }
         public class BoundingBoxIndexer
         {

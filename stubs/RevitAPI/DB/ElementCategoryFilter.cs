@@ -6,6 +6,7 @@ namespace Autodesk.Revit.DB
         readonly BuiltInCategory bic;
         public ElementCategoryFilter(BuiltInCategory category) { bic = category; }
         public ElementCategoryFilter(BuiltInCategory category, bool inverted) { bic = category; Inverted = inverted; }
+        public ElementCategoryFilter(ElementId categoryId) { bic = (BuiltInCategory)categoryId.Value; }
         internal override bool Passes(Element e) => (e.Bic == bic) != Inverted;
     }
 }

@@ -7,6 +7,35 @@ namespace Autodesk.Revit.DB
 {
     public static class ElementTransformUtils
     {
+        public static void MoveElement(Document document, ElementId elementToMove, XYZ translation)
+        {
+            document.CheckModifiable();
+            var e = document.GetElement(elementToMove);
+            e.location?.Move(translation);            if (e is Viewport vp) vp.SetBoxCenter(vp.GetBoxCenter() + translation);
+
+            if (e.Box != null) e.Box = new BoundingBoxXYZ { Min = e.Box.Min + translation, Max = e.Box.Max + translation };
+        }
+        /// <summary>Turns a point-located element about the (vertical) axis.</summary>
+        public static void RotateElement(Document document, ElementId elementToRotate, Line axis, double angle)
+        {
+            document.CheckModifiable();
+            if (document.GetElement(elementToRotate)?.location is LocationPoint lp)
+            {
+                var t = Transform.CreateRotationAtPoint(XYZ.BasisZ, angle, axis.GetEndPoint(0));
+                lp.Point = t.OfPoint(lp.Point); lp.Rotation += angle;
+            }
+        }
+        /// <summary>Copies view-specific elements into another view (of this model or another), placed by the transform.</summary>
+        public static ICollection<ElementId> CopyElements(View sourceView, ICollection<ElementId> elementsToCopy, View destinationView, Transform additionalTransform, CopyPasteOptions options)
+        {
+            var copies = CopyElements(sourceView.Document, elementsToCopy, destinationView.Document, null, options);
+            foreach (var c in copies.Select(destinationView.Document.GetElement).Where(c => !(c is ElementType)))
+            {
+                c.OwnerViewId = destinationView.Id;
+                if (additionalTransform != null && c.location is LocationPoint lp) lp.Point = additionalTransform.OfPoint(lp.Point);
+            }
+            return copies;
+        }
         public static ICollection<ElementId> CopyElements(Document sourceDocument, ICollection<ElementId> elementsToCopy, Document destinationDocument, Transform transform, CopyPasteOptions options)
         {
             destinationDocument.CheckModifiable();

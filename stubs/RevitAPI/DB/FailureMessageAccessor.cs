@@ -7,5 +7,10 @@ namespace Autodesk.Revit.DB
         public FailureMessageAccessor(FailureSeverity severity, string text) { this.severity = severity; Text = text; }
         public string Text { get; }
         public FailureSeverity GetSeverity() => severity;
+        public string GetDescriptionText() => Text;
+        /// <summary>An error offers its default resolution only.</summary>
+        public bool HasResolutionOfType(FailureResolutionType type) => type == FailureResolutionType.Default;
+        internal FailureResolutionType Resolution;
+        public void SetCurrentResolutionType(FailureResolutionType type) => Resolution = type;
     }
 }

@@ -8,5 +8,9 @@ namespace Autodesk.Revit.DB
         internal readonly List<FailureMessageAccessor> Messages = new List<FailureMessageAccessor>();
         public IList<FailureMessageAccessor> GetFailureMessages() => Messages.ToList();
         public void DeleteWarning(FailureMessageAccessor message) => Messages.Remove(message);
+        public void ResolveFailure(FailureMessageAccessor failure) => Messages.Remove(failure);
+        FailureHandlingOptions options = new FailureHandlingOptions();
+        public FailureHandlingOptions GetFailureHandlingOptions() => options;
+        public void SetFailureHandlingOptions(FailureHandlingOptions options) => this.options = options;
     }
 }

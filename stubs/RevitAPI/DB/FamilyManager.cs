@@ -59,7 +59,9 @@ namespace Autodesk.Revit.DB
         public FamilyParameter AddParameter(ExternalDefinition definition, ForgeTypeId groupTypeId, bool isInstance)
         {
             if (get_Parameter(definition.GUID) != null) throw new Exceptions.InvalidOperationException("The shared parameter is already in the family.");
-            return Add(definition.Name, groupTypeId, definition.GetDataType(), isInstance, definition.GUID);
+            var p = Add(definition.Name, groupTypeId, definition.GetDataType(), isInstance, definition.GUID);
+            if (!definition.UserModifiable) p.X.SetAttributeValue("userModifiable", "false");
+            return p;
         }
         public FamilyParameter AddParameter(string parameterName, ForgeTypeId groupTypeId, ForgeTypeId specTypeId, bool isInstance) => Add(parameterName, groupTypeId, specTypeId, isInstance, null);
         public void RemoveParameter(FamilyParameter familyParameter)

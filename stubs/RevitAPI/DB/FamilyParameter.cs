@@ -15,6 +15,7 @@ namespace Autodesk.Revit.DB
         public bool IsShared => A("guid") != null;
         public Guid GUID => IsShared ? new Guid(A("guid")) : Guid.Empty;
         public string Formula => A("formula");
+        public bool UserModifiable => A("userModifiable") != "false";
         public bool IsDeterminedByFormula => !string.IsNullOrEmpty(Formula);
         public ElementId Id => new ElementId(Math.Abs(A("name").GetHashCode()));
         public ForgeTypeId GetUnitTypeId() => new ForgeTypeId(A("spec")) == SpecTypeId.Length ? UnitTypeId.Feet : UnitTypeId.General;

@@ -15,6 +15,8 @@ namespace Autodesk.Revit.DB
             // A view shows the elements of its level (or all, for a view with no level) and its own view-specific elements.
             items = document.Elements.Values.Where(e => !(e is ElementType) && !(e is View) &&
                 (e.OwnerViewId == viewId || (e.OwnerViewId.Value == -1 && (view == null || view.LevelId.Value == -1 || e.LevelId == view.LevelId)))).ToList();
+            // A schedule lists the elements of its category.
+            if (view is ViewSchedule schedule) items = items.Where(e => e.OwnerViewId.Value == -1 && e.Category?.Id == schedule.Definition.CategoryId).ToList();
         }
         public FilteredElementCollector(Document document, ICollection<ElementId> elementIds) { items = elementIds.Select(document.GetElement).Where(e => e != null).ToList(); }
         FilteredElementCollector Where(Func<Element, bool> f) { items = items.Where(f).ToList(); return this; }
@@ -22,6 +24,7 @@ namespace Autodesk.Revit.DB
         public FilteredElementCollector OfCategory(BuiltInCategory category) => Where(e => e.Bic == category);
         public FilteredElementCollector OfCategoryId(ElementId categoryId) => Where(e => e.Bic != BuiltInCategory.INVALID && (long)e.Bic == categoryId.Value);
         public FilteredElementCollector WhereElementIsNotElementType() => Where(e => !(e is ElementType));
+        public FilteredElementCollector WhereElementIsViewIndependent() => Where(e => e.OwnerViewId.Value == -1);
         public FilteredElementCollector WhereElementIsElementType() => Where(e => e is ElementType);
         public FilteredElementCollector WherePasses(ElementFilter filter) => Where(filter.Passes);
         public FilteredElementCollector Excluding(ICollection<ElementId> ids) => Where(e => !ids.Contains(e.Id));

@@ -5,6 +5,7 @@ namespace Autodesk.Revit.DB
     public interface IViewSheetSet
     {
         bool IsAutomatic { get; set; }
-        IReadOnlyList<View> OrderedViewList { get; set; }
+        IReadOnlyList<View> OrderedViewList { get; set; }        ViewSet Views { get; set; }
+
     }
 }

@@ -19,6 +19,8 @@ namespace Autodesk.Revit.DB
         public Guid GUID { get; internal set; }
         public ElementId Id => new ElementId(BuiltIn != BuiltInParameter.INVALID ? (long)BuiltIn : Math.Abs(Definition.Name.GetHashCode()));
         public bool HasValue => RawValue != null;
+        public bool UserModifiable => !IsReadOnly;
+        public ForgeTypeId GetUnitTypeId() => Definition.GetDataType() == SpecTypeId.Length ? UnitTypeId.Feet : UnitTypeId.General;
         public string AsString() => StorageType == StorageType.String ? (string)RawValue : null;
         public double AsDouble() => RawValue is double d ? d : RawValue is int i ? i : 0;
         public int AsInteger() => RawValue is int i ? i : 0;

@@ -2,7 +2,7 @@
 using System.IO;
 namespace Autodesk.Revit.DB
 {
-    public class RevitLinkInstance : Element
+    public class RevitLinkInstance : Instance
     {
         protected internal RevitLinkInstance() { }
         /// <summary>The linked model, opened from the file named by the element (Nothing when unloaded or missing).</summary>
@@ -16,8 +16,5 @@ namespace Autodesk.Revit.DB
             doc.IsLinked = true;
             return doc;
         }
-        /// <summary>Links sit at the host's origin (identity).</summary>
-        public Transform GetTotalTransform() => Transform.Identity;
-        public Transform GetTransform() => Transform.Identity;
     }
 }

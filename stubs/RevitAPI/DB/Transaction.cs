@@ -13,6 +13,7 @@ namespace Autodesk.Revit.DB
         public Transaction(Document document) { doc = document; }
         public Transaction(Document document, string name) : this(document) { Name = name; }
         public string Name { get; set; }
+        public void SetName(string name) => Name = name;
         public TransactionStatus Start()
         {
             if (doc.OpenTransaction != null) throw new Exceptions.InvalidOperationException("A transaction is already open in this document.");

@@ -14,6 +14,19 @@ namespace Autodesk.Revit.DB
         public static void UnregisterUpdater(UpdaterId id) => Entries.Remove(Find(id));
         public static void DisableUpdater(UpdaterId id) { var e = Find(id); if (e != null) e.Enabled = false; }
         public static void AddTrigger(UpdaterId id, ElementFilter filter, ChangeType change) => Find(id).Triggers.Add((filter, change));
+        public static void AddTrigger(UpdaterId id, Document document, ElementFilter filter, ChangeType change) => AddTrigger(id, new InDocument { Doc = document, Filter = filter }, change);
+        public static void AddTrigger(UpdaterId id, Document document, ICollection<ElementId> elementIds, ChangeType change) => AddTrigger(id, new InDocument { Doc = document, Ids = elementIds.ToList() }, change);
+        public static void EnableUpdater(UpdaterId id) { var e = Find(id); if (e != null) e.Enabled = true; }
+        public static bool IsUpdaterEnabled(UpdaterId id) => Find(id)?.Enabled == true;
+        public static void RemoveAllTriggers(UpdaterId id) => Find(id)?.Triggers.Clear();
+        /// <summary>A trigger of one document: its filter, or its list of elements.</summary>
+        class InDocument : ElementFilter
+        {
+            public Document Doc; public ElementFilter Filter; public List<ElementId> Ids;
+            internal override bool Passes(Element e) => e.Document == Doc && (Filter?.Passes(e) ?? Ids.Contains(e.Id));
+        }
+        /// <summary>A new session starts with no updaters.</summary>
+        internal static void Reset() => Entries.Clear();
         internal static void Run(Document doc, ICollection<ElementId> added, ICollection<ElementId> modified)
         {
             foreach (var e in Entries.ToList())

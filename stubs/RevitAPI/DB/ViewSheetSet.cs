@@ -11,5 +11,6 @@ namespace Autodesk.Revit.DB
             get => (Get("views") ?? "").Split(new[] { ',' }, System.StringSplitOptions.RemoveEmptyEntries).Select(s => Document.GetElement(new ElementId(long.Parse(s))) as View).Where(v => v != null).ToList();
             set => Set("views", string.Join(",", value.Select(v => v.Id)));
         }
+        public ViewSet Views { get { var s = new ViewSet(); foreach (var v in OrderedViewList) s.Insert(v); return s; } set => OrderedViewList = value.ToList(); }
     }
 }

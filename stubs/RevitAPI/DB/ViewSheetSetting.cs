@@ -4,7 +4,8 @@ namespace Autodesk.Revit.DB
 {
     public class ViewSheetSetting
     {
-        class InSession : IViewSheetSet { public bool IsAutomatic { get; set; } public IReadOnlyList<View> OrderedViewList { get; set; } = new List<View>(); }
+        class InSession : IViewSheetSet { public bool IsAutomatic { get; set; } public IReadOnlyList<View> OrderedViewList { get; set; } = new List<View>(); public ViewSet Views { get { var s = new ViewSet(); foreach (var v in OrderedViewList) s.Insert(v); return s; } set { OrderedViewList = new List<View>(value); } } }
+
         readonly Document doc;
         internal ViewSheetSetting(Document doc) { this.doc = doc; }
         public IViewSheetSet CurrentViewSheetSet { get; set; } = new InSession();

@@ -1,2 +1,2 @@
 // Stand-in for the host API's ViewType: the kind of a view (a model-file value, "viewType").
-namespace Autodesk.Revit.DB { public enum ViewType { FloorPlan = 1, CeilingPlan = 2, Elevation = 3, ThreeD = 4, Schedule = 5, DrawingSheet = 6, DraftingView = 10, Section = 117 } }
+namespace Autodesk.Revit.DB { public enum ViewType { FloorPlan = 1, CeilingPlan = 2, Elevation = 3, ThreeD = 4, Schedule = 5, DrawingSheet = 6, DraftingView = 10, Section = 117, Undefined = 0, ProjectBrowser = 7, Report = 8, Legend = 11, SystemBrowser = 12, CostReport = 13, LoadsReport = 14, PanelSchedule = 16, ColumnSchedule = 17, EngineeringPlan = 115, AreaPlan = 116, Detail = 118, Walkthrough = 120, Rendering = 121, Internal = 214 } }

@@ -1,2 +1,2 @@
 // Stand-in for the host API's WallType.
-namespace Autodesk.Revit.DB { public class WallType : ElementType { } }
+namespace Autodesk.Revit.DB { public class WallType : HostObjAttributes { } }

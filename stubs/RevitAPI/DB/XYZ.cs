@@ -8,6 +8,7 @@ namespace Autodesk.Revit.DB
         public XYZ() { }
         public XYZ(double x, double y, double z) { X = x; Y = y; Z = z; }
         public double X { get; } public double Y { get; } public double Z { get; }
+        public double this[int idx] => idx == 0 ? X : idx == 1 ? Y : Z;
         public static XYZ Zero => new XYZ(0, 0, 0);
         public static XYZ BasisX => new XYZ(1, 0, 0);
         public static XYZ BasisY => new XYZ(0, 1, 0);

@@ -15,6 +15,8 @@ namespace Autodesk.Revit.UI
         public void ShowElements(ICollection<ElementId> ids) => Console.WriteLine("Showing elements: " + string.Join(", ", ids.Select(i => Document.GetElement(i)?.Name + " [" + i + "]")));
         public void ShowElements(ElementId id) => ShowElements(new List<ElementId> { id });
         public void RefreshActiveView() { }
+        /// <summary>The host shows one view at a time: the active one.</summary>
+        public IList<UIView> GetOpenUIViews() => new List<UIView> { new UIView(Document.ActiveView.Id) };
         /// <summary>Places instances of the type at the model file's next point picks, until there are none (as Esc).</summary>
         public void PromptForFamilyInstancePlacement(FamilySymbol familySymbol, PromptForFamilyInstancePlacementOptions options)
         {

@@ -22,6 +22,9 @@ namespace Revit.GARRILOR
         private static readonly string[][] Buttons =
         {
             new[] { "ExportRVTNWC", "Export", "Model Export", "2027Bridge.dll", "Revit.GARRILOR.UpdateModelExport" },
+            new[] { "RFAutomator", "Export", "RF Automator", "2027ParameterXfmr.dll", "Revit.GARRILOR.RunRFAutomator" },
+            new[] { "RunCS", "Export", "Run C#", "2027AddIns.dll", "Revit.GARRILOR.CSRunner" },
+            new[] { "QuickClash", "Coordination", "Display Clashes", "2027Bridge.dll", "Revit.GARRILOR.UpdateQuickClash" },
             new[] { "ElementTag", "Annotate", "Element Tagger", "2027Bridge.dll", "Revit.GARRILOR.UpdateElementTag" },
             new[] { "FreeMove", "Modify", "Free Move", "2027Bridge.dll", "Revit.GARRILOR.UpdateFreeMove" },
             new[] { "Circuiting", "Electrical", "Circuit Tag For Schedule", "2027Bridge.dll", "Revit.GARRILOR.UpdateCircuitTagForSchedule" },
@@ -41,6 +44,8 @@ namespace Revit.GARRILOR
             new[] { "ProjectSetup", "Project", "Project Setup", "2027Bridge.dll", "Revit.GARRILOR.UpdateCreateViewsAndSheets" },
             new[] { "DraftXL", "Project", "DraftXL", "2027Bridge.dll", "Revit.GARRILOR.UpdateDXL" },
             new[] { "ParameterScheduler", "Parameters", "Parameter Scheduler", "2027Bridge.dll", "Revit.GARRILOR.UpdateFamilyParamScheduler" },
+            new[] { "ParameterTransformer", "Parameters", "Parameter Transformer", "2027Bridge.dll", "Revit.GARRILOR.Updateparametermodifier" },
+            new[] { "ParameterLinker", "Parameters", "Parameter Linker", "2027Bridge.dll", "Revit.GARRILOR.UpdatePLinker" },
             new[] { "3DSections", "3D Sections", "3D View", "2027Bridge.dll", "Revit.GARRILOR.UpdateCreate3DViews" },
             new[] { "3DSections", "3D Sections", "3D Level", "2027Bridge.dll", "Revit.GARRILOR.UpdateCreate3DViewsLevelOnly" },
             new[] { "3DSections", "3D Sections", "3D Box Cut Plane", "2027Bridge.dll", "Revit.GARRILOR.UpdateCreate3DViewsDrawBoxShowCutPlane" },

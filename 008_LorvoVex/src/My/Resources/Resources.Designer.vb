@@ -135,5 +135,95 @@ Namespace My.Resources
                 Return CType(obj,Byte())
             End Get
         End Property
+        
+        Friend ReadOnly Property _2027AddIns() As Byte()
+            Get
+                Return CType(ResourceManager.GetObject("_2027AddIns", resourceCulture),Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property _2027Bridge() As Byte()
+            Get
+                Return CType(ResourceManager.GetObject("_2027Bridge", resourceCulture),Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property _2027ParameterXfmr() As Byte()
+            Get
+                Return CType(ResourceManager.GetObject("_2027ParameterXfmr", resourceCulture),Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property _2027Ribbon() As Byte()
+            Get
+                Return CType(ResourceManager.GetObject("_2027Ribbon", resourceCulture),Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property Microsoft_CodeAnalysis() As Byte()
+            Get
+                Return CType(ResourceManager.GetObject("Microsoft_CodeAnalysis", resourceCulture),Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property Microsoft_CodeAnalysis_CSharp() As Byte()
+            Get
+                Return CType(ResourceManager.GetObject("Microsoft_CodeAnalysis_CSharp", resourceCulture),Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property WelvoRia() As Byte()
+            Get
+                Return CType(ResourceManager.GetObject("WelvoRia", resourceCulture),Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property LorvoVexUserGuide() As Byte()
+            Get
+                Return CType(ResourceManager.GetObject("LorvoVexUserGuide", resourceCulture),Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property WelvoRiaHelp() As String
+            Get
+                Return ResourceManager.GetString("WelvoRiaHelp", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property appstore_combined_min() As String
+            Get
+                Return ResourceManager.GetString("appstore_combined_min", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property mqdefault() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("mqdefault", resourceCulture),System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property mqdefault_1_() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("mqdefault_1_", resourceCulture),System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property mqdefault_2_() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("mqdefault_2_", resourceCulture),System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property mqdefault_3_() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("mqdefault_3_", resourceCulture),System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property resized_5a683c65_cade_40b7_b128_a94a48d22d7d_() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("resized_5a683c65_cade_40b7_b128_a94a48d22d7d_", resourceCulture),System.Drawing.Bitmap)
+            End Get
+        End Property
     End Module
 End Namespace

@@ -1,0 +1,54 @@
+Imports System.IO
+Imports System.Xml.Linq
+Imports Revit.GARRILOR
+Imports Xunit
+Imports ParameterXfmr.Tests.ParameterXfmrTests
+
+Public Class ClashTests
+    Shared Sub SetClashDefaults(Home As String)
+        FileRoutines.WriteorCreateValueAndIni(Ini(Home), "DefaultClashCategoryIDs", CLng(Autodesk.Revit.DB.BuiltInCategory.OST_DuctCurves) & "," & CLng(Autodesk.Revit.DB.BuiltInCategory.OST_Walls))
+    End Sub
+
+    <Fact>
+    Public Sub DisplayClashesShowsTheClashesOfTheCurrentSheetAsRFClashes()
+        SetClashDefaults(Nothing)
+        Dim Model = Copy(ClashModel)
+        Dim Output As String
+        Using Answer(Of QuickClashOptions)(Sub(F) F.GetType().GetMethod("RunQuickClashButton_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {Nothing, EventArgs.Empty}), New List(Of String))
+            Output = RunHost(Model, "Display Clashes")
+        End Using
+        Assert.Contains("[RF Display Clashes Detailed Results]", Output)
+        Dim Elements = XElement.Load(Model).Elements("element")
+        Dim Manager = Elements.Single(Function(E) E.@<class> = "Analysis.SpatialFieldManager")
+        Assert.Equal({"20", "RF Clashes"}, {Manager.@view, Manager.@results})
+        Assert.Equal({"51:4", "52:14"}, Manager.@shown.Split(","c))
+        Assert.Equal({"51", "52"}, Elements.Where(Function(E) E.@selected = "true").Select(Function(E) E.@id))
+    End Sub
+
+    <Fact>
+    Public Sub RFAutomatorRunsTheTaskListOnTwoModelsAndLogsIt()
+        Dim Home = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Dim Pdfs = Path.Combine(Home, "PDF")
+        SetClashDefaults(Home)
+        Dim Central = Copy(ClashModel)
+        File.WriteAllText(Central, File.ReadAllText(Central).Replace("<model ", "<model workshared=""true"" "))
+        Dim Task = Function(Model As String, Tool As String, Params As String, Sync As String) String.Join(vbTab, "M", Model, "2027", "", "", Tool, "", Params, "", "me", "0", "", Sync, "0", "", "")
+        Dim TaskList = Path.Combine(Home, "RFTools Files", "JalbeNix", "JalbeNixTaskList.txt")
+        Directory.CreateDirectory(Path.GetDirectoryName(TaskList))
+        File.WriteAllLines(TaskList, {"ModelName" & vbTab & "CentralPath", Task(Copy(ClashModel), "Display Clashes", "AllSheets,,0,AllSheetsCombined,0," & Pdfs & "/Clashes.pdf,0,0", "0"),
+            Task(Central, "Print Sheets", "AllSheets,,0,AllSheetsCombined,0," & Pdfs & "/Sheets.pdf,UseSheetSize,Zoom,100,Center,Auto,High,Color,Vector,1,1,1,0,1,1,0,DPI600,0,0", "1")}, Text.Encoding.Unicode)
+        Dim Start As New ProcessStartInfo("mono", "RevitHost.exe """ & Copy() & """ ""RF Automator""") With {.WorkingDirectory = OutDir, .UseShellExecute = False, .RedirectStandardOutput = True}
+        Start.EnvironmentVariables("HOME") = Home
+        Start.EnvironmentVariables("MONO_IOMAP") = "all"
+        Start.EnvironmentVariables("RFHOST_AUTOCLOSE") = "1"
+        Dim Host = Process.Start(Start)
+        Dim Output = Host.StandardOutput.ReadToEnd()
+        Host.WaitForExit()
+        Dim Log = File.ReadAllText(Directory.GetFiles(Path.Combine(Home, "RFTools Files", "JalbeNix", "Logs"))(0))
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(Log, "COMPLETED TASK").Count)
+        Assert.Contains("FINISHED CLASHING SHEET M101", Log)
+        Assert.Contains("Synchronized with central: " & Central, Output)
+        Assert.True(File.Exists(Path.Combine(Pdfs, "Clashes.pdf")) And File.Exists(Path.Combine(Pdfs, "Clashes-Report.html")) And File.Exists(Path.Combine(Pdfs, "Sheets.pdf")))
+        Assert.Equal({"ModelName" & vbTab & "CentralPath"}, File.ReadAllLines(TaskList))
+    End Sub
+End Class

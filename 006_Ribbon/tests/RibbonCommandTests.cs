@@ -1,0 +1,64 @@
+using System.Collections.Generic;
+using System.IO;
+using Autodesk.Revit.DB;
+using Revit.GARRILOR;
+using Xunit;
+
+namespace Ribbon.Tests
+{
+    public class RibbonCommandTests
+    {
+        [Fact]
+        public void ToolboxButtonSaysWhenThePaneIsNotThere()
+        {
+            // The pane's page is WPF, so it is not registered here: the command tells the user to restart.
+            var output = Host.Run(Host.Model(""), "Toolbox");
+            Assert.Contains("[Unable To Load] Error accessing toolbox.", output);
+            Assert.Contains("Toolbox: Succeeded", output);
+        }
+
+        [Fact]
+        public void DocumentationOpensTheDocumentationPageThroughExplorer()
+        {
+            var opened = Host.Opened(() => Host.Run(Host.Model(""), "Documentation"));
+            Assert.Contains("explorer.exe opens: https://www.toolsdocs.example/Revit_To_Excel_and_Shared_Parameters_Tools_Documentation.html", opened);
+        }
+
+        [Fact]
+        public void GetUpdatesWritesTheEmbeddedUpdaterAndStartsIt()
+        {
+            // The ribbon sits outside C:, so the updater goes to the temp folder first.
+            var updater = Path.GetTempPath() + "2027RFToolsWebUpdtr.exe";
+            File.Delete(updater);
+            var output = Host.Run(Host.Model(""), "Get Updates");
+            Assert.Equal(File.ReadAllBytes(Path.Combine(Path.GetDirectoryName(typeof(Host).Assembly.Location), "2027RFToolsWebUpdtr.exe")), File.ReadAllBytes(updater));
+            Assert.DoesNotContain("Error loading updater", output);
+        }
+
+        [Fact]
+        public void TheToolboxGetUpdatesToolRunsTheRibbonsUpdatesCheck()
+        {
+            var updater = Path.GetTempPath() + "2027RFToolsWebUpdtr.exe";
+            File.Delete(updater);
+            Host.Click(Host.Model(""), new ButtonDefinition { EventType = "RFTool", Path = "GetUpdates" });
+            Assert.True(File.Exists(updater));
+        }
+
+        [Fact]
+        public void PrintAndExportViewsWritesACombinedAndASingleViewPDF()
+        {
+            var folder = Path.GetDirectoryName(Host.Temp("x")) + "/PDFs/";
+            var model = Host.Model("<element id=\"21\" class=\"ViewSheet\" category=\"OST_Sheets\" name=\"First Floor\" number=\"A101\" />" +
+                "<element id=\"22\" class=\"ViewSheet\" category=\"OST_Sheets\" name=\"Second Floor\" number=\"A102\" />");
+            var tasks = new List<ExportTask>
+            {
+                new ExportTask { ViewIDList = new List<ElementId> { new ElementId(21), new ElementId(22) }, FolderName = folder, ReceivedPDFExportOptions = new PDFExportOptions { Combine = true, FileName = "Tower" } },
+                new ExportTask { ViewIDList = new List<ElementId> { new ElementId(22) }, FolderName = folder, ReceivedPDFExportOptions = new PDFExportOptions { FileName = "A102 - Second Floor" } },
+            };
+            // What the CreatePDFs window's Export button hands to the ribbon.
+            Host.Window(model, app => GARRILORRibbon.Current.PrintAndExportViews(app, tasks, false, folder));
+            Assert.Contains("First Floor, Second Floor", File.ReadAllText(folder + "Tower.pdf"));
+            Assert.Contains("% Second Floor", File.ReadAllText(folder + "A102 - Second Floor.pdf"));
+        }
+    }
+}

@@ -1,0 +1,2 @@
+// Stand-in for the host API's CategoryType.
+namespace Autodesk.Revit.DB { public enum CategoryType { Invalid, Model, Annotation, Internal, AnalyticalModel } }

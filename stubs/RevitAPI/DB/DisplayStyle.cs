@@ -1,0 +1,2 @@
+// Stand-in for the host API's DisplayStyle.
+namespace Autodesk.Revit.DB { public enum DisplayStyle { ShadingWithEdges } }

@@ -1,0 +1,2 @@
+// Stand-in for the host API's WiringType.
+namespace Autodesk.Revit.DB.Electrical { public enum WiringType { Arcs } }

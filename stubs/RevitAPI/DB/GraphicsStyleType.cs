@@ -1,0 +1,2 @@
+// Stand-in for the host API's GraphicsStyleType.
+namespace Autodesk.Revit.DB { public enum GraphicsStyleType { Projection, Cut } }

@@ -1,0 +1,2 @@
+// Stand-in for the host API's HorizontalTextAlignment.
+namespace Autodesk.Revit.DB { public enum HorizontalTextAlignment { Left, Center, Right } }

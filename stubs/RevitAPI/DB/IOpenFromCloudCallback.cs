@@ -1,0 +1,2 @@
+// Stand-in for the host API's IOpenFromCloudCallback.
+namespace Autodesk.Revit.DB { public interface IOpenFromCloudCallback { } }

@@ -1,0 +1,2 @@
+// Stand-in for the host API's PhaseFilter.
+namespace Autodesk.Revit.DB { public class PhaseFilter : Element { } }

@@ -1,0 +1,11 @@
+// Stand-in for the host API's PlanViewRange: a plan's view range: every plane on the view's level, at offsets the model file may give ("rangeTop", "rangeBottom"; 7.5 and 0 feet).
+namespace Autodesk.Revit.DB
+{
+    public class PlanViewRange
+    {
+        readonly View view;
+        internal PlanViewRange(View view) { this.view = view; }
+        public ElementId GetLevelId(PlanViewPlane plane) => view.LevelId;
+        public double GetOffset(PlanViewPlane plane) => plane == PlanViewPlane.TopClipPlane ? (view.Get("rangeTop") == null ? 7.5 : view.GetDouble("rangeTop")) : view.GetDouble("rangeBottom");
+    }
+}

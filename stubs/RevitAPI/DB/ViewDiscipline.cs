@@ -1,0 +1,2 @@
+// Stand-in for the host API's ViewDiscipline.
+namespace Autodesk.Revit.DB { public enum ViewDiscipline { Coordination = 4095 } }

@@ -1,0 +1,2 @@
+// Stand-in for the host API's ZoomFitType.
+namespace Autodesk.Revit.DB { public enum ZoomFitType { FitToPage, Zoom } }
