@@ -39,6 +39,8 @@ Public Class PLinker
 
     ''' <summary>Shows the form until it closes without asking for a pick; a cancelled pick returns to it unchanged.</summary>
     Private Sub RunLinker(Linker As PLink, App As UIApplication)
+        ' The tree selections as the form closes (a hidden form's trees may lose them).
+        AddHandler Linker.FormClosing, Sub() ChosenNodes = {Linker.TreeView1.SelectedNode, Linker.TreeView2.SelectedNode}
         Do
             Linker.ShowDialog()
             Dim Status As String = If(Linker.StatusCommand, "")
@@ -75,6 +77,8 @@ Public Class PLinker
         Linker.Dispose()
     End Sub
 
+    Private ChosenNodes As TreeNode()
+
     ''' <summary>The element (or elements) the user picks in the model, or in a linked model.</summary>
     Private Function PickedElements(UIDoc As UIDocument, InLink As Boolean, Several As Boolean) As List(Of Element)
         Dim Kind As ObjectType = If(InLink, ObjectType.LinkedElement, ObjectType.Element)
@@ -106,7 +110,6 @@ Public Class PLinker
         If Linker.ParameterMatchesDataGridView.SelectedCells.Count = 0 Then Exit Sub
         Dim Row As DataGridViewRow = Linker.ParameterMatchesDataGridView.Rows(Linker.ParameterMatchesDataGridView.SelectedCells(0).RowIndex)
         Dim OnSource As Boolean = CStr(Row.Cells(0).EditedFormattedValue) = ""
-        Dim Tree As TreeView = If(OnSource, Linker.TreeView1, Linker.TreeView2)
         Dim ModelName As String = If(OnSource, Linker.Model1ComboBox.Text, Linker.Model2ComboBox.Text)
         Dim Values As String() = CStr(Row.Cells(If(OnSource, 2, 1)).EditedFormattedValue).Split({", "}, 2, StringSplitOptions.None)
         Dim ParamNames As String() = If(OnSource, {Linker.Elem1ParameterComboBox.Text, Linker.Elem1ParameterComboBox2.Text}, {Linker.Elem2ParameterCombobox.Text, Linker.Elem2ParameterCombobox2.Text})
@@ -115,7 +118,7 @@ Public Class PLinker
             MsgBox("Elements can only be placed in the active model.  Open '" & ModelName & "' to place this element.", MsgBoxStyle.ApplicationModal, "Place Matching Element")
             Exit Sub
         End If
-        Dim Node As TreeNode = Tree.SelectedNode
+        Dim Node As TreeNode = ChosenNodes(If(OnSource, 0, 1))
         If Node Is Nothing OrElse Node.Level = 0 Then Exit Sub
         Dim FamilyName As String = If(Node.Level = 1, Node.Text, Node.Parent.Text)
         Dim Symbol As FamilySymbol = New FilteredElementCollector(Doc).OfClass(GetType(FamilySymbol)).Cast(Of FamilySymbol)().FirstOrDefault(Function(S) S.FamilyName = FamilyName AndAlso (Node.Level = 1 OrElse S.Name = Node.Text))

@@ -37,7 +37,7 @@ Partial Public Class ProjectSetup
             Dim MyFileInfo As New FileInfo(SelectedTemplateTextBox.Text)
 
             Dim CurrentProjectDirectory As String = MyFileInfo.DirectoryName
-            Dim DialogFileSaver As New SaveFileDialog With {
+            Dim DialogFileSaver As New System.Windows.Forms.SaveFileDialog With {
             .InitialDirectory = CurrentProjectDirectory,
             .FileName = MyFileInfo.Name,
             .Filter = "Excel files|*.xls;*.xlsx;*.xlsm|All files (*.*)|*.*"

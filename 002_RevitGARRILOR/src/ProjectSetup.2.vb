@@ -259,13 +259,13 @@ Partial Public Class ProjectSetup
             ' When no running Excel holds the workbook, a new instance is created from the
             ' registered ProgID.
             If mExcelApplication Is Nothing Then
-                Dim excelType As Type = Type.GetTypeFromProgID("Excel.Application")
-                If excelType Is Nothing Then
+                ' Made through its ProgId by CreateObject (Type.GetTypeFromProgID has no COM to ask under Mono).
+                mExcelApplication = CreateObject("Excel.Application")
+                If mExcelApplication Is Nothing Then
                     ' This HResult is the same one the COMException handler below checks, so an
                     ' unregistered Excel shows the "Excel Not Installed" message.
                     Throw New COMException("Excel is not installed or may need to use the Online Repair to correct the Windows Registry.", -2147221164)
                 End If
-                mExcelApplication = Activator.CreateInstance(excelType)
                 weOwnExcel = True
             End If
 

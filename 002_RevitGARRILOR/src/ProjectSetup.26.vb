@@ -471,7 +471,7 @@ Partial Public Class ProjectSetup
 
         Dim direction As System.ComponentModel.ListSortDirection = System.ComponentModel.ListSortDirection.Ascending
         ' Rows are sorted ascending by the first column, the displayed name.
-        DataGridInsertViewList.Sort(DataGridInsertViewList.Columns.GetFirstColumn(DataGridViewElementStates.None), direction)
+        DataGridInsertViewList.Sort(DataGridInsertViewList.Columns(0), direction)
 
     End Sub
     Private Sub AddToListButton_Click(sender As Object, e As EventArgs) Handles AddToListButton.Click
@@ -515,7 +515,7 @@ Partial Public Class ProjectSetup
         DataGridViewInsertViewsSelected.AutoResizeColumns()
 
         Dim direction As ComponentModel.ListSortDirection = ComponentModel.ListSortDirection.Ascending
-        DataGridViewInsertViewsSelected.Sort(DataGridViewInsertViewsSelected.Columns.GetFirstColumn(DataGridViewElementStates.None), direction)
+        DataGridViewInsertViewsSelected.Sort(DataGridViewInsertViewsSelected.Columns(0), direction)
 
         If CheckBoxConvertPathAndVersion.Checked Then ConvertInsertViewsDataGridPathsAndVersions(True)
 

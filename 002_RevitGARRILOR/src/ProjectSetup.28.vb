@@ -436,7 +436,7 @@ Partial Public Class ProjectSetup
             DataGridViewInsertViewsSelected.AutoResizeRows()
             DataGridViewInsertViewsSelected.AutoResizeColumns()
             ' Rows are re-sorted ascending by the first column, which is the view name.
-            DataGridViewInsertViewsSelected.Sort(Me.DataGridViewInsertViewsSelected.Columns.GetFirstColumn(DataGridViewElementStates.None), ComponentModel.ListSortDirection.Ascending)
+            DataGridViewInsertViewsSelected.Sort(Me.DataGridViewInsertViewsSelected.Columns(0), ComponentModel.ListSortDirection.Ascending)
         End If
 
         MarkMissingFileRowsRed()
@@ -575,7 +575,7 @@ Partial Public Class ProjectSetup
         For Each item As DataGridViewRow In DataGridInsertViewList.Rows
             item.Selected = True
         Next
-        DataGridInsertViewList.Sort(Me.DataGridInsertViewList.Columns.GetFirstColumn(DataGridViewElementStates.None), System.ComponentModel.ListSortDirection.Ascending)
+        DataGridInsertViewList.Sort(Me.DataGridInsertViewList.Columns(0), System.ComponentModel.ListSortDirection.Ascending)
     End Sub
 
     ''' <summary>

@@ -482,7 +482,7 @@ Partial Public Class ProjectSetup
     ''' </summary>
     Private Function ExtractFilename(ByVal filepath As String) As String
         If filepath.Trim.EndsWith("\") Then Return String.Empty
-        Dim lastpathseparatorposition As Integer = filepath.LastIndexOf("\"c)
+        Dim lastpathseparatorposition As Integer = filepath.LastIndexOfAny({"\"c, "/"c})
         If lastpathseparatorposition = -1 Then
             'if there is no pathseparator char in the string
             If System.IO.File.Exists(System.Environment.CurrentDirectory & System.IO.Path.DirectorySeparatorChar & filepath) Then Return filepath

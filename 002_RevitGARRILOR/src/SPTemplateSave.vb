@@ -5,10 +5,10 @@
 Public Class SPTemplateSave
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents Label1 As New Label With {.Text = "Enter template name:", .Location = New Point(12, 12), .AutoSize = True}
-    Friend WithEvents NameComboBox As New ComboBox With {.Location = New Point(12, 35), .Width = 300}
-    Friend WithEvents OKButton As New Button With {.Text = "OK", .Location = New Point(156, 70), .DialogResult = DialogResult.OK}
-    Friend WithEvents CancelButton1 As New Button With {.Text = "Cancel", .Location = New Point(237, 70), .DialogResult = DialogResult.Cancel}
+    Friend WithEvents Label1 As New Label With {.Name = "Label1", .Text = "Enter template name:", .Location = New Point(12, 12), .AutoSize = True}
+    Friend WithEvents NameComboBox As New ComboBox With {.Name = "NameComboBox", .Location = New Point(12, 35), .Width = 300}
+    Friend WithEvents OKButton As New Button With {.Name = "OKButton", .Text = "OK", .Location = New Point(156, 70), .DialogResult = DialogResult.OK}
+    Friend WithEvents CancelButton1 As New Button With {.Name = "CancelButton1", .Text = "Cancel", .Location = New Point(237, 70), .DialogResult = DialogResult.Cancel}
     Public Property SelectedName As String = ""
 
     Public Sub New(ExistingNames As IEnumerable(Of String))

@@ -51,7 +51,11 @@ Public Class DraftXLTests
                                     Busy = True
                                     ' Run after the tick: the timer ticks no more while one of its ticks runs.
                                     DraftXL.BeginInvoke(Sub()
-                                                            If Queue.Count > 0 Then Queue.Dequeue()(DraftXL) Else DraftXL.Close()
+                                                            Try
+                                                                If Queue.Count > 0 Then Queue.Dequeue()(DraftXL) Else DraftXL.Close()
+                                                            Catch ex As Exception
+                                                                Console.WriteLine(ex.ToString())
+                                                            End Try
                                                             Busy = False
                                                         End Sub)
                                 End Sub
@@ -134,6 +138,7 @@ Public Class DraftXLTests
                        End Sub)
         Finally
             Environment.SetEnvironmentVariable("PATH", PathBefore)
+            Environment.SetEnvironmentVariable("RFHOST_OPENED", Nothing)
         End Try
         Assert.Equal("2", EditedRow.Split(ControlChars.Tab)(9))
         Assert.StartsWith(Xlsx & vbTab & "Schedule" & vbTab, File.ReadAllText(History & "_Backup"))
@@ -152,6 +157,7 @@ Public Class DraftXLTests
         Dim Stored As String = Nothing, Reset As String = Nothing, FontSize As String = Nothing
         Run(Model, Sub(F)
                        Stored = Find(F, "ProjectPathLabel").Text
+                       CType(Find(F, "TabControl1"), TabControl).SelectedIndex = 1
                        Find(F, "ExcelFontSizeTextBox").Text = "10"
                        Click(F, "SaveSettingsButton")
                        F.GetType().GetMethod("ResetPathLinkLabel_LinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {Nothing, Nothing})
@@ -159,6 +165,7 @@ Public Class DraftXLTests
                    End Sub)
         Run(Model, Sub(F)
                        FontSize = Find(F, "ExcelFontSizeTextBox").Text
+                       CType(Find(F, "TabControl1"), TabControl).SelectedIndex = 1
                        Click(F, "ResetDefaultsButton")
                    End Sub)
         Assert.Contains(SharedFolder, Stored)
@@ -168,18 +175,20 @@ Public Class DraftXLTests
     End Sub
 
     <Fact>
-    Public Sub SearchFiltersRangesAndLanguageOpensTranslator()
+    Public Sub SearchBoxFiltersNamedRanges()
         Dim Model = TestModel.Copy(ModelFile), Xlsx = Workbook(), Listed As String() = Nothing
-        Dim Output = Run(Model, Sub(F)
-                                    Find(F, "ExcelFileNameTextBox").Text = Xlsx
-                                    Find(F, "TextBoxSearch").Text = "TOT"
-                                End Sub,
-                         Sub(F) F.Refresh(),
-                         Sub(F)
-                             Listed = CType(Find(F, "ListBox1"), ListBox).Items.Cast(Of String)().ToArray()
-                             Click(F, "LanguageOptionsButton")
-                         End Sub)
+        Run(Model, Sub(F)
+                       Find(F, "ExcelFileNameTextBox").Text = Xlsx
+                       Find(F, "TextBoxSearch").Text = "TOT"
+                   End Sub,
+            Sub(F) F.Refresh(),
+            Sub(F) Listed = CType(Find(F, "ListBox1"), ListBox).Items.Cast(Of String)().ToArray())
         Assert.Equal("Totals", Listed.Single().Substring(1))
-        Assert.Contains("[RF Translate", Output)
+    End Sub
+
+    <Fact>
+    Public Sub LanguageButtonOpensTranslator()
+        Dim Output = Run(TestModel.Copy(ModelFile), Sub(F) Click(F, "LanguageOptionsButton"))
+        Assert.True(Output.Contains("[RF Translate"), Output)
     End Sub
 End Class

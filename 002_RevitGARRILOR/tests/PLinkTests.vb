@@ -51,7 +51,6 @@ Public Class PLinkTests
         Dim Pending As New Queue(Of Action(Of Form))(Steps)
         Dim Pump As Action(Of Form) = Sub(F) If Pending.Count > 0 AndAlso Not Environment.StackTrace.Contains("_Load") Then Pending.Dequeue()(F)
         Dim Output = Drive(Model, "Parameter Linker", Enumerable.Repeat(Pump, Steps.Length * 3 + 2).ToArray())
-        File.WriteAllText("/tmp/plink/last.txt", Output & File.ReadAllText(Model) & File.ReadAllText(Maps).Replace(vbTab, "|")) 'DEBUG
         Return Output & File.ReadAllText(Model) & File.ReadAllText(Maps).Replace(vbTab, "|")
     End Function
 
@@ -67,13 +66,13 @@ Public Class PLinkTests
 
     <Fact>
     Public Sub LinksTwoPickedElementsWithAParameterSet()
-        Dim Output = Run({<pick type="element" id="71"/>, <pick type="element" id="81"/>}, "",
-                         Sub(F) Click(F, "CreateByPickRadioButton", "SelectFirstElementButton"), Sub(F) Click(F, "SelectSecondElementButton"),
+        Dim Output = Run({<pick type="element" id="71"/>, <pick type="linkedElement" link="90" id="11"/>}, "",
+                         Sub(F) Click(F, "CreateByPickRadioButton", "SelectFirstElementButton"), Sub(F) Click(F, "PickedLinkedElements2CheckBox", "SelectSecondElementButton"),
                          Sub(F)
                              Find(F, "CurrentParamSetComboBox").Text = "Power"
                              Click(F, "AddPairAndAssignSetButton")
                          End Sub)
-        Assert.Contains(Link71To81.Trim(), Output)
+        Assert.Contains("ElementMap|rf-71|71|Project.xml|Power-[Element1]|rf-11|11|Linked.xml|Power-[Element2]", Output)
     End Sub
 
     <Fact>
@@ -168,8 +167,8 @@ Public Class PLinkTests
                                  {New DataGridViewCellMouseEventArgs(2, Cell.RowIndex, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
                              Click(F, "ButtonCreateMatchElement")
                          End Sub)
-        Assert.Contains("added 84 FamilyInstance 'AHU 5000 CFM'", Output)
-        Assert.Matches("id=""84""[^$]*?name=""Mark"" storage=""String"">AHU-3<", Output)
+        Assert.Contains("added 91 FamilyInstance 'AHU 5000 CFM'", Output)
+        Assert.Matches("id=""91""[^$]*?name=""Mark"" storage=""String"">AHU-3<", Output)
     End Sub
 
     <Fact>
@@ -196,5 +195,34 @@ Public Class PLinkTests
                              Next
                          End Sub)
         Assert.Contains("Row: ParameterMap|||Voltage|480||Voltage|", Output)
+    End Sub
+
+    <Fact>
+    Public Sub AddsALanguageAndEditsItsTranslations()
+        Dim Table = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\RFTools Files\RFTranslations.txt"
+        File.WriteAllText(Table, "PreferredLanguage|English" & vbLf & "French|Update All|Tout mettre a jour|".Replace("|", vbTab), Text.Encoding.Unicode)
+        ' The download of the vendor's table fails at once (no proxy listens there), so the local table is used.
+        Dim Proxy = Net.WebRequest.DefaultWebProxy
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        Try
+            Run({}, "", Sub(F) Click(F, "LanguageOptionsButton"), Sub(T) Click(T, "AddNewButton"),
+                Sub(N)
+                    Find(N, "ExistingLanguagesComboBox").Text = "French"
+                    Find(N, "NewLanguageTextBox").Text = "Canadian French"
+                    Click(N, "AddLanguageButton")
+                End Sub,
+                Sub(T)
+                    Dim Grid As DataGridView = Find(T, "TranslateDataGridView")
+                    Grid.Rows.Cast(Of DataGridViewRow)().First(Function(R) CStr(R.Cells(1).Value) = "Update All").Cells(3).Value = "Tout mettre à jour"
+                    Click(T, "SaveChangesButton", "CloseButton")
+                End Sub)
+            Dim Saved = File.ReadAllText(Table).Replace(vbTab, "|")
+            Assert.Contains("PreferredLanguage|Canadian French", Saved)
+            Assert.Contains("Canadian French|Update All||Tout mettre à jour", Saved)
+        Finally
+            Net.WebRequest.DefaultWebProxy = Proxy
+            File.Delete(Table)
+            Revit.GARRILOR.FileRoutines.PreferredLanguage = "English"
+        End Try
     End Sub
 End Class

@@ -10,9 +10,28 @@ Public Class ProjectSetupTests
         ' The bridge loads "2027Addins.dll"; loaded by its own name first, it keeps its .config (the user32 map).
         GetType(Revit.GARRILOR.ProjectSetup).Assembly.GetName()
         Dim Model = CopyModels("ProjectSetup.xml", "PSArch.xml")
-        Dim O = Drive(Model, "Project Setup", Steps) & File.ReadAllText(Model) : If Environment.GetEnvironmentVariable("PS7DUMP") = "1" Then Console.Error.WriteLine(O)
-        Return O
+        Return Drive(Model, "Project Setup", Steps) & File.ReadAllText(Model)
     End Function
+
+    ''' <summary>A presets file (the default one) of a view, a sheet and a group of a copy of the details model.</summary>
+    Private Shared Sub WritePresets()
+        ' The model's path as the host gives it (backslashes; Mono maps them).
+        Dim Copy = CopyModels("Details.xml"), Details = Path.GetDirectoryName(Copy) & "\Details.xml"
+        File.WriteAllText(Copy, File.ReadAllText(Copy).Replace("<model ", "<model path=""" & Details & """ "))
+        Dim Folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files")
+        Directory.CreateDirectory(Folder)
+        File.WriteAllLines(Path.Combine(Folder, "InsertViewsTemplates.txt"), {"TYPICAL DUCT DETAIL" & vbTab & "DraftingView", "M501: DETAILS" & vbTab & "DrawingSheet", "[Group]Toilet Core" & vbTab & "Group"}.Select(Function(L) "InsertViewsPreset" & vbTab & "Standard Details" & vbTab & L & vbTab & Details))
+    End Sub
+
+    ''' <summary>On the Insert Views tab, picks every item of the preset.</summary>
+    Private Shared Sub PickThePreset(F As Form)
+        Find(F, "TabControl1").SelectedIndex = 6
+        Dim Presets = Find(F, "ListBoxInsertViewsPresets")
+        Presets.ClearSelected()
+        Presets.SetSelected(Presets.Items.IndexOf("Standard Details"), True)
+        Find(F, "DataGridInsertViewList").SelectAll()
+        Click(F, "AddToListButton")
+    End Sub
 
     Private Shared Function Find(Window As Form, Name As String) As Object
         Return Window.Controls.Find(Name, True).First()
@@ -59,6 +78,177 @@ Public Class ProjectSetupTests
                          End Sub)
         Assert.Contains("name=""Area A""", Output)
         Assert.Contains(">North Wing</param>", Output)
+    End Sub
+
+    <Fact>
+    Public Sub SheetsFromTheTemplatesAsPlaceholders()
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 1
+                             Click(F, "BuildSheetListRadioButton", "PlaceHoldersOnlyCheckBox", "CreateViewsSheetsButton")
+                         End Sub)
+        Assert.Contains("number=""G001""", Output)
+    End Sub
+
+    <Fact>
+    Public Sub SheetsFromTheWorkbook()
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 1
+                             Using Book As New XLWorkbook(CStr(Find(F, "SelectedTemplateTextBox").Text).Replace("\", "/"))
+                                 Book.Worksheet("Sheet1").Cell("K5").Value = "M601"
+                                 Book.Worksheet("Sheet1").Cell("L5").Value = "MECHANICAL SCHEDULES"
+                                 Book.Save()
+                             End Using
+                             Click(F, "ReloadListsButton", "CreateViewsSheetsButton")
+                         End Sub)
+        Assert.Contains("name=""MECHANICAL SCHEDULES"" viewType=""DrawingSheet"" number=""M601""", Output)
+    End Sub
+
+    <Fact>
+    Public Sub SheetsOfTheLinkedModel()
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 1
+                             Click(F, "ShowLinkedSheetsCheckBox")
+                             Find(F, "LinkedModelSheetsDataGridView").SelectAll()
+                             Click(F, "AppendLinkedSheetsButton", "CreateViewsSheetsButton")
+                         End Sub)
+        Assert.Contains("name=""FIRST FLOOR PLAN"" viewType=""DrawingSheet"" number=""A101""", Output)
+    End Sub
+
+    <Fact>
+    Public Sub ViewsFromTheTemplatesPlacedOnTheirSheets()
+        Dim Output = Run(Sub(F)
+                             ' Left on the sheets tab: shown, Mono's grid starts editing the cell it enters and writes the empty edit back.
+                             Find(F, "TabControl1").SelectedIndex = 1
+                             Click(F, "BuildSheetListRadioButton", "CreateViewsSheetsButton", "LinkViewsListRadioButton", "PlaceViewOnSheetCheckBox", "Button9")
+                         End Sub)
+        Assert.Matches("added \d+ ViewPlan 'Level 1 - FLOOR PLAN'", Output)
+        Assert.Matches("added \d+ Viewport 'Level 1 - FLOOR PLAN'", Output)
+    End Sub
+
+    <Fact>
+    Public Sub DependentViewsOfAParentPerScopeBox()
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 3
+                             Dim Parents = Find(F, "SelectParentViewsDataGridView"), Boxes = Find(F, "ProjectScopeBoxesCheckedListBox")
+                             Parents.ClearSelection()
+                             For Each Row As DataGridViewRow In Parents.Rows
+                                 Row.Selected = (Row.Cells(0).Value = "Level 1")
+                             Next
+                             Boxes.SetItemChecked(Boxes.Items.IndexOf("Scope Box 1"), True)
+                             Click(F, "CreateDependentsFromScopeBoxButton")
+                         End Sub)
+        Assert.Contains("name=""Level 1 - Scope Box 1"" level=""10"" scale=""96"" viewType=""FloorPlan"" primary=""20""", Output)
+        Assert.Contains("bip=""VIEWER_VOLUME_OF_INTEREST_CROP"">50</param>", Output)
+    End Sub
+
+    <Fact>
+    Public Sub ManageViewsAppliesTheEditedCells()
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 4
+                             ' Mono's grid raises CellValueChanged for the values Rows.Add puts in (.NET does not): unmark them first.
+                             For Each Row As DataGridViewRow In Find(F, "ManageViewsDataGridView").Rows
+                                 For Each C As DataGridViewCell In Row.Cells : C.Style.ForeColor = System.Drawing.Color.Empty : Next
+                                 If Row.Cells(0).Value = "20" Then Row.Cells(1).Value = "LEVEL 1 - HVAC" : Row.Cells(4).Value = "48" : Row.Cells(12).Value = "First Floor HVAC" : Row.Cells(13).Value = "No Title"
+                             Next
+                             Click(F, "ManageViewsApplyChangesButton")
+                         End Sub)
+        Assert.Contains("[Modify Views] Done setting parameters.", Output)
+        Assert.Contains("name=""LEVEL 1 - HVAC"" level=""10"" scale=""48""", Output)
+        Assert.Contains("bip=""VIEW_DESCRIPTION"">First Floor HVAC</param>", Output)
+        Assert.Contains("name=""Level 1"" type=""44""", Output)
+    End Sub
+
+    <Fact>
+    Public Sub ManageSheetsFromTheWorkbook()
+        Dim Folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files")
+        Directory.CreateDirectory(Folder)
+        Using Book As New XLWorkbook()
+            Dim Sheet = Book.AddWorksheet("Sheet1")
+            Sheet.Cell("A1").Value = "ElementID" : Sheet.Cell("A2").Value = "40"
+            Sheet.Cell("B2").Value = "M101" : Sheet.Cell("C2").Value = "LEVEL 1 - HVAC PLAN"
+            Book.SaveAs(Path.Combine(Folder, "ManageSheets.xlsx"))
+        End Using
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 5
+                             ' Mono's grid raises CellValueChanged for the values Rows.Add puts in (.NET does not): unmark them first.
+                             For Each Row As DataGridViewRow In Find(F, "ManageSheetsDataGridView").Rows
+                                 For Each C As DataGridViewCell In Row.Cells : C.Style.ForeColor = System.Drawing.Color.Empty : Next
+                             Next
+                             Click(F, "ManageSheetsReloadExcelButton", "ManageSheetsApplyChangesButton")
+                         End Sub)
+        Assert.Contains("[Modify Sheets] Done setting parameters.", Output)
+        Assert.Contains("name=""LEVEL 1 - HVAC PLAN"" number=""M101""", Output)
+    End Sub
+
+    <Fact>
+    Public Sub PrintSetOfTheSelectedSheets()
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 5
+                             Find(F, "ManageSheetsDataGridView").SelectAll()
+                             Click(F, "ButtonSaveAsPrintSheetSet")
+                         End Sub,
+                         Sub(Box)
+                             Box.Controls.OfType(Of TextBox)().First().Text = "Permit Set"
+                             Box.Controls.OfType(Of Button)().First(Function(B) B.Text.Replace("&", "") = "OK").PerformClick()
+                         End Sub)
+        Assert.Contains("[Create Sheet Set] Completed Sheet Set Creation.", Output)
+        Assert.Contains("class=""ViewSheetSet"" name=""Permit Set"" automatic=""false"" views=""40""", Output)
+    End Sub
+
+    <Fact>
+    Public Sub RevisionReportOfTheSelectedSheets()
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 5
+                             Find(F, "ManageSheetsDataGridView").SelectAll()
+                             Click(F, "ButtonListSheetRevisionClouds")
+                         End Sub,
+                         Sub(Report) Console.WriteLine(Find(Report, "WebBrowser1").DocumentText))
+        Assert.Contains("REVISION CLOUDS FOUND: 1", Output)
+        Assert.Matches("Level 1</td>[^<]*<td[^>]*>61</td>", Output)
+    End Sub
+
+    <Fact>
+    Public Sub ViewsSheetsAndGroupsInsertedFromAPreset()
+        WritePresets()
+        Dim Output = Run(Sub(F)
+                             PickThePreset(F)
+                             Click(F, "ApplySelectedParametersButton")
+                         End Sub)
+        Assert.Contains("[Finished Inserting Views/Groups] Done inserting views/groups.", Output)
+        Assert.Matches("added \d+ ViewDrafting 'TYPICAL DUCT DETAIL'", Output)
+        Assert.Matches("added \d+ FamilyInstance 'Duct Hanger'", Output)
+        Assert.Matches("added \d+ ViewSheet 'DETAILS'", Output)
+        Assert.Matches("added \d+ GroupType 'Toilet Core'", Output)
+    End Sub
+
+    <Fact>
+    Public Sub PreviewsOfThePickedViews()
+        WritePresets()
+        Dim Output = Run(Sub(F)
+                             PickThePreset(F)
+                             Find(F, "DataGridViewInsertViewsSelected").SelectAll()
+                             Click(F, "CheckBoxShowPreviews")
+                             Console.WriteLine(Find(F, "WebBrowser2").DocumentText)
+                         End Sub)
+        Assert.Contains("<u>Drafting View - TYPICAL DUCT DETAIL</u>", Output)
+    End Sub
+
+    <Fact>
+    Public Sub WorksetsFromTheWorkbook()
+        Dim Folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files")
+        Directory.CreateDirectory(Folder)
+        Using Book As New XLWorkbook()
+            Dim Sheet = Book.AddWorksheet("Sheet1")
+            Sheet.Cell("A1").Value = "ID" : Sheet.Cell("B1").Value = "Name"
+            Sheet.Cell("B2").Value = "HVAC"
+            Book.SaveAs(Path.Combine(Folder, "ManageWorksets.xlsx"))
+        End Using
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 7
+                             Click(F, "WorksetsReloadFromExcelButton", "WorksetsApplyChangesButton")
+                         End Sub)
+        Assert.Contains("[Modify Worksets] Done applying changes.", Output)
+        Assert.Contains("<workset id=""2"" name=""HVAC"" kind=""UserWorkset""", Output)
     End Sub
 
     <Fact>

@@ -357,14 +357,8 @@ Public Module FileRoutines
     Public TranslationsFilePath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\RFTools Files\RFTranslations.txt"
     Public PreferredLanguage As String = "English"
 
-    ''' <summary>English and every language the table has.</summary>
-    Public ReadOnly Property ListOfLanguages As List(Of String)
-        Get
-            Dim Languages As New List(Of String) From {"English"}
-            If GlobalTranslationMaps IsNot Nothing Then Languages.AddRange(GlobalTranslationMaps.Select(Function(m) m.Language).Where(Function(l) Not Languages.Contains(l)).Distinct())
-            Return Languages
-        End Get
-    End Property
+    ''' <summary>English and every language of the table, as read from its file (the language forms add and remove theirs).</summary>
+    Public ListOfLanguages As New List(Of String) From {"English"}
 
     ''' <summary>
     ''' Reads the translation table (UTF-16 text): a "PreferredLanguage", tab, language line, then one line per entry:
@@ -372,6 +366,7 @@ Public Module FileRoutines
     ''' </summary>
     Public Sub ReadTranslationMapsFromTextFile(ByVal FilePath As String)
         GlobalTranslationMaps = New List(Of TranslationMap)
+        ListOfLanguages = New List(Of String) From {"English"}
         If Not File.Exists(FilePath) Then Exit Sub
         For Each Line As String In File.ReadAllLines(FilePath)
             Dim Fields As String() = (Line & vbTab & vbTab & vbTab).Split(CChar(vbTab))
@@ -381,6 +376,7 @@ Public Module FileRoutines
                 Dim Map As New TranslationMap With {.Language = Fields(0), .Text = Fields(1), .Translation = Fields(2), .MyTranslationImprovement = Fields(3)}
                 GlobalTranslationMaps.Remove(Map)
                 GlobalTranslationMaps.Add(Map)
+                If Not ListOfLanguages.Contains(Map.Language) Then ListOfLanguages.Add(Map.Language)
             End If
         Next
     End Sub

@@ -37,7 +37,7 @@ namespace Autodesk.Revit.DB
             doc.Extra.Add(new XElement("binding", new XAttribute("name", key.Name), new XAttribute("spec", key.GetDataType().TypeId), new XAttribute("group", parameterGroup?.TypeId ?? ""),
                 new XAttribute("kind", item is TypeBinding ? "type" : "instance"), ext == null ? null : new XAttribute("guid", ext.GUID), eb.Categories.Select(c => new XElement("cat", c.BuiltInCategory))));
             var storage = FamilyParameter.StorageOf(key.GetDataType());
-            foreach (var e in doc.Elements.Values.Where(e => eb.Categories.Contains(e.Category) && e is ElementType == item is TypeBinding && e.LookupParameter(key.Name) == null))
+            foreach (var e in doc.Elements.Values.Where(e => eb.Categories.Contains(e.Category) && !(e is Family) && e is ElementType == item is TypeBinding && e.LookupParameter(key.Name) == null))
             {
                 var p = e.AddParameter(key.Name, storage);
                 p.Definition.Spec = key.GetDataType(); p.Definition.Group = parameterGroup;

@@ -54,6 +54,8 @@ namespace Autodesk.Revit.DB
         OST_Wire = -2000048,
         OST_TextNotes = -2000300,
         OST_MultiCategoryTags = -2000301,
-        OST_WindowTags = -2000302,
+        OST_LightingFixtures = -2001120,
+        OST_LightingFixtureTags = -2005002,
+        OST_MechanicalEquipmentTags = -2005013,
     }
 }

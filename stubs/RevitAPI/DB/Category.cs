@@ -9,7 +9,8 @@ namespace Autodesk.Revit.DB
         internal Document Doc; internal GraphicsStyle Style;
         public BuiltInCategory BuiltInCategory { get; }
         public ElementId Id => Style?.Id ?? new ElementId(BuiltInCategory);
-        public string Name => Style?.Name ?? NameOf(BuiltInCategory);
+        internal string Named;
+        public string Name => Named ?? Style?.Name ?? NameOf(BuiltInCategory);
         /// <summary>Model categories take project parameters; annotation (tag) categories don't.</summary>
         public bool AllowsBoundParameters => !Name.EndsWith("Tags");
         public bool IsTagCategory => Name.EndsWith("Tags");

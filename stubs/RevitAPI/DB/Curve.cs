@@ -15,7 +15,7 @@ namespace Autodesk.Revit.DB
             var d = P1 - P0;
             var t = d.DotProduct(d) == 0 ? 0 : System.Math.Max(0, System.Math.Min(1, (point - P0).DotProduct(d) / d.DotProduct(d)));
             var p = P0 + d * t;
-            return new IntersectionResult(p, p.DistanceTo(point));
+            return new IntersectionResult(p);
         }
     }
 }

@@ -14,6 +14,7 @@ namespace Autodesk.Revit.DB
         internal readonly SortedDictionary<long, Element> Elements = new SortedDictionary<long, Element>();
         internal readonly Queue<XElement> Picks = new Queue<XElement>();
         internal Transaction OpenTransaction;
+        long LastId;
         internal XElement Original;
         internal XElement Extra = new XElement("extra");
         public Document(ApplicationServices.Application application) { Application = application; }
@@ -192,13 +193,13 @@ namespace Autodesk.Revit.DB
             foreach (var v in options.Views.Select(GetElement).OfType<View>())
             {
                 var kind = System.Text.RegularExpressions.Regex.Replace(v.ViewType == ViewType.DrawingSheet ? "Sheet" : v.ViewType.ToString(), "(?<=[a-z])(?=[A-Z])", " ");
-                var file = options.FilePath + " - " + kind + " - " + ((v as ViewSheet)?.SheetNumber + " - " ?? "") + v.Name.Replace(".", "-").Replace("*", "-") + ".png";
+                var file = options.FilePath + " - " + kind + " - " + (v is ViewSheet sheet ? sheet.SheetNumber + " - " : "") + v.Name.Replace(".", "-").Replace("*", "-") + ".png";
                 using (var bmp = new System.Drawing.Bitmap(options.PixelSize, options.PixelSize * 3 / 4))
                 using (var g = System.Drawing.Graphics.FromImage(bmp))
                 {
                     g.Clear(System.Drawing.Color.White);
                     g.DrawString(v.Name, System.Drawing.SystemFonts.DefaultFont, System.Drawing.Brushes.Black, 10, 10);
-                    bmp.Save(file, System.Drawing.Imaging.ImageFormat.Png);
+                    using (var png = File.Create(file)) bmp.Save(png, System.Drawing.Imaging.ImageFormat.Png);
                 }
                 Console.WriteLine("Exported image: " + file);
             }
@@ -216,7 +217,9 @@ namespace Autodesk.Revit.DB
         {
             CheckModifiable();
             e.Document = this;
-            e.Id = new ElementId(Elements.Count == 0 ? 1 : Elements.Keys.Max() + 1);
+            // As the host, an id is never given twice, not even the id of a deleted element.
+            LastId = Math.Max(LastId, Elements.Count == 0 ? 0 : Elements.Keys.Max());
+            e.Id = new ElementId(++LastId);
             e.Bic = category;
             e.name = name ?? "";
             Elements[e.Id.Value] = e;
@@ -279,6 +282,7 @@ namespace Autodesk.Revit.DB
                 Elements[e.Id.Value] = e;
             }
             foreach (var p in root.Elements("pick")) Picks.Enqueue(p);
+            LastId = Elements.Count == 0 ? 0 : Elements.Keys.Max();
         }
         static Type ClassOf(string name)
         {

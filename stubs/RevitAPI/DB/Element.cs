@@ -14,7 +14,8 @@ namespace Autodesk.Revit.DB
         internal string name = "";
         public virtual string Name { get => name; set { Document?.CheckModifiable(); name = value; } }
         internal BuiltInCategory Bic = BuiltInCategory.INVALID;
-        public Category Category => Bic == BuiltInCategory.INVALID ? null : new Category(Bic);
+        /// <summary>An import's category is named after its file: a model-file value ("categoryName").</summary>
+        public Category Category => Get("categoryName") is string n ? new Category(Bic) { Named = n } : Bic == BuiltInCategory.INVALID ? null : new Category(Bic);
         internal ElementId TypeIdValue = ElementId.InvalidElementId;
         public ElementId GetTypeId() => TypeIdValue;
         public ElementId ChangeTypeId(ElementId typeId) { Document?.CheckModifiable(); TypeIdValue = typeId; return Id; }

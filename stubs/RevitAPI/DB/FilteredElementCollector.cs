@@ -16,7 +16,7 @@ namespace Autodesk.Revit.DB
             items = document.Elements.Values.Where(e => !(e is ElementType) && !(e is View) &&
                 (e.OwnerViewId == viewId || (e.OwnerViewId.Value == -1 && (view == null || view.LevelId.Value == -1 || e.LevelId == view.LevelId)))).ToList();
             // A schedule lists the elements of its category.
-            if (view is ViewSchedule schedule) items = items.Where(e => e.OwnerViewId.Value == -1 && e.Category?.Id == schedule.Definition.CategoryId).ToList();
+            if (view is ViewSchedule schedule) items = items.Where(e => e.OwnerViewId.Value == -1 && !(e is Family) && e.Category?.Id == schedule.Definition.CategoryId).ToList();
         }
         public FilteredElementCollector(Document document, ICollection<ElementId> elementIds) { items = elementIds.Select(document.GetElement).Where(e => e != null).ToList(); }
         FilteredElementCollector Where(Func<Element, bool> f) { items = items.Where(f).ToList(); return this; }

@@ -10,6 +10,7 @@ namespace Autodesk.Revit.DB
         {
             var target = document.GetElement(referenceToTag.LinkedElementId.Value == -1 ? referenceToTag.ElementId : referenceToTag.LinkedElementId)
                 ?? (document.GetElement(referenceToTag.ElementId) as RevitLinkInstance)?.GetLinkDocument()?.GetElement(referenceToTag.LinkedElementId);
+            if (target == null || target is IndependentTag) throw new Exceptions.ArgumentException("The reference can't be tagged.");
             var category = tagMode == TagMode.TM_ADDBY_MULTICATEGORY ? BuiltInCategory.OST_MultiCategoryTags : TagCategoryOf(target?.Bic ?? BuiltInCategory.INVALID);
             var type = document.Elements.Values.OfType<FamilySymbol>().FirstOrDefault(s => s.Bic == category);
             var tag = document.AddElement(new IndependentTag(), category, type?.Name ?? "Tag");

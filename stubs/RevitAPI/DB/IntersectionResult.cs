@@ -3,8 +3,7 @@ namespace Autodesk.Revit.DB
 {
     public class IntersectionResult
     {
-        internal IntersectionResult(XYZ point, double distance) { XYZPoint = point; Distance = distance; }
+        internal IntersectionResult(XYZ point) { XYZPoint = point; }
         public XYZ XYZPoint { get; }
-        public double Distance { get; }
     }
 }

@@ -6,6 +6,6 @@ namespace Autodesk.Revit.DB
         readonly Reference reference;
         internal ReferenceWithContext(Reference reference, double proximity) { this.reference = reference; Proximity = proximity; }
         public Reference GetReference() => reference;
-        public double Proximity { get; }
+        internal double Proximity { get; }
     }
 }

@@ -48,6 +48,7 @@ namespace Autodesk.Revit.DB
             var copy = Document.AddElement((View)System.Activator.CreateInstance(GetType(), true), Bic, Name + (dep ? " - Dependent " : " Copy ") + n);
             copy.Data = new System.Collections.Generic.Dictionary<string, string>(Data); copy.Data.Remove("primary");
             copy.LevelId = LevelId; copy.TypeIdValue = TypeIdValue; copy.Box = Box;
+            foreach (var p in Params) copy.AddParameter(p.Definition.Name, p.StorageType, p.RawValue, p.BuiltIn);
             if (dep) copy.Data["primary"] = Id.ToString();
             if (duplicateOption == ViewDuplicateOption.WithDetailing)
                 foreach (var e in Document.Elements.Values.Where(e => e.OwnerViewId == Id && !(e is Viewport)).ToList())

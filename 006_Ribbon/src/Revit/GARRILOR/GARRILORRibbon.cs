@@ -58,6 +58,17 @@ namespace Revit.GARRILOR
             new[] { "", "Settings", "Options", "2027Bridge.dll", "Revit.GARRILOR.RFOptions" },
             new[] { "GetUpdates", "Toolbox", "Get Updates", "2027Ribbon.dll", "Revit.GARRILOR.ManualUpdatesCheck" },
             new[] { "", "Export", "Create PDFs", "2027Ribbon.dll", "Revit.GARRILOR.CreatePDFsTool" },
+            new[] { "ElementTag", "Annotate", "Mech Hex Tag", "2027Bridge.dll", "Revit.GARRILOR.UpdateMultiTagMechHex" },
+            new[] { "ElementTag", "Annotate", "Mech Key Tag", "2027Bridge.dll", "Revit.GARRILOR.UpdateMultiTagMechKey" },
+            new[] { "ElementTag", "Annotate", "Light Tag 2", "2027Bridge.dll", "Revit.GARRILOR.UpdateMultiTagLight2" },
+            new[] { "ElementTag", "Annotate", "Light Tag 3", "2027Bridge.dll", "Revit.GARRILOR.UpdateMultiTagLight3" },
+            new[] { "ElementTag", "Annotate", "Light Type Switch Tag", "2027Bridge.dll", "Revit.GARRILOR.UpdateMultiTagLightTypeSwitch" },
+            new[] { "ElementTag", "Annotate", "Light Circuit Switch Tag", "2027Bridge.dll", "Revit.GARRILOR.UpdateMultiTagLightCktSwitch" },
+            new[] { "ElementTag", "Annotate", "Light Type Tag", "2027Bridge.dll", "Revit.GARRILOR.UpdateMultiTagLightType" },
+            new[] { "Circuiting", "Electrical", "Spare Rating Rename", "2027Bridge.dll", "Revit.GARRILOR.UpdateCktNameAndRating" },
+            new[] { "", "Project", "CAD Line Weight File", "2027Bridge.dll", "Revit.GARRILOR.UpdateCADLineWeightFile" },
+            new[] { "", "Toolbox", "Training Survey", "2027Bridge.dll", "Revit.GARRILOR.UpdateTrainingSurvey" },
+            new[] { "RayCastTools", "Modify", "Ray Cast Element Creator", "2027Bridge.dll", "Revit.GARRILOR.UpdateRaytraceElementCreatorSub" },
         };
 
         public Result OnStartup(UIControlledApplication application)

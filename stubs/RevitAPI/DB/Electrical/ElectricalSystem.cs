@@ -7,8 +7,8 @@ namespace Autodesk.Revit.DB.Electrical { public class ElectricalSystem : MEPSyst
         public override FamilyInstance BaseEquipment => System.Linq.Enumerable.FirstOrDefault(System.Linq.Enumerable.OfType<FamilyInstance>(Document.Elements.Values),
             e => e.Bic == BuiltInCategory.OST_ElectricalEquipment && (e.get_Parameter(BuiltInParameter.RBS_ELEC_PANEL_NAME)?.AsString() ?? e.Name) == PanelName);
         public string CircuitNumber => Get("circuit") ?? Name;
-        public string LoadName => Get("loadName") ?? "";
-        public double Rating => GetDouble("rating");
+        public string LoadName { get => Get("loadName") ?? ""; set => Set("loadName", value); }
+        public double Rating { get => GetDouble("rating"); set => Set("rating", value); }
         // The model file gives volts and volt-amperes; the API answers in internal units (x 10.76391).
         const double Internal = 10.76391;
         public ElectricalSystemType SystemType => System.Enum.TryParse(Get("systemType"), out ElectricalSystemType t) ? t : ElectricalSystemType.PowerCircuit;

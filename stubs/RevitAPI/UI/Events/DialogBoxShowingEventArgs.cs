@@ -6,7 +6,7 @@ namespace Autodesk.Revit.UI.Events
     {
         public DialogBoxShowingEventArgs(string dialogId) { DialogId = dialogId; }
         public string DialogId { get; }
-        public int OverrideResultValue { get; private set; }
-        public bool OverrideResult(int resultCode) { OverrideResultValue = resultCode; return true; }
+        /// <summary>The stand-in shows no host dialogs, so an answer has nothing to close.</summary>
+        public bool OverrideResult(int resultCode) => true;
     }
 }
