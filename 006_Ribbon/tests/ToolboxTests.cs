@@ -129,7 +129,7 @@ namespace Ribbon.Tests
             Assert.Contains("Hello from Test", output);
         }
 
-        [Fact(Skip = "002's CompilerRunner (CSharpRunner.vb) is not built yet: remove this Skip and 006_Ribbon/src/Pending002.cs when it is.")]
+        [Fact]
         public void RunCSCodeCompilesAndRunsTheFile()
         {
             var code = Host.Temp("Hello.cs", "using Autodesk.Revit.UI; public class RFToolsAutomation { public string Execute(string s, UIApplication app) { System.Console.WriteLine(\"C# says hello to \" + app.ActiveUIDocument.Document.Title); return s; } }");
