@@ -12,7 +12,9 @@ Public Class TrainingSurvey
     Public Function Execute(ByVal revit As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
         Dim Answer As String = InputBox("How useful was the training (1 to 5)? Add any comments after the number.", "Training Survey")
         If Answer = "" Then Return Result.Cancelled
-        FileRoutines.WriteorCreateLog(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\RFTools Files\TrainingSurvey.log", revit.Application.Application.Username & vbTab & Answer)
+        Dim LogFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\RFTools Files\"
+        FileIO.FileSystem.CreateDirectory(LogFolder)
+        FileRoutines.WriteorCreateLog(LogFolder & "TrainingSurvey.log", revit.Application.Application.Username & vbTab & Answer)
         MsgBox("Thank you for your answer.", MsgBoxStyle.ApplicationModal, "Training Survey")
         Return Result.Succeeded
     End Function

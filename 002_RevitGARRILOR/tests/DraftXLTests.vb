@@ -181,7 +181,7 @@ Public Class DraftXLTests
                        Find(F, "ExcelFileNameTextBox").Text = Xlsx
                        Find(F, "TextBoxSearch").Text = "TOT"
                    End Sub,
-            Sub(F) F.Refresh(),
+            Sub(F) F.Refresh(), Sub(F) F.Refresh(), Sub(F) F.Refresh(),
             Sub(F) Listed = CType(Find(F, "ListBox1"), ListBox).Items.Cast(Of String)().ToArray())
         Assert.Equal("Totals", Listed.Single().Substring(1))
     End Sub

@@ -16,6 +16,7 @@ Public Class PSchedTests
     Private Shared Function Run(Model As String, ParamArray Steps() As Action(Of Form, String)) As String
         Dim Folder = PLinkTests.CopyFolder("PSched")
         Dim Ini = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\RFTools Files\RFSettings.ini"
+        Directory.CreateDirectory(Path.GetDirectoryName(Ini.Replace("\", "/")))
         Revit.GARRILOR.FileRoutines.WriteorCreateValueAndIni(Ini, "ParameterSchedulerTemplatePath", Folder & "\Templates.rfps")
         Dim Pending As New Queue(Of Action(Of Form, String))(Steps)
         Dim Pump As Action(Of Form) = Sub(F) If Pending.Count > 0 AndAlso Not Environment.StackTrace.Contains("_Load") Then Pending.Dequeue()(F, Folder)
