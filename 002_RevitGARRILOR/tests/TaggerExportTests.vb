@@ -131,4 +131,111 @@ Public Class TaggerExportTests
         End Using
         Assert.Contains("Power Plan", File.ReadAllText(Pdf))
     End Sub
+    Private Const Receptacle2 = "<element id=""52"" class=""FamilyInstance"" category=""OST_ElectricalFixtures"" name=""Duplex Receptacle"" type=""50"" level=""10""><point xyz=""15,2,1.5"" /><box min=""14.8,1.8,1.3"" max=""15.2,2.2,1.7"" /></element>"
+
+    ''' <summary>Element Tagger on Tower (plus these elements) with electrical fixture tags: Setup sets the form, then Apply. Gives output and model.</summary>
+    Private Shared Function Tag(Extra As String, Setup As Action(Of Form), ParamArray Dialogs() As Action(Of Form)) As String
+        Dim Model = CopyModels("Tower.rvt", "Arch.rvt")
+        File.WriteAllText(Model, File.ReadAllText(Model).Replace("</model>", Extra & "</model>"))
+        Dim First As Action(Of Form) = Sub(F)
+                                            Type(F, "ComboBoxCategory", "Electrical Fixture Tags")
+                                            Setup(F)
+                                            Click(F, "ButtonApplyTags")
+                                        End Sub
+        Dim Output = Drive(Model, "Element Tagger", Dialogs.Prepend(First).ToArray())
+        Return Output & File.ReadAllText(Model)
+    End Function
+
+    ''' <summary>Types into the controls: pairs of name and text.</summary>
+    Private Shared Sub Type(F As Form, ParamArray Pairs() As String)
+        For i = 0 To Pairs.Length - 1 Step 2
+            F.Controls.Find(Pairs(i), True)(0).Text = Pairs(i + 1)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ElementTaggerTagsTheElementsOfSeveralViews()
+        Dim Result = Tag("", Sub(F) Click(F, "RadioButtonSelectMultipleViews", "RadioButtonAllElements"),
+                         Sub(D)
+                             Dim Views = CType(D.Controls.Find("ViewTemplateListBox", True)(0), ListBox)
+                             Views.SelectedItems.Add("Level 1 Power Plan") : Views.SelectedItems.Add("Coordination")
+                             Click(D, "OKButton")
+                         End Sub)
+        Assert.Matches("type=""46"" view=""20""[^>]*tagged=""51""", Result)
+        Assert.Matches("type=""46"" view=""22""[^>]*tagged=""51""", Result)
+    End Sub
+
+    <Fact>
+    Public Sub ElementTaggerTagsTheWindowsOfTheLink()
+        Dim Result = Tag("<element id=""94"" class=""Family"" category=""OST_WindowTags"" name=""Window Tag"" /><element id=""95"" class=""FamilySymbol"" category=""OST_WindowTags"" name=""Standard"" familyName=""Window Tag"" />",
+                         Sub(F)
+                             Type(F, "ComboBoxCategory", "Window Tags")
+                             Click(F, "RadioButtonAllInView", "RadioButtonAllElements", "CheckBoxIncludeLinks")
+                         End Sub)
+        Assert.Matches("category=""OST_WindowTags"" name=""Standard"" type=""95"" view=""20""[^>]*tagged=""91:55""", Result)
+    End Sub
+
+    <Fact>
+    Public Sub ElementTaggerTagsOnlyTheUntaggedElements()
+        Dim Result = Tag(Receptacle2 & "<element id=""96"" class=""FamilySymbol"" category=""OST_ElectricalFixtureTags"" name=""Wide"" familyName=""Electrical Fixture Tag"" /><element id=""93"" class=""IndependentTag"" category=""OST_ElectricalFixtureTags"" name=""Wide"" type=""96"" view=""20"" tagged=""51""><point xyz=""9,9,0"" /></element>",
+                         Sub(F) Click(F, "RadioButtonAllElements", "CheckBoxOnlyUntagged"))
+        Assert.Matches("type=""46""[^>]*tagged=""52""", Result)
+        Assert.DoesNotMatch("type=""46""[^>]*tagged=""51""", Result)
+    End Sub
+
+    <Fact>
+    Public Sub ElementTaggerScalesTheOffsetByTheViewScale()
+        Dim Result = Tag("", Sub(F)
+                                 Type(F, "ComboBoxOffsetFrom", "Family Insertion", "ComboBoxUnits", "ft", "TextBoxOffsetX", "4")
+                                 Click(F, "CheckBoxScale")
+                                 Type(F, "TextBoxBaseScale", "96")
+                             End Sub)
+        Assert.Matches("tagged=""51""[^>]*>\s*<point xyz=""7,2,", Result)
+    End Sub
+
+    <Fact>
+    Public Sub ElementTaggerGivesTheTagAFreeEndLeader()
+        Dim Result = Tag("", Sub(F) Click(F, "CheckBoxLeader", "RadioButtonFreeEnd"))
+        Assert.Matches("tagged=""51""[^>]*leader=""true""[^>]*leaderEnd=""Free""", Result)
+    End Sub
+
+    <Fact>
+    Public Sub ElementTaggerTagsOnlyTheElementsMeetingTheCondition()
+        Dim Result = Tag(Receptacle2, Sub(F)
+                                          Click(F, "RadioButtonAllElements", "CheckBoxOnlyTagIf")
+                                          Type(F, "TextBoxParam1", "Location.X", "ComboBoxCompareOperator1", "is greater than", "TextBoxValueToCheck1", "10")
+                                      End Sub)
+        Assert.Matches("type=""46""[^>]*tagged=""52""", Result)
+        Assert.DoesNotMatch("type=""46""[^>]*tagged=""51""", Result)
+    End Sub
+
+    <Fact>
+    Public Sub ElementTaggerRenamesAndDeletesAPresetTag()
+        Dim Model As String = Nothing, Presets As String = Nothing, Renamed As String = Nothing
+        Run("Element Tagger", Model,
+            Sub(F)
+                Presets = F.Controls.Find("CurrentTemplateFileBox", True)(0).Text
+                Dim List = CType(F.Controls.Find("ListBoxPresets", True)(0), ListBox)
+                List.ClearSelected() : List.SelectedItem = "Electrical Fixtures"
+                Click(F, "RenameButton")
+            End Sub,
+            Sub(D)
+                Type(D, "ComboBoxPreset", "Renamed", "TextBoxTagDescription", "Right")
+                Click(D, "OKButton")
+            End Sub,
+            Sub(F)
+                Renamed = File.ReadAllText(Presets)
+                Click(F, "DeleteFromSourceButton")
+            End Sub)
+        Assert.Contains("TagPreset" & vbTab & "Renamed" & vbTab & "Right" & vbTab, Renamed)
+        Assert.DoesNotContain("Renamed", File.ReadAllText(Presets))
+    End Sub
+
+    <Fact>
+    Public Sub ElementTaggerBrowsesToAnotherPresetsFile()
+        Dim Model As String = Nothing, Other = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".txt")
+        Run("Element Tagger", Model, Sub(F) Click(F, "TemplateBrowseButton"), Sub(D) PLinkTests.ChooseFile(D, Other))
+        Assert.True(File.Exists(Other))
+        Assert.Contains(Other, File.ReadAllText(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files", "RFSettings.ini")))
+    End Sub
 End Class

@@ -51,6 +51,7 @@ namespace Autodesk.Revit.DB
         OST_VolumeOfInterest = -2000045,
         OST_Walls = -2000046,
         OST_Windows = -2000047,
+        OST_WindowTags = -2000450,
         OST_Wire = -2000048,
         OST_TextNotes = -2000300,
         OST_MultiCategoryTags = -2000301,
