@@ -61,6 +61,8 @@ namespace Ribbon.Tests
         /// then, if given, what the user does next (an event raised after it).</summary>
         public static string Click(string model, ButtonDefinition button, IExternalEventHandler then = null) => Window(model, app =>
         {
+            // As the click: the licence check first (3 stops it).
+            if (Mac2.get_status((int.Parse(app.Application.VersionNumber) - 2000).ToString(), false) == 3) return;
             GARRILORRibbon.Current.ToolboxHandler.ReceivedRFCustomToolboxEventData = button;
             GARRILORRibbon.Current.GettingAnEventFromRFCustomToolbox.Raise();
             if (then != null) ExternalEvent.Create(then).Raise();
