@@ -35,7 +35,7 @@ Public Class CSRunner : Implements Autodesk.Revit.UI.IExternalCommand
                      Implements IExternalCommand.Execute
 
         ' Focus is put on the open-path button before the form is shown modally.
-        Dim MyCSRunnerForm As New CSharpRunner(revit, "JalvoZo")
+        Dim MyCSRunnerForm As New CSharpRunner(revit, "RFProjects")
         MyCSRunnerForm.OpenCSPathButton.Select()
         MyCSRunnerForm.ShowDialog()
         ' Runs only after ShowDialog returns, so it reads the form's fields once the user has
@@ -52,7 +52,7 @@ Public Class CSRunner : Implements Autodesk.Revit.UI.IExternalCommand
     Public Sub ExecuteCustomToolbox(ByVal Message As String, ByVal revitUIApp As UIApplication)
         If Message.Contains("RFCustomToolbox") Then
             If Message.Contains(Process.GetCurrentProcess.Id.ToString()) Then
-                Dim MyCSRunnerForm As New CSharpRunner(revitUIApp, "JalvoZo")
+                Dim MyCSRunnerForm As New CSharpRunner(revitUIApp, "RFProjects")
                 MyCSRunnerForm.OpenCSPathButton.Select()
                 MyCSRunnerForm.ShowDialog()
                 Call CSRunnerNextTasks(MyCSRunnerForm, revitUIApp)
