@@ -10,6 +10,8 @@ Public Class RemoveFromCkt
     Implements IExternalCommand
 
     Public Function Execute(ByVal revit As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
+        ' The toolbox checks the licence before it calls ExecuteCustomToolbox; the External Tools entry checks it here.
+        If GetInquiry() = 3 Then Return Result.Cancelled
         RemoveSelection(revit.Application)
         Return Result.Succeeded
     End Function

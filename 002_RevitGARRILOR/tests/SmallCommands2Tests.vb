@@ -116,6 +116,20 @@ Public Class SmallCommands2Tests
     End Sub
 
     <Fact>
+    Public Sub RemoveFromCircuitStopsAtTheLicenceFormOnABadVersion()
+        Dim file = Model("Electrical.xml"), status = GetType(Revit.GARRILOR.Mac2).GetField("status", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        status.SetValue(Nothing, 3)
+        Try
+            Dim output = RunHost(file, "Remove From Circuit")
+            Assert.Contains("[License Information]", output)
+            Assert.Contains("Remove From Circuit: Cancelled", output)
+        Finally
+            status.SetValue(Nothing, 2)
+        End Try
+        Assert.Contains("elements=""51,52""", IO.File.ReadAllText(file))
+    End Sub
+
+    <Fact>
     Public Sub RayCastElementCreatorOpensTheWindowCopy()
         Assert.Contains("[Ray Cast Window Copy]", RunHost(Model("Tags.xml"), "Ray Cast Element Creator"))
     End Sub

@@ -13,6 +13,8 @@ namespace Revit.GARRILOR
     {
         public Result Execute(ExternalCommandData revit, ref string message, ElementSet elements)
         {
+            // The toolbox checks the licence before it calls ExecuteCustomToolbox; the button checks it here.
+            if (FileRoutines.GetInquiry() == 3) return Result.Cancelled;
             ExecuteCustomToolbox("RFProjects", revit.Application);
             return Result.Succeeded;
         }
