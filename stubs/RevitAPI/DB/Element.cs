@@ -18,7 +18,13 @@ namespace Autodesk.Revit.DB
         public Category Category => Get("categoryName") is string n ? new Category(Bic) { Named = n } : Bic == BuiltInCategory.INVALID ? null : new Category(Bic);
         internal ElementId TypeIdValue = ElementId.InvalidElementId;
         public ElementId GetTypeId() => TypeIdValue;
-        public ElementId ChangeTypeId(ElementId typeId) { Document?.CheckModifiable(); TypeIdValue = typeId; return Id; }
+        /// <summary>An element named after its type (an instance, a tag) takes the new type's name.</summary>
+        public ElementId ChangeTypeId(ElementId typeId)
+        {
+            Document?.CheckModifiable();
+            if (Document?.GetElement(TypeIdValue)?.name == name) name = Document.GetElement(typeId)?.name ?? name;
+            TypeIdValue = typeId; return Id;
+        }
         public ElementId LevelId { get; internal set; } = ElementId.InvalidElementId;
         public ElementId OwnerViewId { get; internal set; } = ElementId.InvalidElementId;
         public bool Pinned { get; set; }
