@@ -129,6 +129,16 @@ Public Class SmallCommands2Tests
         Assert.Contains("name=""3"" panel=""LP-1"" circuit=""3"" voltage=""120"" rating=""20"" poles=""1"" elements=""""", saved)
     End Sub
 
+    ''' <summary>The tag is made 2.1 ft below the fixture with the chosen type, then moved by what its box says.</summary>
+    <Fact>
+    Public Sub FixtureCircuitTaggerPlacesTheChosenTagByItsBox()
+        Dim file = Model("Electrical.xml", "</model>", "<element id=""45"" class=""Family"" category=""OST_ElectricalFixtureTags"" name=""Electrical Fixture Tag"" />" &
+                         "<element id=""46"" class=""FamilySymbol"" category=""OST_ElectricalFixtureTags"" name=""Panel"" familyName=""Electrical Fixture Tag"" />" &
+                         "<element id=""47"" class=""FamilySymbol"" category=""OST_ElectricalFixtureTags"" name=""Circuit"" familyName=""Electrical Fixture Tag"" /></model>")
+        Run(file, "Fixture Circuit Tagger", "Place Tags")
+        Assert.Matches("name=""Circuit"" type=""47"" view=""20"" tagged=""51""[^>]*>\s*<point xyz=""4.83380481481481,-1.2443865,3"" />", IO.File.ReadAllText(file))
+    End Sub
+
     <Fact>
     Public Sub OpenSelectedLinkFindsTheLinkByTheImportsCategoryName()
         Dim dwg = Path.Combine(Path.GetTempPath(), "Site.dwg")

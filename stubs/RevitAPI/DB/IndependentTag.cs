@@ -1,5 +1,6 @@
 // Stand-in for the host API's IndependentTag: a tag in a view, of the tag category of what it tags ("tagged": the
-// element's id, or "link:element" for an element of a link), with its type, leader and orientation.
+// element's id, or "link:element" for an element of a link), with its type, leader and orientation; its box is
+// around its head: 3/32" text on the sheet, at the view's scale.
 using System.Collections.Generic;
 using System.Linq;
 namespace Autodesk.Revit.DB
@@ -17,6 +18,8 @@ namespace Autodesk.Revit.DB
             tag.TypeIdValue = type?.Id ?? ElementId.InvalidElementId;
             tag.OwnerViewId = ownerDBViewId;
             tag.location = new LocationPoint(pnt) { Owner = tag };
+            var half = new XYZ(1, 1, 0) * (((document.GetElement(ownerDBViewId) as View)?.Scale ?? 1) / 256.0);
+            tag.Box = new BoundingBoxXYZ { Min = pnt - half, Max = pnt + half };
             tag.Data["tagged"] = referenceToTag.LinkedElementId.Value == -1 ? referenceToTag.ElementId.ToString() : referenceToTag.ElementId + ":" + referenceToTag.LinkedElementId;
             tag.Data["orientation"] = tagOrientation.ToString();
             tag.HasLeader = addLeader;
