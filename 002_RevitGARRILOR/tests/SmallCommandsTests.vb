@@ -145,9 +145,12 @@ Public Class SmallCommandsTests
     Public Sub PowerSuiteExportsCircuitsAndPanels()
         Dim folder As String = Nothing
         Directory.CreateDirectory("C:/Revit/Common")
-        Dim output = RunHost(ModelInFolder(folder), "Power Suite")
+        Dim model = ModelInFolder(folder)
+        File.WriteAllText(model, File.ReadAllText(model).Replace("<point xyz=""5,0.5,1.5"" />", "<point xyz=""5,0.5,1.5"" /><param name=""Mark"" storage=""String"" bip=""ALL_MODEL_MARK"">R7</param><param name=""Export For Calc"" storage=""Integer"">1</param>"))
+        Dim output = RunHost(model, "Power Suite")
         Assert.Contains("[2027AddIns] Could not find the database on your computer or the network drive.", output)
         Assert.Contains("LP-1" & vbTab & "1" & vbTab & "120" & vbTab & "20", File.ReadAllText("C:/Revit/Common/RevitCircuits.dat"))
+        Assert.Contains(vbLf & "-R7" & vbTab, File.ReadAllText("C:/Revit/Common/RevitPanels.dat"))
     End Sub
 
     <Fact>
