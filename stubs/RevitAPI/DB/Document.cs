@@ -92,9 +92,8 @@ namespace Autodesk.Revit.DB
         public FamilyManager FamilyManager => IsFamilyDocument ? new FamilyManager(this) : null;
         public BindingMap ParameterBindings => new BindingMap(this);
         public Settings Settings => new Settings(this);
-        /// <summary>The project information element; made (outside any transaction, as the host has it) when the model file has none.</summary>
-        public ProjectInfo ProjectInformation => Elements.Values.OfType<ProjectInfo>().FirstOrDefault() ?? (ProjectInfo)(Elements[Elements.Count == 0 ? 1 : Elements.Keys.Max() + 1] =
-            new ProjectInfo { Document = this, Id = new ElementId(Elements.Count == 0 ? 1 : Elements.Keys.Max() + 1), Bic = BuiltInCategory.OST_ProjectInformation, name = "Project Information" });
+        /// <summary>The project information element (every model has one: see Load).</summary>
+        public ProjectInfo ProjectInformation => Elements.Values.OfType<ProjectInfo>().FirstOrDefault();
         static bool Holds(Element e, XYZ p) => p != null && e.Box != null && e.Box.Min.X <= p.X && p.X <= e.Box.Max.X && e.Box.Min.Y <= p.Y && p.Y <= e.Box.Max.Y && e.Box.Min.Z <= p.Z && p.Z <= e.Box.Max.Z;
         public Architecture.Room GetRoomAtPoint(XYZ point, Phase phase = null) => Elements.Values.OfType<Architecture.Room>().FirstOrDefault(r => Holds(r, point));
         public Mechanical.Space GetSpaceAtPoint(XYZ point, Phase phase = null) => Elements.Values.OfType<Mechanical.Space>().FirstOrDefault(r => Holds(r, point));
@@ -238,6 +237,9 @@ namespace Autodesk.Revit.DB
         {
             var doc = new Document(app) { ModelFile = Path.GetFullPath(file) };
             doc.Read(XElement.Load(file));
+            // A model file without project information gets it as it is opened, under the lowest free id.
+            var free = Enumerable.Range(1, int.MaxValue).First(i => !doc.Elements.ContainsKey(i));
+            if (doc.ProjectInformation == null) doc.Elements[free] = new ProjectInfo { Document = doc, Id = new ElementId(free), Bic = BuiltInCategory.OST_ProjectInformation, name = "Project Information" };
             doc.Original = doc.ToXml();
             return doc;
         }

@@ -1,5 +1,5 @@
-// Stand-in for the host API's ProjectInfo: the project information element (made on first use when the model
-// file has none).
+// Stand-in for the host API's ProjectInfo: the project information element (made when a model file that has none
+// is opened).
 namespace Autodesk.Revit.DB
 {
     public class ProjectInfo : Element
