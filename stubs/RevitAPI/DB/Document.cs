@@ -279,6 +279,7 @@ namespace Autodesk.Revit.DB
                     var guid = (string)p.Attribute("guid");
                     if (guid != null) { prm.IsShared = true; prm.GUID = new Guid(guid); }
                 }
+                (e as ViewSheet)?.AddDefaults();
                 Elements[e.Id.Value] = e;
             }
             foreach (var p in root.Elements("pick")) Picks.Enqueue(p);

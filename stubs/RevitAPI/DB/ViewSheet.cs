@@ -16,9 +16,12 @@ namespace Autodesk.Revit.DB
             s.Bic = BuiltInCategory.OST_Sheets; s.Data.Remove("scale");
             var n = 1; while (document.Elements.Values.OfType<ViewSheet>().Any(v => v.SheetNumber == n.ToString())) n++;
             s.Data["number"] = n.ToString();
+            s.AddDefaults();
             s.AddTitleBlock(titleBlockTypeId);
             return s;
         }
+        /// <summary>Every sheet of the host has "Appears In Sheet List" (Yes unless set), named in the model file or not.</summary>
+        internal void AddDefaults() { if (get_Parameter(BuiltInParameter.SHEET_LOCKED) == null) AddParameter("Appears In Sheet List", StorageType.Integer, 1, BuiltInParameter.SHEET_LOCKED); }
         public static ViewSheet CreatePlaceholder(Document document) { var s = Create(document, ElementId.InvalidElementId); s.Data["placeholder"] = "true"; return s; }
         public bool IsPlaceholder => Get("placeholder") == "true";
         public void ConvertToRealSheet(ElementId titleBlockTypeId) { Document.CheckModifiable(); Data.Remove("placeholder"); AddTitleBlock(titleBlockTypeId); }
