@@ -104,6 +104,20 @@ Public Class ProjectSetupTests
     End Sub
 
     <Fact>
+    Public Sub SheetsWhoseNumberIsInUseAreNotCreated()
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 1
+                             Using Book As New XLWorkbook(CStr(Find(F, "SelectedTemplateTextBox").Text).Replace("\", "/"))
+                                 Book.Worksheet("Sheet1").Cell("K5").Value = "M101"
+                                 Book.Save()
+                             End Using
+                             Click(F, "ReloadListsButton", "CreateViewsSheetsButton")
+                         End Sub)
+        Assert.Matches("\[Sheet Creation\] The following sheets were not created because they either already exist[^\[]*Sheet M101", Output)
+        Assert.Single(Text.RegularExpressions.Regex.Matches(Output, "number=""M101"""))
+    End Sub
+
+    <Fact>
     Public Sub SheetsOfTheLinkedModel()
         Dim Output = Run(Sub(F)
                              Find(F, "TabControl1").SelectedIndex = 1
