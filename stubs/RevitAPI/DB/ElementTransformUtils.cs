@@ -44,17 +44,26 @@ namespace Autodesk.Revit.DB
             var taken = sources.Where(s => Same(s) != null).Select(s => s.Id).ToList();
             if (taken.Count > 0 && options?.Handler?.OnDuplicateTypeNamesFound(new DuplicateTypeNamesHandlerArgs(taken)) == DuplicateTypeAction.Abort)
                 throw new Exceptions.OperationCanceledException();
-            var copies = new List<ElementId>();
+            var copies = new List<ElementId>(); var map = new Dictionary<ElementId, ElementId>();
             foreach (var s in sources)
             {
-                if (Same(s) is Element kept) { copies.Add(kept.Id); continue; }
-                var c = destinationDocument.AddElement((Element)Activator.CreateInstance(s.GetType(), true), s.Bic, s.name);
+                if (Same(s) is Element kept) { copies.Add(map[s.Id] = kept.Id); continue; }
+                // A view's name is unique in the host: a name the model has gets the first free number after it ("Detail1").
+                var name = s.name; for (int n = 1; s is View && !(s is ViewSheet) && destinationDocument.Elements.Values.Any(v => v is View && v.name == name); n++) name = s.name + n;
+                var c = destinationDocument.AddElement((Element)Activator.CreateInstance(s.GetType(), true), s.Bic, name);
                 c.Data = new Dictionary<string, string>(s.Data);
                 c.Box = s.Box;
                 if (s.location is LocationPoint lp) c.location = new LocationPoint(lp.Point) { Owner = c, Rotation = lp.Rotation };
                 if (s.location is LocationCurve lc) c.location = new LocationCurve(lc.Curve) { Owner = c };
                 foreach (var p in s.Params) c.AddParameter(p.Definition.Name, p.StorageType, p.RawValue, p.BuiltIn);
-                copies.Add(c.Id);
+                copies.Add(map[s.Id] = c.Id);
+            }
+            // A sheet copied with views placed on it brings their viewports, placing the copies.
+            foreach (var vp in sourceDocument.Elements.Values.OfType<Viewport>().Where(v => map.ContainsKey(v.SheetId) && map.ContainsKey(v.ViewId)).ToList())
+            {
+                var c = destinationDocument.AddElement(new Viewport(), vp.Bic, destinationDocument.GetElement(map[vp.ViewId]).name);
+                c.Data = new Dictionary<string, string>(vp.Data) { ["viewId"] = map[vp.ViewId].ToString() };
+                c.OwnerViewId = map[vp.SheetId];
             }
             return copies;
         }
