@@ -1810,6 +1810,8 @@ Public Class QuickClashOptions
         Dim TempHTMLstring As String = GenerateHTMLFromCurrentClashes()
         Dim NewForm As New ReportViewer(TempHTMLstring, MyApp)
         NewForm.Text = "RF Display Clashes Detailed Results"
+        ' 004's own viewer has none of 002's QAQC controls (the model box, its label and Hide Items With No Issues).
+        For Each Box As String In {"MechModelComboBox", "Label2", "CheckBoxHideNonIssues"} : NewForm.Controls(Box).Visible = False : Next
         ' The button is the viewer's own (Friend in 2027AddIns), so it is reached through the form's controls.
         If NumberOfSheetsInReport > 0 Then
             If NumberOfSheetsInReport = 1 Then
