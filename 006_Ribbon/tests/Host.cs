@@ -1,4 +1,5 @@
 using System;
+using System.Diagnostics;
 using System.IO;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.UI;
@@ -67,6 +68,21 @@ namespace Ribbon.Tests
             GARRILORRibbon.Current.GettingAnEventFromRFCustomToolbox.Raise();
             if (then != null) ExternalEvent.Create(then).Raise();
         });
+
+        /// <summary>Starts the host as a user would, in a process of its own with the Documents folder given (the task
+        /// runner ends the process it runs in); gives what it printed.</summary>
+        public static string Start(string documents, string model, string button = "")
+        {
+            var start = new ProcessStartInfo("mono", $"RevitHost.exe \"{model}\" {button}") { WorkingDirectory = Out, UseShellExecute = false, RedirectStandardOutput = true };
+            start.EnvironmentVariables["HOME"] = documents;
+            start.EnvironmentVariables["RFHOST_AUTOCLOSE"] = "1";
+            using (var host = Process.Start(start))
+            {
+                var output = host.StandardOutput.ReadToEnd();
+                host.WaitForExit();
+                return output;
+            }
+        }
 
         /// <summary>Runs with the shell stand-in (stubs/Shell) on the path; gives what it was asked to open.</summary>
         public static string Opened(Func<string> run)

@@ -60,5 +60,40 @@ namespace Ribbon.Tests
             Assert.Contains("First Floor, Second Floor", File.ReadAllText(folder + "Tower.pdf"));
             Assert.Contains("% Second Floor", File.ReadAllText(folder + "A102 - Second Floor.pdf"));
         }
+
+        [Fact]
+        public void ATaskListWaitingAtStartUpIsRunByTheTaskRunner()
+        {
+            // As RF Automator leaves it: a header and a task line (model, its path, host version, GUIDs, tool "Open", ... flags).
+            var documents = Path.GetDirectoryName(Host.Temp("x"));
+            var tasks = Path.Combine(documents, "RFTools Files", "JalbeNix", "JalbeNixTaskList.txt");
+            Directory.CreateDirectory(Path.GetDirectoryName(tasks));
+            File.WriteAllLines(tasks, new[] { "ModelName\tCentralPath", string.Join("\t", "Tower", Host.Model(""), "2027", "", "", "Open", "", "", "", "me", "0", "", "0", "0", "", "") }, System.Text.Encoding.Unicode);
+            Host.Start(documents, Host.Model(""));
+            Assert.Contains("COMPLETED TASK]\tTower", File.ReadAllText(Directory.GetFiles(Path.Combine(documents, "RFTools Files", "JalbeNix", "Logs"))[0]));
+            Assert.Equal(new[] { "ModelName\tCentralPath" }, File.ReadAllLines(tasks));
+        }
+
+        [Fact]
+        public void TheNetworkSettingsFileSetsTheRibbonWhenSwitchedOn()
+        {
+            var network = Host.Temp("RFSettings.ini", "[ShowButton_DraftXL]=False\r\n[ToolBarName]=Net Tools\r\n");
+            var documents = Path.GetDirectoryName(Host.Temp("x"));
+            Directory.CreateDirectory(Path.Combine(documents, "RFTools Files"));
+            File.WriteAllText(Path.Combine(documents, "RFTools Files", "RFSettings.ini"), "[UseNetworkSettings]=True\r\n[NetworkSettingsFilePath]=" + network + "\r\n");
+            var ribbon = Host.Start(documents, Host.Model(""));
+            Assert.Contains("Tab: Net Tools", ribbon);
+            Assert.DoesNotContain("DraftXL", ribbon);
+        }
+
+        [Fact]
+        public void ProjectFolderButtonRunsWhatTheExternalToolsEntryRuns()
+        {
+            var model = Host.Model("");
+            File.WriteAllText(model, File.ReadAllText(model).Replace("<model ", $"<model path=\"{Path.GetDirectoryName(model)}/Tower.rvt\" "));
+            var tool = Host.Run(model, "Open Project Folder");
+            var outcome = tool.Substring(tool.IndexOf("Open Project Folder: ") + 5).Split('\n')[0];
+            Assert.Contains(outcome, Host.Run(model, "Project Folder"));
+        }
     }
 }

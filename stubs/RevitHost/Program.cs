@@ -1,6 +1,7 @@
 // Stand-in for the CAD host program: `mono RevitHost.exe MODEL.xml [BUTTON]` opens the model, reads the add-in
-// manifest beside it (LorvoVex2027.addin), starts the add-in, then runs the named ribbon button or external tool
-// (or lists them all), runs the external events raised meanwhile, and saves the model back, printing what changed.
+// manifest beside it (LorvoVex2027.addin), starts the add-in and tells it the application is initialized, then runs the
+// named ribbon button or external tool (or lists them all), runs the external events raised meanwhile (also those raised
+// at start-up with no button), and saves the model back, printing what changed.
 // With RFHOST_AUTOCLOSE=1 (or Program.AutoClose) every dialog the tools open is printed and closed, as a user
 // dismissing it would.
 using System;
@@ -53,25 +54,29 @@ namespace RevitHost
             uica.ControlledApplication.RaiseApplicationInitialized();
 
             var buttons = uica.Panels.SelectMany(p => p.Buttons.Select(b => new { p, b })).ToList();
+            Timer closer = null;
+            if (AutoClose) { closer = new Timer { Interval = 200 }; closer.Tick += (s, e) => CloseDialogs(); closer.Start(); }
+            Result result = Result.Succeeded;
             if (button == null)
             {
                 foreach (var tab in uica.Tabs) Console.WriteLine("Tab: " + tab);
                 foreach (var g in buttons.GroupBy(x => x.p)) Console.WriteLine($"  Panel {g.Key.Name}: " + string.Join(" | ", g.Select(x => x.b.ItemText)));
                 foreach (var t in tools) Console.WriteLine("External Tools: " + t.Text);
-                return 0;
+                // With no button pressed, only what the add-ins raised at start-up runs.
+                if (ExternalEvent.Raised.Count == 0) { closer?.Stop(); return 0; }
             }
-            var found = buttons.Where(x => x.b.ItemText == button || x.b.Name == button).Select(x => new Command { Text = x.b.ItemText, Assembly = x.b.AssemblyName, Class = x.b.ClassName }).FirstOrDefault()
-                        ?? tools.FirstOrDefault(t => t.Text == button);
-            if (found == null) { Console.WriteLine("No button or external tool named " + button); return 2; }
+            else
+            {
+                var found = buttons.Where(x => x.b.ItemText == button || x.b.Name == button).Select(x => new Command { Text = x.b.ItemText, Assembly = x.b.AssemblyName, Class = x.b.ClassName }).FirstOrDefault()
+                            ?? tools.FirstOrDefault(t => t.Text == button);
+                if (found == null) { closer?.Stop(); Console.WriteLine("No button or external tool named " + button); return 2; }
 
-            Timer closer = null;
-            if (AutoClose) { closer = new Timer { Interval = 200 }; closer.Tick += (s, e) => CloseDialogs(); closer.Start(); }
-            var command = (IExternalCommand)Assembly.LoadFrom(found.Assembly).CreateInstance(found.Class);
-            string message = "";
-            Result result;
-            try { result = command.Execute(new ExternalCommandData(uiapp), ref message, new ElementSet()); }
-            catch (Exception ex) { result = Result.Failed; message = ex.GetBaseException().GetType().Name + ": " + ex.GetBaseException().Message; }
-            Console.WriteLine($"{found.Text}: {result}{(string.IsNullOrEmpty(message) ? "" : " - " + message)}");
+                var command = (IExternalCommand)Assembly.LoadFrom(found.Assembly).CreateInstance(found.Class);
+                string message = "";
+                try { result = command.Execute(new ExternalCommandData(uiapp), ref message, new ElementSet()); }
+                catch (Exception ex) { result = Result.Failed; message = ex.GetBaseException().GetType().Name + ": " + ex.GetBaseException().Message; }
+                Console.WriteLine($"{found.Text}: {result}{(string.IsNullOrEmpty(message) ? "" : " - " + message)}");
+            }
             // As the host's idle loop: run raised external events while the tools' modeless windows stay open.
             do
             {

@@ -1,7 +1,8 @@
 /*
- * The add-in's start: adds the ribbon tab named by the ToolBarName setting with a button for each command, creates
- * the external events of the toolbox, DraftXL and automation handlers, and registers the dockable toolbox pane once
- * the host has a UIApplication to give it.
+ * The add-in's start: adds the ribbon tab named by the ToolBarName setting (of the network settings file when
+ * UseNetworkSettings is on) with a button for each command, creates the external events of the toolbox, DraftXL and
+ * automation handlers, and registers the dockable toolbox pane once the host has a UIApplication to give it; then it
+ * starts the task runner when a JalbeNix task list is waiting.
  */
 using Autodesk.Revit.ApplicationServices;
 using Autodesk.Revit.UI;
@@ -39,6 +40,7 @@ namespace Revit.GARRILOR
             new[] { "", "Project", "Refresh Keynotes", "2027Bridge.dll", "Revit.GARRILOR.UpdateOtherTool2" },
             new[] { "", "Project", "Revit Ini Values", "2027Bridge.dll", "Revit.GARRILOR.UpdateSetRevitIniValues" },
             new[] { "", "Project", "Family Load", "2027Bridge.dll", "Revit.GARRILOR.UpdateFamilyLoadForm" },
+            new[] { "ProjectFolder", "Project", "Project Folder", "2027AddIns.dll", "Revit.GARRILOR.OpenProjectFolder" },
             new[] { "", "Mechanical", "ASHRAE Viewer", "2027Bridge.dll", "Revit.GARRILOR.UpdateAshraeViewer" },
             new[] { "ZoomSelection", "Modify", "Show Selection", "2027Bridge.dll", "Revit.GARRILOR.UpdateShowSelection" },
             new[] { "ProjectSetup", "Project", "Project Setup", "2027Bridge.dll", "Revit.GARRILOR.UpdateCreateViewsAndSheets" },
@@ -75,6 +77,8 @@ namespace Revit.GARRILOR
         {
             Current = this;
             string iniPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + @"\RFTools Files\RFSettings.ini";
+            // As the Options window reads them: from the network settings file when the local file says to use it.
+            if (FileRoutines.ReadValueFromIni("UseNetworkSettings", iniPath).ToLower() == "true") iniPath = FileRoutines.ReadValueFromIni("NetworkSettingsFilePath", iniPath);
             string tabName = FileRoutines.ReadValueFromIni("ToolBarName", iniPath);
             if (tabName == "") tabName = "RF Tools";
             application.CreateRibbonTab(tabName);
@@ -96,6 +100,8 @@ namespace Revit.GARRILOR
             // The toolbox page needs a UIApplication, which the host has once it is initialized.
             application.ControlledApplication.ApplicationInitialized += (sender, e) =>
             {
+                // Tasks waiting for the unattended task runner (RF Automator writes them) are run once the host is up.
+                if (File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + @"\RFTools Files\JalbeNix\JalbeNixTaskList.txt")) StartJalbeNixEvent.Raise();
                 try { RegisterToolbox(application, new UIApplication((Application)sender)); }
                 catch (Exception ex)
                 {
