@@ -58,4 +58,22 @@ Public Class InstallerTests
             Assert.Equal("1.0.0.00", GetValueFromUpdateIni(Key, Ini))
         Next
     End Sub
+
+    ''' <summary>The installer copied alone into an empty folder: a process of its own (Mono's C# shell, based elsewhere)
+    ''' runs its start-up, then the 2027Bridge member it uses and an image of its resources (System.Resources.Extensions).</summary>
+    <Fact>
+    Public Sub InstallerStartsFromAFolderThatHoldsItAlone()
+        Dim Script = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Start.cs")
+        Dim Installer = Path.Combine(Path.GetDirectoryName(Script), "Alone", "LorvoVex.exe")
+        Directory.CreateDirectory(Path.GetDirectoryName(Installer))
+        File.Copy(Path.Combine(Path.GetDirectoryName(GetType(InstallerTests).Assembly.Location), "LorvoVex.exe"), Installer)
+        File.WriteAllText(Script, $"var exe = System.Reflection.Assembly.LoadFrom(""{Installer}"");
+exe.GetType(""LorvoVex.EmbeddedLibraries"").GetMethod(""Load"").Invoke(null, null);
+print(Type.GetType(""Revit.GARRILOR.FileRoutines, 2027Bridge"").GetMethod(""FileInUse"").Invoke(null, new object[] {{ ""{Installer}"" }}));
+print(exe.GetType(""LorvoVex.My.Resources.Resources"").GetProperty(""mqdefault"", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).GetValue(null));")
+        Dim Shell = Process.Start(New ProcessStartInfo("csharp", """" & Script & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Output = Shell.StandardOutput.ReadToEnd()
+        Shell.WaitForExit()
+        Assert.EndsWith("False" & vbLf & "System.Drawing.Bitmap" & vbLf, Output)
+    End Sub
 End Class

@@ -87,4 +87,20 @@ Public Class WebFileDownloaderTests
         Assert.Equal("1.0.0.00", GetValueFromUpdateIni("CodeAnalysis", Ini))
         Assert.Equal(6, File.ReadAllLines(Ini).Length)
     End Sub
+
+    ''' <summary>The updater as Get Updates writes it, alone in a folder: a process of its own (Mono's C# shell, based
+    ''' elsewhere) runs its start-up, then the 2027Bridge member its progress shows.</summary>
+    <Fact>
+    Public Sub UpdaterStartsFromAFolderThatHoldsItAlone()
+        Dim Script = Path.Combine(Target(), "Start.cs")
+        Dim Updater = Path.Combine(Path.GetDirectoryName(Script), "Updates", "2027RFToolsWebUpdtr.exe")
+        Directory.CreateDirectory(Path.GetDirectoryName(Updater))
+        File.Copy(Path.Combine(Path.GetDirectoryName(GetType(WebFileDownloaderTests).Assembly.Location), "2027RFToolsWebUpdtr.exe"), Updater)
+        File.WriteAllText(Script, $"System.Reflection.Assembly.LoadFrom(""{Updater}"").GetType(""DaltaZa.EmbeddedLibraries"").GetMethod(""Load"").Invoke(null, null);
+print(Type.GetType(""Revit.GARRILOR.WebFileDownloader, 2027Bridge"").GetMethod(""FormatFileSize"").Invoke(null, new object[] {{ 2048L }}));")
+        Dim Shell = Process.Start(New ProcessStartInfo("csharp", """" & Script & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Output = Shell.StandardOutput.ReadToEnd()
+        Shell.WaitForExit()
+        Assert.EndsWith("2.00 KB" & vbLf, Output)
+    End Sub
 End Class
