@@ -35,7 +35,9 @@ namespace Autodesk.Revit.DB
         public IList<Parameter> GetOrderedParameters() => Params.ToList();
         public Parameter LookupParameter(string name) => Params.FirstOrDefault(p => p.Definition.Name == name);
         public IList<Parameter> GetParameters(string name) => Params.Where(p => p.Definition.Name == name).ToList();
-        public Parameter get_Parameter(BuiltInParameter parameterId) => Params.FirstOrDefault(p => p.BuiltIn == parameterId);
+        public Parameter get_Parameter(BuiltInParameter parameterId) => Params.FirstOrDefault(p => p.BuiltIn == parameterId) ?? HostParameter(parameterId);
+        /// <summary>A parameter the host gives every element of the kind, though the model file names none (see View).</summary>
+        internal virtual Parameter HostParameter(BuiltInParameter parameterId) => null;
         public Parameter get_Parameter(Guid guid) => Params.FirstOrDefault(p => p.IsShared && p.GUID == guid);
         public Parameter get_Parameter(Definition definition) => LookupParameter(definition.Name);
         /// <summary>Lets VB write element.Parameter(BuiltInParameter.X), as with the host's indexed property.</summary>

@@ -21,7 +21,7 @@ namespace Autodesk.Revit.DB
         public bool HasValue => RawValue != null;
         public bool UserModifiable => !IsReadOnly;
         public ForgeTypeId GetUnitTypeId() => Definition.GetDataType() == SpecTypeId.Length ? UnitTypeId.Feet : UnitTypeId.General;
-        public string AsString() => StorageType == StorageType.String ? (string)RawValue : null;
+        public string AsString() => BuiltIn == BuiltInParameter.VIEWPORT_SHEET_NUMBER && Element is View v ? v.SheetNumberPlacedOn : StorageType == StorageType.String ? (string)RawValue : null;
         public double AsDouble() => RawValue is double d ? d : RawValue is int i ? i : 0;
         public int AsInteger() => RawValue is int i ? i : 0;
         public ElementId AsElementId() => RawValue as ElementId ?? ElementId.InvalidElementId;

@@ -6,6 +6,10 @@ namespace Autodesk.Revit.DB
     {
         public int Scale { get => (int)GetDouble("scale"); set => Set("scale", value); }
         public bool IsTemplate => Get("template") == "true";
+        /// <summary>The host's read-only "Sheet Number" of a view (Parameter.AsString works out its value).</summary>
+        internal override Parameter HostParameter(BuiltInParameter parameterId) => parameterId == BuiltInParameter.VIEWPORT_SHEET_NUMBER && !(this is ViewSheet) ? new Parameter(this, "Sheet Number", StorageType.String, parameterId) { IsReadOnly = true } : null;
+        /// <summary>The number of the sheet a viewport places this view on, "---" when it is on none.</summary>
+        internal string SheetNumberPlacedOn => (Document?.GetElement(Document.Elements.Values.OfType<Viewport>().FirstOrDefault(v => v.ViewId == Id)?.SheetId) as ViewSheet)?.SheetNumber ?? "---";
         /// <summary>The view keeps an element's overrides as text ("override-ID").</summary>
         public void SetElementOverrides(ElementId elementId, OverrideGraphicSettings overrideGraphicSettings) => Set("override-" + elementId, overrideGraphicSettings.Describe());
         public string ViewName => Name;
