@@ -44,11 +44,12 @@ Partial Public Class ProjectSetup
         SheetCollection2 = GetElementsFromCollection(coll, filter, Nothing)
 
         'remove old and instantiate:
+        ' DoneInitializing stays False until the rows are in, so that no value put in is taken for an edit; the
+        ' edit a new row opened before its values were in is dropped.
         DoneInitializing = False
         ' Clearing discards any unsaved cell edits, because every row is rebuilt from the model
         ' below.
         ManageSheetsDataGridView.Rows.Clear()
-        DoneInitializing = True
         ' Nothing converts to Color.Empty, which returns both buttons to their default colour now
         ' that the grid matches the model again.
         ManageSheetsDiscardButton.BackColor = Nothing
@@ -145,6 +146,8 @@ Partial Public Class ProjectSetup
                 End Try
             End If
         Next
+        ManageSheetsDataGridView.CancelEdit()
+        DoneInitializing = True
         ' Sorting compares the sheet numbers as text, so "A10" comes before "A2".
         ManageSheetsDataGridView.Sort(ManageSheetsDataGridView.Columns(1), System.ComponentModel.ListSortDirection.Ascending)
         ManageSheetsDataGridView.Refresh()

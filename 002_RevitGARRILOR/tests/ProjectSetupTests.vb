@@ -165,19 +165,15 @@ Public Class ProjectSetupTests
         Using Book As New XLWorkbook()
             Dim Sheet = Book.AddWorksheet("Sheet1")
             Sheet.Cell("A1").Value = "ElementID" : Sheet.Cell("A2").Value = "40"
-            Sheet.Cell("B2").Value = "M101" : Sheet.Cell("C2").Value = "LEVEL 1 - HVAC PLAN"
+            Sheet.Cell("B2").Value = "M101" : Sheet.Cell("C2").Value = "LEVEL 1 - HVAC PLAN" : Sheet.Cell("F2").Value = "True" : Sheet.Cell("H2").Value = "True"
             Book.SaveAs(Path.Combine(Folder, "ManageSheets.xlsx"))
         End Using
         Dim Output = Run(Sub(F)
                              Find(F, "TabControl1").SelectedIndex = 5
-                             ' Mono's grid raises CellValueChanged for the values Rows.Add puts in (.NET does not): unmark them first.
-                             For Each Row As DataGridViewRow In Find(F, "ManageSheetsDataGridView").Rows
-                                 For Each C As DataGridViewCell In Row.Cells : C.Style.ForeColor = System.Drawing.Color.Empty : Next
-                             Next
                              Click(F, "ManageSheetsReloadExcelButton", "ManageSheetsApplyChangesButton")
                          End Sub)
         Assert.Contains("[Modify Sheets] Done setting parameters.", Output)
-        Assert.Contains("name=""LEVEL 1 - HVAC PLAN"" number=""M101""", Output)
+        Assert.Contains("name=""LEVEL 1 - HVAC PLAN"" number=""M101"" revisions=""60""", Output)
     End Sub
 
     <Fact>
