@@ -62,9 +62,11 @@ Partial Public Class ProjectSetup
 
     ''' <summary>
     ''' Writes the edited (red) cells of the Manage Views grid to their views and viewports, as Apply Changes does for
-    ''' sheets: name, sheet (the view moves to it at the same place; "---" or blank takes it off), scope box, scale,
-    ''' phase, phase filter, viewport anchor and X/Y, title on sheet, viewport type and the view title's line and
-    ''' offsets. Views owned by another user, and values that can't be set, are listed and skipped.
+    ''' sheets: name, sheet (a placed view moves to another sheet at the same place, a view on no sheet is placed as
+    ''' Create Views places it; "---" or blank takes it off), scope box, scale, phase, phase filter, viewport anchor
+    ''' and X/Y, title on sheet, viewport type and the view title's line and offsets. A red cell that still holds the
+    ''' value the grid was filled with is left alone. Views owned by another user, and values that can't be set, are
+    ''' listed and skipped.
     ''' </summary>
     Private Sub ManageViewsApplyChangesButton_Click(sender As Object, e As EventArgs) Handles ManageViewsApplyChangesButton.Click
         Dim ErrorMessages As New List(Of String)
@@ -84,19 +86,26 @@ Partial Public Class ProjectSetup
                 Continue For
             End If
             Dim CurrentViewport As Viewport = GetMatchedViewport(row, Nothing, CurrentView, viewports)
+            Dim Was As ViewInfoToManage = AllViewsToManage.FirstOrDefault(Function(V) V.ID = CurrentView.Id.ToString)
+            Dim Filled As String() = {Was.ID, Was.Name, Was.SheetNum, Was.ScopeBox, Was.Scale, Was.Level, Was.ViewType, Was.Phase, Was.PhaseFilter, Was.Anchor, Was.X, Was.Y, Was.Title, Was.ViewportType, Was.ViewTitleLineLength, Was.ViewTitleOffsetX, Was.ViewTitleOffsetY}
             For Each MyCell As DataGridViewCell In row.Cells
                 If MyCell.Style.ForeColor <> System.Drawing.Color.Red Then Continue For
                 Dim NewValue As String = If(MyCell.Value, "").ToString
+                If NewValue = If(Filled(MyCell.ColumnIndex), "") Then MyCell.Style.ForeColor = System.Drawing.Color.Empty : Continue For
                 Try
                     Select Case MyCell.ColumnIndex
                         Case 1 'View Name
                             CurrentView.Name = NewValue
-                        Case 2 'Sheet Number
-                            Dim Center As XYZ = If(CurrentViewport Is Nothing, New XYZ(1.5, 1, 0), CurrentViewport.GetBoxCenter)
-                            If CurrentViewport IsNot Nothing Then MyDoc.Delete(CurrentViewport.Id)
-                            CurrentViewport = Nothing
-                            Dim NewSheet As ViewSheet = New FilteredElementCollector(MyDoc).OfClass(GetType(ViewSheet)).Cast(Of ViewSheet).FirstOrDefault(Function(S) S.SheetNumber = NewValue)
-                            If NewSheet IsNot Nothing Then CurrentViewport = Viewport.Create(MyDoc, NewSheet.Id, CurrentView.Id, Center)
+                        Case 2 'Sheet Number (a "[Collection: ..]" suffix aside): the view moves only to another sheet
+                            Dim OldViewport As Viewport = viewports.OfType(Of Viewport).FirstOrDefault(Function(V) V.ViewId = CurrentView.Id)
+                            Dim NewSheet As ViewSheet = New FilteredElementCollector(MyDoc).OfClass(GetType(ViewSheet)).Cast(Of ViewSheet).FirstOrDefault(Function(S) S.SheetNumber = NewValue.Split("["c)(0))
+                            If NewSheet Is Nothing AndAlso NewValue <> "" AndAlso NewValue <> "---" Then Throw New System.ArgumentException("no sheet is numbered " & NewValue)
+                            If OldViewport Is Nothing OrElse NewSheet Is Nothing OrElse OldViewport.SheetId <> NewSheet.Id Then
+                                Dim Center As XYZ = OldViewport?.GetBoxCenter, TypeId As ElementId = OldViewport?.GetTypeId
+                                If OldViewport IsNot Nothing Then MyDoc.Delete(OldViewport.Id)
+                                CurrentViewport = If(NewSheet Is Nothing, Nothing, If(Center Is Nothing, PlaceViewOnSheet(NewSheet, CurrentView), Viewport.Create(MyDoc, NewSheet.Id, CurrentView.Id, Center)))
+                                If Center IsNot Nothing AndAlso CurrentViewport IsNot Nothing Then CurrentViewport.ChangeTypeId(TypeId)
+                            End If
                         Case 3 'Scope Box
                             CurrentView.Parameter(BuiltInParameter.VIEWER_VOLUME_OF_INTEREST_CROP).Set(IdOfNamed(ReturnElementCollectionFromCategory(BuiltInCategory.OST_VolumeOfInterest, MyDoc), NewValue))
                         Case 4 'Scale

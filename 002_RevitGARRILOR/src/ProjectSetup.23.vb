@@ -142,10 +142,9 @@ Partial Public Class ProjectSetup
             End Try
         Else
             DoneInitializing = False
-            ' Rows are cleared with DoneInitializing False so handlers that test the flag stay
-            ' idle.
+            ' Rows are cleared and added with DoneInitializing False so handlers that test the flag
+            ' stay idle; the edit a new row opened before its values were in is dropped.
             Me.ManageViewsDataGridView.Rows.Clear()
-            DoneInitializing = True
             For Each V As ViewInfoToManage In AllViewsToManage
                 Dim SearchString As String = ""
                 ' All fields are joined with "|" so the text can match any column. Both sides are
@@ -156,6 +155,8 @@ Partial Public Class ProjectSetup
                     Me.ManageViewsDataGridView.Rows.Add(V.ID, V.Name, V.SheetNum, V.ScopeBox, V.Scale, V.Level, V.ViewType, V.Phase, V.PhaseFilter, V.Anchor, V.X, V.Y, V.Title, V.ViewportType, V.ViewTitleLineLength, V.ViewTitleOffsetX, V.ViewTitleOffsetY)
                 End If
             Next
+            Me.ManageViewsDataGridView.CancelEdit()
+            DoneInitializing = True
             ' Column 1 holds the view name, so the filtered rows are sorted by name.
             Me.ManageViewsDataGridView.Sort(Me.ManageViewsDataGridView.Columns(1), System.ComponentModel.ListSortDirection.Ascending)
             ManageViewsDataGridView.Refresh()

@@ -339,97 +339,7 @@ Partial Public Class ProjectSetup
                                         End Try
                                     End If
 
-                                    'Place the view in the location of the sheet view
-                                    Dim CurrentLocation As New XYZ(0, 0, 0)
-                                    ' The viewport is created at the sheet origin first, so that
-                                    ' its real box outline can be measured before it is moved into
-                                    ' position.
-                                    Dim CurrentViewPort As Viewport = Viewport.Create(MyDoc, CurrentViewSheet.Id, NewView.Id, CurrentLocation)
-
-
-                                    ' These starting values are kept only if the sub-transaction
-                                    ' below fails to start.
-                                    Dim SheetMaxU As Double = CurrentViewSheet.Outline.Max.U
-                                    Dim SheetMinV As Double = CurrentViewSheet.Outline.Min.V
-
-                                    Dim MinU As Double
-                                    Dim MinV As Double
-
-                                    Dim UseTransaction As New SubTransaction(MyDoc)
-
-                                    ' Inside a sub-transaction, every viewport on the sheet,
-                                    ' including the one just made, is deleted, and the sheet
-                                    ' outline is read again. The rollback then restores all of
-                                    ' them, so the outline is measured without any viewports and
-                                    ' nothing on the sheet is lost.
-                                    If UseTransaction.Start = TransactionStatus.Started Then
-                                        For Each ViewportID In CurrentViewSheet.GetAllViewports()
-                                            MyDoc.Delete(ViewportID)
-                                        Next
-                                        MinU = CurrentViewSheet.Outline.Min.U
-                                        MinV = CurrentViewSheet.Outline.Min.V
-                                        SheetMaxU = CurrentViewSheet.Outline.Max.U
-                                        SheetMinV = CurrentViewSheet.Outline.Min.V
-                                        UseTransaction.RollBack()
-                                    End If
-
-                                    If CurrentViewPort IsNot Nothing Then
-                                        ' The centre is the midpoint of the viewport's box outline
-                                        ' corners, in sheet coordinates.
-                                        Dim currentcenter As XYZ = (CurrentViewPort.GetBoxOutline().MaximumPoint + CurrentViewPort.GetBoxOutline().MinimumPoint) / 2
-
-                                        'XOFFSET POSITIVE  = MORE TO THE RIGHT (LESS TO THE LEFT)
-                                        'XOFFSET   NEGATIVE  = MORE TO THE LEFT (LESS TO THE RIGHT)
-                                        'YOFFSET POSITIVE  = MORE UP (LESS DOWN)
-                                        'YOFFSET   NEGATIVE  = MORE DOWN (LESS UP)
-
-                                        Dim ViewportMaxX As Double = CurrentViewPort.GetBoxOutline().MaximumPoint.X
-                                        Dim ViewportMaxY As Double = CurrentViewPort.GetBoxOutline().MaximumPoint.Y
-                                        Dim ViewportMinX As Double = CurrentViewPort.GetBoxOutline().MinimumPoint.X
-                                        Dim ViewportMinY As Double = CurrentViewPort.GetBoxOutline().MinimumPoint.Y
-                                        Dim ViewportWidth As Double = ViewportMaxX - ViewportMinX
-                                        Dim ViewportHeight As Double = ViewportMaxY - ViewportMinY
-                                        Dim XOffset As Double = 0.0
-                                        Dim YOffset As Double = 0.0
-                                        Try
-                                            ' Offsets are entered in sheet units and converted to
-                                            ' feet: a factor of 0.00328084 feet per millimetre, or
-                                            ' otherwise 0.0833333 (1/12) feet per inch. For
-                                            ' example, 50 mm gives 0.164 ft. Non-numeric text
-                                            ' throws inside this Try; an offset not yet converted
-                                            ' stays 0, so a valid X with an invalid Y keeps X and
-                                            ' uses 0 for Y.
-                                            Dim CurrentFactor As Double
-                                            If UnitsComboBox.Text = "mm" Then
-                                                CurrentFactor = 0.00328084
-                                            Else
-                                                CurrentFactor = 0.0833333
-                                            End If
-                                            XOffset = CDbl(XOffsetTextBox.Text) * CurrentFactor
-                                            YOffset = CDbl(YOffsetTextBox.Text) * CurrentFactor
-                                        Catch ex As Exception
-
-                                        End Try
-
-                                        ' This value is a translation, not a target point, because
-                                        ' MoveElement shifts by the vector given. After the move
-                                        ' the centre's X is SheetMaxU − width/2 − XOffset, so the
-                                        ' right edge sits XOffset in from the sheet's right edge.
-                                        ' For example, with SheetMaxU 2.5, centre X 0.3, width 1
-                                        ' and XOffset 0.1, the shift is 2.5 − 0.3 − 0.5 − 0.1 =
-                                        ' 1.6, the new centre is 1.9 and the right edge is 2.4.
-                                        Dim NewMinX As Double = SheetMaxU - currentcenter.X - (ViewportWidth / 2) - XOffset
-
-                                        ' Likewise, after the move the centre's Y is SheetMinV +
-                                        ' height/2 + YOffset, which puts the bottom edge YOffset
-                                        ' above the sheet's lowest outline edge.
-                                        Dim NewMaxY As Double = SheetMinV - currentcenter.Y + (ViewportHeight / 2) + YOffset
-
-                                        CurrentLocation = New XYZ(NewMinX, NewMaxY, 0)
-
-                                        ElementTransformUtils.MoveElement(MyDoc, CurrentViewPort.Id, CurrentLocation)
-
-                                    End If
+                                    PlaceViewOnSheet(CurrentViewSheet, NewView)
 
                                     ' Once the view has been placed on the first matching sheet,
                                     ' no further sheets are checked.
@@ -520,6 +430,105 @@ Partial Public Class ProjectSetup
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' Places the view on the sheet at its lower right, the X and Y offsets of the Create Views tab in
+    ''' from the sheet's right and bottom edges; gives the new viewport.
+    ''' </summary>
+    Private Function PlaceViewOnSheet(CurrentViewSheet As ViewSheet, NewView As View) As Viewport
+        'Place the view in the location of the sheet view
+        Dim CurrentLocation As New XYZ(0, 0, 0)
+        ' The viewport is created at the sheet origin first, so that
+        ' its real box outline can be measured before it is moved into
+        ' position.
+        Dim CurrentViewPort As Viewport = Viewport.Create(MyDoc, CurrentViewSheet.Id, NewView.Id, CurrentLocation)
+
+
+        ' These starting values are kept only if the sub-transaction
+        ' below fails to start.
+        Dim SheetMaxU As Double = CurrentViewSheet.Outline.Max.U
+        Dim SheetMinV As Double = CurrentViewSheet.Outline.Min.V
+
+        Dim MinU As Double
+        Dim MinV As Double
+
+        Dim UseTransaction As New SubTransaction(MyDoc)
+
+        ' Inside a sub-transaction, every viewport on the sheet,
+        ' including the one just made, is deleted, and the sheet
+        ' outline is read again. The rollback then restores all of
+        ' them, so the outline is measured without any viewports and
+        ' nothing on the sheet is lost.
+        If UseTransaction.Start = TransactionStatus.Started Then
+            For Each ViewportID In CurrentViewSheet.GetAllViewports()
+                MyDoc.Delete(ViewportID)
+            Next
+            MinU = CurrentViewSheet.Outline.Min.U
+            MinV = CurrentViewSheet.Outline.Min.V
+            SheetMaxU = CurrentViewSheet.Outline.Max.U
+            SheetMinV = CurrentViewSheet.Outline.Min.V
+            UseTransaction.RollBack()
+        End If
+
+        If CurrentViewPort IsNot Nothing Then
+            ' The centre is the midpoint of the viewport's box outline
+            ' corners, in sheet coordinates.
+            Dim currentcenter As XYZ = (CurrentViewPort.GetBoxOutline().MaximumPoint + CurrentViewPort.GetBoxOutline().MinimumPoint) / 2
+
+            'XOFFSET POSITIVE  = MORE TO THE RIGHT (LESS TO THE LEFT)
+            'XOFFSET   NEGATIVE  = MORE TO THE LEFT (LESS TO THE RIGHT)
+            'YOFFSET POSITIVE  = MORE UP (LESS DOWN)
+            'YOFFSET   NEGATIVE  = MORE DOWN (LESS UP)
+
+            Dim ViewportMaxX As Double = CurrentViewPort.GetBoxOutline().MaximumPoint.X
+            Dim ViewportMaxY As Double = CurrentViewPort.GetBoxOutline().MaximumPoint.Y
+            Dim ViewportMinX As Double = CurrentViewPort.GetBoxOutline().MinimumPoint.X
+            Dim ViewportMinY As Double = CurrentViewPort.GetBoxOutline().MinimumPoint.Y
+            Dim ViewportWidth As Double = ViewportMaxX - ViewportMinX
+            Dim ViewportHeight As Double = ViewportMaxY - ViewportMinY
+            Dim XOffset As Double = 0.0
+            Dim YOffset As Double = 0.0
+            Try
+                ' Offsets are entered in sheet units and converted to
+                ' feet: a factor of 0.00328084 feet per millimetre, or
+                ' otherwise 0.0833333 (1/12) feet per inch. For
+                ' example, 50 mm gives 0.164 ft. Non-numeric text
+                ' throws inside this Try; an offset not yet converted
+                ' stays 0, so a valid X with an invalid Y keeps X and
+                ' uses 0 for Y.
+                Dim CurrentFactor As Double
+                If UnitsComboBox.Text = "mm" Then
+                    CurrentFactor = 0.00328084
+                Else
+                    CurrentFactor = 0.0833333
+                End If
+                XOffset = CDbl(XOffsetTextBox.Text) * CurrentFactor
+                YOffset = CDbl(YOffsetTextBox.Text) * CurrentFactor
+            Catch ex As Exception
+
+            End Try
+
+            ' This value is a translation, not a target point, because
+            ' MoveElement shifts by the vector given. After the move
+            ' the centre's X is SheetMaxU − width/2 − XOffset, so the
+            ' right edge sits XOffset in from the sheet's right edge.
+            ' For example, with SheetMaxU 2.5, centre X 0.3, width 1
+            ' and XOffset 0.1, the shift is 2.5 − 0.3 − 0.5 − 0.1 =
+            ' 1.6, the new centre is 1.9 and the right edge is 2.4.
+            Dim NewMinX As Double = SheetMaxU - currentcenter.X - (ViewportWidth / 2) - XOffset
+
+            ' Likewise, after the move the centre's Y is SheetMinV +
+            ' height/2 + YOffset, which puts the bottom edge YOffset
+            ' above the sheet's lowest outline edge.
+            Dim NewMaxY As Double = SheetMinV - currentcenter.Y + (ViewportHeight / 2) + YOffset
+
+            CurrentLocation = New XYZ(NewMinX, NewMaxY, 0)
+
+            ElementTransformUtils.MoveElement(MyDoc, CurrentViewPort.Id, CurrentLocation)
+
+        End If
+        Return CurrentViewPort
+    End Function
 
     Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
         ' The view lists are refreshed only after the creation run has committed or rolled back,

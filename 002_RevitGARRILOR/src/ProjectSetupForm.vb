@@ -29,11 +29,11 @@ Partial Public Class ProjectSetup
         ' objects.
         Dim allviews = ReturnElementCollectionFromCategory(BuiltInCategory.OST_Views, MyDoc)
         AllViewsToManage.Clear()
-        ' DoneInitializing is held False only for the two clears.
+        ' DoneInitializing is held False until the rows are in, so that the grid's handlers take no value put in for
+        ' an edit; the edit a new row opened before its values were in is dropped, not written back.
         DoneInitializing = False
         SelectParentViewsDataGridView.Rows.Clear()
         ManageViewsDataGridView.Rows.Clear()
-        DoneInitializing = True
         ManageViewsDiscardButton.BackColor = Nothing
         ManageViewsApplyChangesButton.BackColor = Nothing
         Dim tools As New GeneralTools
@@ -379,6 +379,8 @@ Partial Public Class ProjectSetup
                 ManageViewsDataGridView.Rows.Add(New Object() {myview.ID, myview.Name, myview.SheetNum, myview.ScopeBox, myview.Scale, myview.Level, myview.ViewType, myview.Phase, myview.PhaseFilter, myview.Anchor, myview.X, myview.Y, myview.Title, myview.ViewportType, myview.ViewTitleLineLength, myview.ViewTitleOffsetX, myview.ViewTitleOffsetY})
             End If
         Next
+        ManageViewsDataGridView.CancelEdit()
+        DoneInitializing = True
         ' Restores the selection saved at the start; rows whose names were not saved are
         ' explicitly deselected.
         For Each ROW As DataGridViewRow In SelectParentViewsDataGridView.Rows

@@ -145,17 +145,19 @@ Public Class ProjectSetupTests
     Public Sub ManageViewsAppliesTheEditedCells()
         Dim Output = Run(Sub(F)
                              Find(F, "TabControl1").SelectedIndex = 4
-                             ' Mono's grid raises CellValueChanged for the values Rows.Add puts in (.NET does not): unmark them first.
                              For Each Row As DataGridViewRow In Find(F, "ManageViewsDataGridView").Rows
-                                 For Each C As DataGridViewCell In Row.Cells : C.Style.ForeColor = System.Drawing.Color.Empty : Next
-                                 If Row.Cells(0).Value = "20" Then Row.Cells(1).Value = "LEVEL 1 - HVAC" : Row.Cells(4).Value = "48" : Row.Cells(12).Value = "First Floor HVAC" : Row.Cells(13).Value = "No Title"
+                                 If Row.Cells(0).Value = "20" Then Console.WriteLine("Level 1 is on " & Row.Cells(2).Value) : Row.Cells(1).Value = "LEVEL 1 - HVAC" : Row.Cells(4).Value = "48" : Row.Cells(12).Value = "First Floor HVAC" : Row.Cells(13).Value = "No Title"
+                                 If Row.Cells(0).Value = "21" Then Row.Cells(2).Value = "M101"
                              Next
                              Click(F, "ManageViewsApplyChangesButton")
                          End Sub)
+        Assert.Contains("Level 1 is on M101", Output)
         Assert.Contains("[Modify Views] Done setting parameters.", Output)
         Assert.Contains("name=""LEVEL 1 - HVAC"" level=""10"" scale=""48""", Output)
         Assert.Contains("bip=""VIEW_DESCRIPTION"">First Floor HVAC</param>", Output)
-        Assert.Contains("name=""Level 1"" type=""44""", Output)
+        ' Level 1's viewport stays where it was; Level 2 goes to the lower right of M101, as Create Views places views.
+        Assert.Matches("id=""42"" class=""Viewport""[^>]* type=""44"" view=""40"" viewId=""20"" center=""1.5,1,0""", Output)
+        Assert.Contains("view=""40"" viewId=""21"" center=""2.1666669,0.45833325,0""", Output)
     End Sub
 
     <Fact>
