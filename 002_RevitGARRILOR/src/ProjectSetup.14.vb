@@ -149,7 +149,7 @@ Partial Public Class ProjectSetup
     Private Sub ViewsToCreateDataGrid_CellEnter(sender As Object, e As DataGridViewCellEventArgs) Handles ViewsToCreateDataGrid.CellEnter
         If Not DoneInitializing Then Return
         If Not e.ColumnIndex < 0 Then
-            If ViewsToCreateDataGrid.SelectedRows.Count = 0 Then ViewsToCreateDataGrid.BeginEdit(True)
+            If ViewsToCreateDataGrid.SelectedRows.Count = 0 And ViewsToCreateDataGrid.ContainsFocus Then ViewsToCreateDataGrid.BeginEdit(True)
         End If
     End Sub
 

@@ -581,9 +581,10 @@ Partial Public Class ProjectSetup
         If DoneInitializing = False Then Exit Sub
 
         If e.ColumnIndex >= 0 Then
-            ' Editing starts as soon as a cell is entered, unless whole rows are selected, so
-            ' typing goes straight into the cell; BeginEdit(True) selects the existing text.
-            If ViewsPerLevelDataGrid.SelectedRows.Count = 0 Then
+            ' Editing starts as soon as the user enters a cell (the grid has the focus), unless whole
+            ' rows are selected, so typing goes straight into the cell; BeginEdit(True) selects the
+            ' existing text.
+            If ViewsPerLevelDataGrid.SelectedRows.Count = 0 And ViewsPerLevelDataGrid.ContainsFocus Then
                 ViewsPerLevelDataGrid.BeginEdit(True)
             End If
         End If

@@ -47,8 +47,10 @@ Partial Public Class ProjectSetup
     Private Sub ViewsPerLevelDataGrid_RowsRemoved(sender As Object, e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles ViewsPerLevelDataGrid.RowsRemoved
         ' Refreshes only when no real row is still selected, meaning nothing or only the new-row
         ' entry. While other selected rows remain, for example partway through a multi-row delete,
-        ' no refresh runs.
-        If ViewsPerLevelDataGrid.SelectedRows.Count = 0 OrElse (ViewsPerLevelDataGrid.SelectedRows.Count = 1 AndAlso ViewsPerLevelDataGrid.SelectedRows(0).IsNewRow) Then
+        ' no refresh runs. Only rows the user removes count (the grid has the focus): when the tab is
+        ' first laid out, Mono's grid takes its new-row entry out and back in, and a refresh then
+        ' would leave out the last template row.
+        If ViewsPerLevelDataGrid.ContainsFocus AndAlso (ViewsPerLevelDataGrid.SelectedRows.Count = 0 OrElse (ViewsPerLevelDataGrid.SelectedRows.Count = 1 AndAlso ViewsPerLevelDataGrid.SelectedRows(0).IsNewRow)) Then
             RefreshViewListFromModifiedTemplate()
         End If
     End Sub
@@ -59,12 +61,14 @@ Partial Public Class ProjectSetup
 
     ''' <summary>
     ''' Puts a clicked cell straight into edit mode so one click starts typing. This is skipped
-    ''' during setup, for row-header cells (column index -1), and when whole rows are selected.
+    ''' during setup, for row-header cells (column index -1), when whole rows are selected, and when
+    ''' the grid moves its current cell itself (it does not have the focus), as Mono's grid does on its first
+    ''' layout and for each row added before the row's values are in.
     ''' </summary>
     Private Sub ViewsPerProjectDataGrid_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ViewsPerProjectDataGrid.CellEnter
         If DoneInitializing = False Then Exit Sub
         If Not e.ColumnIndex >= 0 Then Exit Sub
-        If ViewsPerProjectDataGrid.SelectedRows.Count = 0 Then
+        If ViewsPerProjectDataGrid.SelectedRows.Count = 0 And ViewsPerProjectDataGrid.ContainsFocus Then
             ViewsPerProjectDataGrid.BeginEdit(True)
         End If
     End Sub
@@ -183,9 +187,9 @@ Partial Public Class ProjectSetup
 
     Private Sub ViewsPerProjectDataGrid_RowsRemoved(sender As Object, e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles ViewsPerProjectDataGrid.RowsRemoved
 
-        ' Same rule as the per-level grid: refresh only when no real row is still selected, so a
-        ' multi-row delete refreshes once at its end.
-        If ViewsPerProjectDataGrid.SelectedRows.Count = 0 OrElse (ViewsPerProjectDataGrid.SelectedRows.Count = 1 AndAlso ViewsPerProjectDataGrid.SelectedRows(0).IsNewRow) Then
+        ' Same rule as the per-level grid: refresh only when the user removed rows and no real row
+        ' is still selected, so a multi-row delete refreshes once at its end.
+        If ViewsPerProjectDataGrid.ContainsFocus AndAlso (ViewsPerProjectDataGrid.SelectedRows.Count = 0 OrElse (ViewsPerProjectDataGrid.SelectedRows.Count = 1 AndAlso ViewsPerProjectDataGrid.SelectedRows(0).IsNewRow)) Then
         Else
             Exit Sub
         End If

@@ -117,12 +117,15 @@ Public Class ProjectSetupTests
     <Fact>
     Public Sub ViewsFromTheTemplatesPlacedOnTheirSheets()
         Dim Output = Run(Sub(F)
-                             ' Left on the sheets tab: shown, Mono's grid starts editing the cell it enters and writes the empty edit back.
                              Find(F, "TabControl1").SelectedIndex = 1
-                             Click(F, "BuildSheetListRadioButton", "CreateViewsSheetsButton", "LinkViewsListRadioButton", "PlaceViewOnSheetCheckBox", "Button9")
+                             Click(F, "BuildSheetListRadioButton", "CreateViewsSheetsButton")
+                             Find(F, "TabControl1").SelectedIndex = 2
+                             Click(F, "LinkViewsListRadioButton", "PlaceViewOnSheetCheckBox", "Button9")
                          End Sub)
-        Assert.Matches("added \d+ ViewPlan 'Level 1 - FLOOR PLAN'", Output)
+        Assert.Single(Text.RegularExpressions.Regex.Matches(Output, "added \d+ ViewPlan 'Level 1 - FLOOR PLAN'"))
         Assert.Matches("added \d+ Viewport 'Level 1 - FLOOR PLAN'", Output)
+        Assert.Matches("added \d+ ViewPlan 'SITE PLAN'", Output)
+        Assert.DoesNotContain("ViewPlan ''", Output)
     End Sub
 
     <Fact>
