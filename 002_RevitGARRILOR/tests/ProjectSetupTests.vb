@@ -131,12 +131,15 @@ Public Class ProjectSetupTests
     <Fact>
     Public Sub ViewsFromTheTemplatesPlacedOnTheirSheets()
         Dim Output = Run(Sub(F)
-                             ' Left on the sheets tab: shown, Mono's grid starts editing the cell it enters and writes the empty edit back.
                              Find(F, "TabControl1").SelectedIndex = 1
-                             Click(F, "BuildSheetListRadioButton", "CreateViewsSheetsButton", "LinkViewsListRadioButton", "PlaceViewOnSheetCheckBox", "Button9")
+                             Click(F, "BuildSheetListRadioButton", "CreateViewsSheetsButton")
+                             Find(F, "TabControl1").SelectedIndex = 2
+                             Click(F, "LinkViewsListRadioButton", "PlaceViewOnSheetCheckBox", "Button9")
                          End Sub)
-        Assert.Matches("added \d+ ViewPlan 'Level 1 - FLOOR PLAN'", Output)
+        Assert.Single(Text.RegularExpressions.Regex.Matches(Output, "added \d+ ViewPlan 'Level 1 - FLOOR PLAN'"))
         Assert.Matches("added \d+ Viewport 'Level 1 - FLOOR PLAN'", Output)
+        Assert.Matches("added \d+ ViewPlan 'SITE PLAN'", Output)
+        Assert.DoesNotContain("ViewPlan ''", Output)
     End Sub
 
     <Fact>
@@ -159,17 +162,19 @@ Public Class ProjectSetupTests
     Public Sub ManageViewsAppliesTheEditedCells()
         Dim Output = Run(Sub(F)
                              Find(F, "TabControl1").SelectedIndex = 4
-                             ' Mono's grid raises CellValueChanged for the values Rows.Add puts in (.NET does not): unmark them first.
                              For Each Row As DataGridViewRow In Find(F, "ManageViewsDataGridView").Rows
-                                 For Each C As DataGridViewCell In Row.Cells : C.Style.ForeColor = System.Drawing.Color.Empty : Next
-                                 If Row.Cells(0).Value = "20" Then Row.Cells(1).Value = "LEVEL 1 - HVAC" : Row.Cells(4).Value = "48" : Row.Cells(12).Value = "First Floor HVAC" : Row.Cells(13).Value = "No Title"
+                                 If Row.Cells(0).Value = "20" Then Console.WriteLine("Level 1 is on " & Row.Cells(2).Value) : Row.Cells(1).Value = "LEVEL 1 - HVAC" : Row.Cells(4).Value = "48" : Row.Cells(12).Value = "First Floor HVAC" : Row.Cells(13).Value = "No Title"
+                                 If Row.Cells(0).Value = "21" Then Row.Cells(2).Value = "M101"
                              Next
                              Click(F, "ManageViewsApplyChangesButton")
                          End Sub)
+        Assert.Contains("Level 1 is on M101", Output)
         Assert.Contains("[Modify Views] Done setting parameters.", Output)
         Assert.Contains("name=""LEVEL 1 - HVAC"" level=""10"" scale=""48""", Output)
         Assert.Contains("bip=""VIEW_DESCRIPTION"">First Floor HVAC</param>", Output)
-        Assert.Contains("name=""Level 1"" type=""44""", Output)
+        ' Level 1's viewport stays where it was; Level 2 goes to the lower right of M101, as Create Views places views.
+        Assert.Matches("id=""42"" class=""Viewport""[^>]* type=""44"" view=""40"" viewId=""20"" center=""1.5,1,0""", Output)
+        Assert.Contains("view=""40"" viewId=""21"" center=""2.1666669,0.45833325,0""", Output)
     End Sub
 
     <Fact>
@@ -179,19 +184,15 @@ Public Class ProjectSetupTests
         Using Book As New XLWorkbook()
             Dim Sheet = Book.AddWorksheet("Sheet1")
             Sheet.Cell("A1").Value = "ElementID" : Sheet.Cell("A2").Value = "40"
-            Sheet.Cell("B2").Value = "M101" : Sheet.Cell("C2").Value = "LEVEL 1 - HVAC PLAN"
+            Sheet.Cell("B2").Value = "M101" : Sheet.Cell("C2").Value = "LEVEL 1 - HVAC PLAN" : Sheet.Cell("F2").Value = "True" : Sheet.Cell("H2").Value = "True"
             Book.SaveAs(Path.Combine(Folder, "ManageSheets.xlsx"))
         End Using
         Dim Output = Run(Sub(F)
                              Find(F, "TabControl1").SelectedIndex = 5
-                             ' Mono's grid raises CellValueChanged for the values Rows.Add puts in (.NET does not): unmark them first.
-                             For Each Row As DataGridViewRow In Find(F, "ManageSheetsDataGridView").Rows
-                                 For Each C As DataGridViewCell In Row.Cells : C.Style.ForeColor = System.Drawing.Color.Empty : Next
-                             Next
                              Click(F, "ManageSheetsReloadExcelButton", "ManageSheetsApplyChangesButton")
                          End Sub)
         Assert.Contains("[Modify Sheets] Done setting parameters.", Output)
-        Assert.Contains("name=""LEVEL 1 - HVAC PLAN"" number=""M101""", Output)
+        Assert.Contains("name=""LEVEL 1 - HVAC PLAN"" number=""M101"" revisions=""60""", Output)
     End Sub
 
     <Fact>
