@@ -26,6 +26,20 @@ Public Class ClashTests
     End Sub
 
     <Fact>
+    Public Sub DisplayClashesWithNoSavedDefaultsClashesTheBuiltInCategoriesButNotAConduitWithItsPanel()
+        FileRoutines.WriteorCreateValueAndIni(Ini(), "DefaultClashCategoryIDs", "")
+        Dim Model = Copy(ClashModel)
+        File.WriteAllText(Model, File.ReadAllText(Model).Replace("min=""20,0.4,9.4"" max=""30,0.6,9.6"" />", "min=""4,0.4,9.4"" max=""6,0.6,9.6"" />" &
+            "</element><element id=""54"" class=""Electrical.Conduit"" category=""OST_Conduit"" name=""EMT"" level=""10""><curve start=""20,0.5,5"" end=""30,0.5,5"" /><box min=""20,0.4,4.9"" max=""30,0.6,5.1"" />" &
+            "</element><element id=""55"" class=""FamilyInstance"" category=""OST_ElectricalEquipment"" name=""LP-1"" level=""10""><point xyz=""25,0.5,5"" /><box min=""24,0,3"" max=""26,1,7"" />"))
+        Using Answer(Of QuickClashOptions)(Sub(F) F.GetType().GetMethod("RunQuickClashButton_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {Nothing, EventArgs.Empty}), New List(Of String))
+            RunHost(Model, "Display Clashes")
+        End Using
+        Dim Manager = XElement.Load(Model).Elements("element").Single(Function(E) E.@<class> = "Analysis.SpatialFieldManager")
+        Assert.Equal({"51:4", "53:14"}, Manager.@shown.Split(","c))
+    End Sub
+
+    <Fact>
     Public Sub RFAutomatorRunsTheTaskListOnTwoModelsAndLogsIt()
         Dim Home = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Dim Pdfs = Path.Combine(Home, "PDF")

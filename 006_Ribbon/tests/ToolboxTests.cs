@@ -77,7 +77,7 @@ namespace Ribbon.Tests
             Assert.Contains("added 21 Family 'Receptacle'", output);
             Assert.Contains("added 23 FamilySymbol 'Quad'", output);
             Assert.Contains("Posted command: ID_37061", output);
-            Assert.Contains("<defaultType category=\"-2000013\" type=\"23\" />", File.ReadAllText(model));
+            Assert.Contains("<defaultType category=\"-2001060\" type=\"23\" />", File.ReadAllText(model));
         }
 
         [Fact]

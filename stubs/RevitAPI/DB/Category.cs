@@ -1,4 +1,4 @@
-// Stand-in for the host API's Category: named from its BuiltInCategory ("OST_ElectricalFixtures" -> "Electrical Fixtures").
+// Stand-in for the host API's Category: named from its BuiltInCategory ("OST_ElectricalFixtures" -> "Electrical Fixtures"), or as the host names it ("Ducts").
 using System.Linq;
 using System.Text.RegularExpressions;
 namespace Autodesk.Revit.DB
@@ -30,8 +30,15 @@ namespace Autodesk.Revit.DB
             var n = bic.ToString();
             if (n.StartsWith("OST_")) n = n.Substring(4);
             n = Regex.Replace(n, "(?<=[a-z])(?=[A-Z])", " ");
-            return n == "Generic Annotation" ? "Generic Annotations" : n == "Detail Components" ? "Detail Items" : n;
+            return HostNames.TryGetValue(n, out var h) ? h : n;
         }
+        /// <summary>The host's names where they differ from the enumeration's.</summary>
+        static readonly System.Collections.Generic.Dictionary<string, string> HostNames = new System.Collections.Generic.Dictionary<string, string> {
+            ["Generic Annotation"] = "Generic Annotations", ["Detail Components"] = "Detail Items", ["Duct Curves"] = "Ducts", ["Pipe Curves"] = "Pipes",
+            ["Cable Tray"] = "Cable Trays", ["Conduit"] = "Conduits", ["Curtain Wall Panels"] = "Curtain Panels", ["Duct Accessory"] = "Duct Accessories",
+            ["Duct System"] = "Duct Systems", ["Duct Terminal"] = "Air Terminals", ["Electrical Circuit"] = "Electrical Circuits", ["Generic Model"] = "Generic Models",
+            ["HVAC_Zones"] = "HVAC Zones", ["MEPSpace Tags"] = "Space Tags", ["MEPSpaces"] = "Spaces", ["Piping System"] = "Piping Systems", ["Rvt Links"] = "RVT Links",
+            ["Shared Base Point"] = "Survey Point", ["Volume Of Interest"] = "Scope Boxes", ["Wire"] = "Wires", ["Multi Category Tags"] = "Multi-Category Tags" };
         public override bool Equals(object obj) => obj is Category c && c.BuiltInCategory == BuiltInCategory && c.Style == Style;
         public override int GetHashCode() => (int)BuiltInCategory;
     }
