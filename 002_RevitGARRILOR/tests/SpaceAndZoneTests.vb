@@ -80,7 +80,7 @@ Public Class SpaceAndZoneTests
     Public Sub SpacesPerLevelFillEachRoomRegionWithoutASpace()
         Dim Output = Run(Sub(F) Click(F, "SpacesAutoCreateRadioButton", "CreateSpacesButton"))
         Assert.Contains("[Space and Zone Tools] Done creating spaces.", Output)
-        Assert.Equal(2, Output.Split({"added "}, StringSplitOptions.None).Count(Function(S) S.Contains("Mechanical.Space 'Space'")))
+        Assert.Equal(3, Output.Split({"added "}, StringSplitOptions.None).Count(Function(S) S.Contains("Mechanical.Space 'Space'")))
     End Sub
 
     <Fact>

@@ -95,7 +95,7 @@ namespace Autodesk.Revit.DB
         /// <summary>The project information element; made (outside any transaction, as the host has it) when the model file has none.</summary>
         public ProjectInfo ProjectInformation => Elements.Values.OfType<ProjectInfo>().FirstOrDefault() ?? (ProjectInfo)(Elements[Elements.Count == 0 ? 1 : Elements.Keys.Max() + 1] =
             new ProjectInfo { Document = this, Id = new ElementId(Elements.Count == 0 ? 1 : Elements.Keys.Max() + 1), Bic = BuiltInCategory.OST_ProjectInformation, name = "Project Information" });
-        static bool Holds(Element e, XYZ p) => p != null && e.Box != null && e.Box.Min.X <= p.X && p.X <= e.Box.Max.X && e.Box.Min.Y <= p.Y && p.Y <= e.Box.Max.Y && e.Box.Min.Z <= p.Z && p.Z <= e.Box.Max.Z;
+        static bool Holds(Element e, XYZ p) => p != null && e.Box != null && e.Box.Min.X <= p.X && p.X <= e.Box.Max.X && e.Box.Min.Y <= p.Y && p.Y <= e.Box.Max.Y && e.Box.Min.Z <= p.Z && p.Z < e.Box.Max.Z;
         public Architecture.Room GetRoomAtPoint(XYZ point, Phase phase = null) => Elements.Values.OfType<Architecture.Room>().FirstOrDefault(r => Holds(r, point));
         public Mechanical.Space GetSpaceAtPoint(XYZ point, Phase phase = null) => Elements.Values.OfType<Mechanical.Space>().FirstOrDefault(r => Holds(r, point));
         /// <summary>Closes the model, writing it to its file first when asked to and it was changed.</summary>
