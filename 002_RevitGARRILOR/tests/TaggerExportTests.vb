@@ -181,6 +181,7 @@ Public Class TaggerExportTests
                          Sub(F) Click(F, "RadioButtonAllElements", "CheckBoxOnlyUntagged"))
         Assert.Matches("type=""46""[^>]*tagged=""52""", Result)
         Assert.DoesNotMatch("type=""46""[^>]*tagged=""51""", Result)
+        Assert.DoesNotContain("[Tag Creation Errors]", Result)
     End Sub
 
     <Fact>

@@ -23,7 +23,7 @@ namespace Autodesk.Revit.DB
         public ElementId OwnerViewId { get; internal set; } = ElementId.InvalidElementId;
         public bool Pinned { get; set; }
         internal Location location;
-        public Location Location => location;
+        public virtual Location Location => location;
         internal BoundingBoxXYZ Box;
         /// <summary>Class-specific values the model file keeps as attributes (a Level's elevation, a view's scale...).</summary>
         internal Dictionary<string, string> Data = new Dictionary<string, string>();

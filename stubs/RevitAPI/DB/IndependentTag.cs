@@ -27,6 +27,8 @@ namespace Autodesk.Revit.DB
             System.Enum.TryParse(bic.ToString().TrimEnd('s') + "Tags", out BuiltInCategory t) ? t : BuiltInCategory.OST_MultiCategoryTags;
         /// <summary>A type fits a tag whose category is its own (any tag type fits a multi-category tag).</summary>
         public bool IsValidType(ElementId typeId) => Document.GetElement(typeId) is ElementType t && (t.Bic == Bic || (Bic == BuiltInCategory.OST_MultiCategoryTags && t.Category?.IsTagCategory == true));
+        /// <summary>A tag stands by its head, not at a point location: its Location is neither a LocationPoint nor a LocationCurve.</summary>
+        public override Location Location => new Location { Owner = this };
         public bool HasLeader { get => Get("leader") == "true"; set => Set("leader", value ? "true" : "false"); }
         public LeaderEndCondition LeaderEndCondition { get => Get("leaderEnd") == "Free" ? LeaderEndCondition.Free : LeaderEndCondition.Attached; set => Set("leaderEnd", value); }
         string[] Tagged => (Get("tagged") ?? "-1").Split(':');
