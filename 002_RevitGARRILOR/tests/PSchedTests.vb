@@ -128,6 +128,13 @@ Public Class PSchedTests
     End Sub
 
     <Fact>
+    Public Sub AddsAParameterSomeScheduledElementsCarryToTheFamiliesLackingIt()
+        Dim Output = Run("Panels.xml", Sub(F, D) Find(F, "TabControl1").SelectedIndex = 1, Sub(F, D) Click(F, "FixMissingParametersButton"))
+        Assert.DoesNotContain("[Parameters not in use]", Output)
+        Assert.Matches("== Families.Switch\.rfa\n((?!\n== )[\s\S])*<fparam name=""RF_Panel""", Output)
+    End Sub
+
+    <Fact>
     Public Sub ExtractsTheValuesAndFormulasOfSelectedFamilies()
         Dim Output = Run("Project.xml", Sub(F, D)
                                             Click(F, "CurrentDocumentRadioButton", "SelectedElemsRadioButton", "ExtractValuesCheckBox", "ExtractFormulasCheckBox")

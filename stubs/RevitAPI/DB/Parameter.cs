@@ -1,6 +1,7 @@
 // Stand-in for the host API's Parameter: a named value of an element, kept in the model file.
 using System;
 using System.Globalization;
+using System.Linq;
 namespace Autodesk.Revit.DB
 {
     public class Parameter
@@ -17,7 +18,9 @@ namespace Autodesk.Revit.DB
         public bool IsReadOnly { get; internal set; }
         public bool IsShared { get; internal set; }
         public Guid GUID { get; internal set; }
-        public ElementId Id => new ElementId(BuiltIn != BuiltInParameter.INVALID ? (long)BuiltIn : Math.Abs(Definition.Name.GetHashCode()));
+        /// <summary>A built-in parameter's BuiltInParameter; a shared one's is its document's SharedParameterElement (of its GUID), as in the host.</summary>
+        public ElementId Id => BuiltIn != BuiltInParameter.INVALID ? new ElementId((long)BuiltIn) : (IsShared ? Element?.Document?.Elements.Values.OfType<SharedParameterElement>()
+            .FirstOrDefault(s => Guid.TryParse(s.Get("guid"), out var g) && g == GUID)?.Id : null) ?? new ElementId(Math.Abs(Definition.Name.GetHashCode()));
         public bool HasValue => RawValue != null;
         public bool UserModifiable => !IsReadOnly;
         public ForgeTypeId GetUnitTypeId() => Definition.GetDataType() == SpecTypeId.Length ? UnitTypeId.Feet : UnitTypeId.General;
