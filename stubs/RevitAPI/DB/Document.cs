@@ -94,7 +94,7 @@ namespace Autodesk.Revit.DB
         public Settings Settings => new Settings(this);
         /// <summary>The project information element (every model has one: see Load).</summary>
         public ProjectInfo ProjectInformation => Elements.Values.OfType<ProjectInfo>().FirstOrDefault();
-        static bool Holds(Element e, XYZ p) => p != null && e.Box != null && e.Box.Min.X <= p.X && p.X <= e.Box.Max.X && e.Box.Min.Y <= p.Y && p.Y <= e.Box.Max.Y && e.Box.Min.Z <= p.Z && p.Z <= e.Box.Max.Z;
+        static bool Holds(Element e, XYZ p) => p != null && e.Box != null && e.Box.Min.X <= p.X && p.X <= e.Box.Max.X && e.Box.Min.Y <= p.Y && p.Y <= e.Box.Max.Y && e.Box.Min.Z <= p.Z && p.Z < e.Box.Max.Z;
         public Architecture.Room GetRoomAtPoint(XYZ point, Phase phase = null) => Elements.Values.OfType<Architecture.Room>().FirstOrDefault(r => Holds(r, point));
         public Mechanical.Space GetSpaceAtPoint(XYZ point, Phase phase = null) => Elements.Values.OfType<Mechanical.Space>().FirstOrDefault(r => Holds(r, point));
         /// <summary>Closes the model, writing it to its file first when asked to and it was changed.</summary>
