@@ -196,6 +196,7 @@ Public Module FileRoutines
             WriteorCreateValueAndIni = True
         Else
             'Ini doesn't exist
+            Directory.CreateDirectory(Path.GetDirectoryName(IniFilePath))
 
             'Create Param and fill in value
             ContentList.Add("[" & ParameterName & "]" & "=" & ValueToWrite)

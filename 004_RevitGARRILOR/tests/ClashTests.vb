@@ -26,6 +26,21 @@ Public Class ClashTests
     End Sub
 
     <Fact>
+    Public Sub SetAsDefaultsStoresTheCheckedCategoriesOnAFreshProfile()
+        Dim Settings = Ini()
+        Directory.Delete(Path.GetDirectoryName(Settings), True)
+        Using Answer(Of QuickClashOptions)(Sub(F)
+                                               Dim List = CType(F.Controls.Find("CategoryCheckedListBox", True)(0), System.Windows.Forms.CheckedListBox)
+                                               List.SetItemChecked(List.Items.IndexOf("Walls"), True)
+                                               F.GetType().GetMethod("SetAsDefaultsButton_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {Nothing, EventArgs.Empty})
+                                           End Sub, New List(Of String))
+            RunHost(Copy(ClashModel), "Display Clashes")
+        End Using
+        Dim Line = File.ReadAllLines(Settings).Single(Function(L) L.StartsWith("[DefaultClashCategoryIDs]="))
+        Assert.Contains(CLng(Autodesk.Revit.DB.BuiltInCategory.OST_Walls).ToString(), Line.Substring(26).Split(","c))
+    End Sub
+
+    <Fact>
     Public Sub RFAutomatorRunsTheTaskListOnTwoModelsAndLogsIt()
         Dim Home = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Dim Pdfs = Path.Combine(Home, "PDF")
