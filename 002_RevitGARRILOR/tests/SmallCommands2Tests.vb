@@ -98,7 +98,7 @@ Public Class SmallCommands2Tests
         IO.File.WriteAllLines(ini, {"[Directories]", "ImportLineweightsNameDWG=" & weights})
         Assert.Contains("Could not find the CAD line weight file named in Revit.ini: " & weights, RunHost(Model("Tags.xml"), "CAD Line Weight File"))
         IO.File.WriteAllText(weights, "1 0.1")
-        Assert.DoesNotContain("Could not find", RunHost(Model("Tags.xml"), "CAD Line Weight File"))
+        Assert.Equal("xdg-open opens: " & weights, RunHostOpening(Model("Tags.xml"), "CAD Line Weight File").Trim())
     End Sub
 
     <Fact>
@@ -135,7 +135,7 @@ Public Class SmallCommands2Tests
         IO.File.Delete(dwg)
         Assert.Contains("[Open Link] Could not find linked path: " & vbCrLf & dwg, RunHost(Model("Links.xml"), "Open Selected Link"))
         IO.File.WriteAllText(dwg, "")
-        Assert.DoesNotContain("Could not find", RunHost(Model("Links.xml"), "Open Selected Link"))
+        Assert.Equal("xdg-open opens: " & dwg, RunHostOpening(Model("Links.xml"), "Open Selected Link").Trim())
     End Sub
 
     <Fact>

@@ -293,10 +293,11 @@ Public Module FileRoutines
     End Function
 
     ''' <summary>
-    ''' Opens a file, a folder, a web address or a mailto: link with whatever the system opens it with.
+    ''' Opens a file, a folder, a web address or a mailto: link with whatever the system opens it with. Off Windows
+    ''' that is the desktop's opener xdg-open, named here: Mono's shell start looks it up but does not run it.
     ''' </summary>
     Public Sub OpenPathOrWebLink(ByVal PathOrLink As String)
-        Process.Start(PathOrLink)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Process.Start("xdg-open", """" & PathOrLink & """") Else Process.Start(PathOrLink)
     End Sub
 
     ''' <summary>

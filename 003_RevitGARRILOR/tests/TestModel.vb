@@ -23,4 +23,23 @@ Public Module TestModel
         End Try
         Return writer.ToString()
     End Function
+
+    ''' <summary>Runs a button with the shell stand-ins (stubs/Shell) on the path; gives what they were asked to open.</summary>
+    Public Function RunHostOpening(model As String, button As String) As String
+        Dim opened = Path.GetTempFileName(), before = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("RFHOST_OPENED", opened)
+        Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestModel).Assembly.Location), "../stubs/Shell")) & ":" & before)
+        Try
+            RunHost(model, button)
+            ' The opener runs as a process of its own: wait for what it writes.
+            For i = 1 To 50
+                If New FileInfo(opened).Length > 0 Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+        Finally
+            Environment.SetEnvironmentVariable("PATH", before)
+            Environment.SetEnvironmentVariable("RFHOST_OPENED", Nothing)
+        End Try
+        Return IO.File.ReadAllText(opened)
+    End Function
 End Module
