@@ -21,7 +21,7 @@ Public Class AHUWizard
 
 		Dim extcmdFile As [String] = GetType(AHUWizard).Assembly.Location
 		' The other file name is derived by text replacement; if the current file name does not
-		' contain "2013AddIns.dll", the path stays unchanged.
+		' contain "2027AddIns.dll", the path stays unchanged.
 		Dim domainFile As String = extcmdFile.Replace("2027AddIns.dll", "2013AHUCreator.dll")
 		Dim frmClass As String = "Revit.GARRILOR.frmAHU"
 		Dim addIn As Reflection.Assembly = Reflection.Assembly.LoadFrom(domainFile)

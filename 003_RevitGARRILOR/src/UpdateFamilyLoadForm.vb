@@ -38,7 +38,7 @@ Public Class UpdateFamilyLoadForm
 
         ' The local library is expected beside the bridge file, under the name produced by
         ' swapping "2027Bridge.dll" for "2027Addins.dll".
-        UProgram = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace("2027Bridge.dll", "2027AddIns.dll")
+        UProgram = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace("2027Bridge.dll", "2027Addins.dll")
 
         Dim UpdateProgramNetwork As String
         Dim comronroutines As New CommonRoutines
