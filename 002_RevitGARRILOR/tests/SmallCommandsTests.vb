@@ -107,10 +107,8 @@ Public Class SmallCommandsTests
 
     <Fact>
     Public Sub FamilyLoadOpensTheNetworkFamilyFolder()
-        ' Explorer is not on this machine: the folder handed to it is the settings' family folder.
         File.WriteAllLines(Settings(), {"[FamiliesNetworkPath1]=" & Path.GetTempPath()})
-        Assert.Equal(Path.GetTempPath(), Revit.GARRILOR.FileRoutines.GetValueFromIni("FamiliesNetworkPath1"))
-        Assert.Contains("Cannot locate family folder on network drive.", RunHost(Electrical(), "Family Load"))
+        Assert.Equal("explorer.exe opens: " & Path.GetTempPath(), RunHostOpening(Electrical(), "Family Load").Trim())
     End Sub
 
     <Fact>
