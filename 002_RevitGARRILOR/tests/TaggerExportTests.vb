@@ -107,10 +107,14 @@ Public Class TaggerExportTests
 
     <Fact>
     Public Sub ModelExportSavesItsSettingsAsAnAutomationTask()
-        Dim Model As String = Nothing
-        Dim Output = Run("Model Export", Model, Sub(F) ClickLink(F, "AutomateThisLinkLabel"), Sub(D) SaveTask(D, "Nightly"))
-        Assert.Matches("Nightly\t[^\r\n]*Tower\.rvt", File.ReadAllText(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files", "JalbeNix", "JalbeNixPresets.txt")))
-        Assert.Contains("Updates/RFAutomator.exe", Output)
+        Dim Model As String = Nothing, Target = Path.GetTempPath()
+        Run("Model Export", Model, Sub(F)
+                                       F.Controls.Find("SaveLocationComboBox", True)(0).Text = Target
+                                       ClickLink(F, "AutomateThisLinkLabel")
+                                   End Sub, Sub(D) SaveTask(D, "Nightly"))
+        Dim Task = File.ReadAllLines(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files", "JalbeNix", "JalbeNixPresets.txt")).Single(Function(L) L.StartsWith("Nightly" & vbTab))
+        ' The model, the tool and its settings: this model and its link, detached copies, no NWC, shared coordinates, whole project, levels split, the folder.
+        Assert.Equal({"Nightly", "Tower.rvt", Model, "2027", "", "", "RVT/NWC Export", "AutomatedExport", "1,""Arch.rvt"",1,0,0,Linked Files,0,1,1,1,"""",0,""" & Target & """"}, Task.Split(ControlChars.Tab).Take(9))
     End Sub
 
     ''' <summary>The clash report's button prints its sheets to one PDF (the HTML itself needs a browser engine, which Mono lacks).</summary>

@@ -41,7 +41,7 @@ namespace Ribbon.Tests
             var updater = Path.GetTempPath() + "2027RFToolsWebUpdtr.exe";
             File.Delete(updater);
             Host.Click(Host.Model(""), new ButtonDefinition { EventType = "RFTool", Path = "GetUpdates" });
-            Assert.True(File.Exists(updater));
+            Assert.Equal(File.ReadAllBytes(Path.Combine(Path.GetDirectoryName(typeof(Host).Assembly.Location), "2027RFToolsWebUpdtr.exe")), File.ReadAllBytes(updater));
         }
 
         [Fact]

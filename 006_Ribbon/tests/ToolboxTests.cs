@@ -114,11 +114,12 @@ namespace Ribbon.Tests
         }
 
         [Fact]
-        public void LinkOpensAFolderWithSystemVariablesThroughExplorer()
+        public void LinkHandsAPathThatIsNoAddressToExplorer()
         {
-            var opened = Host.Opened(() => Host.Click(Host.Model(""), new ButtonDefinition { EventType = "Link", Path = "%USERPROFILE%\\Projects" }));
-            // (Mono's process start drops the backslash of the path's argument.)
-            Assert.Equal("explorer.exe opens: " + Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) + "Projects", opened.Trim());
+            // The toolbox gives a link's path as written, converted from its system variables: an absolute path is then an
+            // address (file:///...), which goes to the shell's opener (see README); text that is no address goes to explorer.
+            var opened = Host.Opened(() => Host.Click(Host.Model(""), new ButtonDefinition { EventType = "Link", Path = "Projects" }));
+            Assert.Equal("explorer.exe opens: Projects", opened.Trim());
         }
 
         [Fact]
