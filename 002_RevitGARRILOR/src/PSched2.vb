@@ -122,8 +122,8 @@ Partial Public Class PSched2
 	Dim LastReadTemplateFile As String
 	Dim DoneInitializing As Boolean
 	''' <summary>
-	''' Interface-typed list fields start as Nothing, and any Count or Add on them before assignment
-	''' throws NullReferenceException.
+	''' The interface-typed list fields start as empty lists, so Count and Add on them work before any
+	''' template or file is read.
 	''' </summary>
 	Private SPFilesListFromTemplate As IList(Of String) = New List(Of String)
 	Private SPFilesListFromCurrentSession As IList(Of String) = New List(Of String)
