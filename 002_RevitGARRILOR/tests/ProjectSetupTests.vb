@@ -118,6 +118,24 @@ Public Class ProjectSetupTests
     End Sub
 
     <Fact>
+    Public Sub ABlankSheetRowIsListedAndTheTypedOneCreated()
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 1
+                             ' As a user types E101 LIGHTING into the new-row entry, then begins the next row and clears it.
+                             Dim Grid As DataGridView = Find(F, "SheetsToCreateDataGrid")
+                             For Each Typed In {(0, 0, "E101"), (0, 1, "LIGHTING"), (1, 0, "X"), (1, 0, "")}
+                                 Grid.CurrentCell = Grid.Rows(Typed.Item1).Cells(Typed.Item2)
+                                 Grid.BeginEdit(True)
+                                 Grid.EditingControl.Text = Typed.Item3
+                                 Grid.EndEdit()
+                             Next
+                             Click(F, "CreateViewsSheetsButton")
+                         End Sub)
+        Assert.Matches("\[Sheet Creation\] The following sheets were not created because they either already exist[^\[]*Sheet\s*\[Sheet Creation\] Done", Output)
+        Assert.Contains("name=""LIGHTING"" viewType=""DrawingSheet"" number=""E101""", Output)
+    End Sub
+
+    <Fact>
     Public Sub SheetsOfTheLinkedModel()
         Dim Output = Run(Sub(F)
                              Find(F, "TabControl1").SelectedIndex = 1

@@ -180,6 +180,16 @@ Public Class TaggerExportTests
     End Sub
 
     <Fact>
+    Public Sub ElementTaggerTagsTheElementsWithAMultiCategoryTag()
+        Dim Result = Tag("<element id=""94"" class=""Family"" category=""OST_MultiCategoryTags"" name=""Multi Tag"" /><element id=""95"" class=""FamilySymbol"" category=""OST_MultiCategoryTags"" name=""Mark Only"" familyName=""Multi Tag"" />",
+                         Sub(F)
+                             Type(F, "ComboBoxCategory", "Multi-Category Tags")
+                             Click(F, "RadioButtonAllInView", "RadioButtonAllElements")
+                         End Sub)
+        Assert.Matches("category=""OST_MultiCategoryTags"" name=""Mark Only"" type=""95"" view=""20""[^>]*tagged=""51""", Result)
+    End Sub
+
+    <Fact>
     Public Sub ElementTaggerTagsOnlyTheUntaggedElements()
         Dim Result = Tag(Receptacle2 & "<element id=""96"" class=""FamilySymbol"" category=""OST_ElectricalFixtureTags"" name=""Wide"" familyName=""Electrical Fixture Tag"" /><element id=""93"" class=""IndependentTag"" category=""OST_ElectricalFixtureTags"" name=""Wide"" type=""96"" view=""20"" tagged=""51""><point xyz=""9,9,0"" /></element>",
                          Sub(F) Click(F, "RadioButtonAllElements", "CheckBoxOnlyUntagged"))

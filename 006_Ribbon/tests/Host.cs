@@ -70,7 +70,7 @@ namespace Ribbon.Tests
         });
 
         /// <summary>Starts the host as a user would, in a process of its own with the Documents folder given (the task
-        /// runner ends the process it runs in); gives what it printed.</summary>
+        /// runner ends the process it runs in); gives what it printed and its exit code.</summary>
         public static string Start(string documents, string model, string button = "")
         {
             var start = new ProcessStartInfo("mono", $"RevitHost.exe \"{model}\" {button}") { WorkingDirectory = Out, UseShellExecute = false, RedirectStandardOutput = true };
@@ -80,7 +80,7 @@ namespace Ribbon.Tests
             {
                 var output = host.StandardOutput.ReadToEnd();
                 host.WaitForExit();
-                return output;
+                return output + "Exit code: " + host.ExitCode;
             }
         }
 

@@ -61,17 +61,32 @@ namespace Ribbon.Tests
             Assert.Contains("% Second Floor", File.ReadAllText(folder + "A102 - Second Floor.pdf"));
         }
 
+        /// <summary>A Documents folder whose task list is as RF Automator leaves it: a header and a task line (model, its
+        /// path, host version, GUIDs, tool "Open", ... flags) for the host version given.</summary>
+        static string TaskList(string version, out string tasks)
+        {
+            var documents = Path.GetDirectoryName(Host.Temp("x"));
+            tasks = Path.Combine(documents, "RFTools Files", "JalbeNix", "JalbeNixTaskList.txt");
+            Directory.CreateDirectory(Path.GetDirectoryName(tasks));
+            File.WriteAllLines(tasks, new[] { "ModelName\tCentralPath", string.Join("\t", "Tower", Host.Model(""), version, "", "", "Open", "", "", "", "me", "0", "", "0", "0", "", "") }, System.Text.Encoding.Unicode);
+            return documents;
+        }
+
         [Fact]
         public void ATaskListWaitingAtStartUpIsRunByTheTaskRunner()
         {
-            // As RF Automator leaves it: a header and a task line (model, its path, host version, GUIDs, tool "Open", ... flags).
-            var documents = Path.GetDirectoryName(Host.Temp("x"));
-            var tasks = Path.Combine(documents, "RFTools Files", "JalbeNix", "JalbeNixTaskList.txt");
-            Directory.CreateDirectory(Path.GetDirectoryName(tasks));
-            File.WriteAllLines(tasks, new[] { "ModelName\tCentralPath", string.Join("\t", "Tower", Host.Model(""), "2027", "", "", "Open", "", "", "", "me", "0", "", "0", "0", "", "") }, System.Text.Encoding.Unicode);
+            var documents = TaskList("2027", out var tasks);
             Host.Start(documents, Host.Model(""));
             Assert.Contains("COMPLETED TASK]\tTower", File.ReadAllText(Directory.GetFiles(Path.Combine(documents, "RFTools Files", "JalbeNix", "Logs"))[0]));
             Assert.Equal(new[] { "ModelName\tCentralPath" }, File.ReadAllLines(tasks));
+        }
+
+        [Fact]
+        public void ATaskListOfAnotherVersionOnlyLeavesTheHostRunning()
+        {
+            // As a run leaves it for the 2026 host: this host must not start the task runner, which would end it.
+            var documents = TaskList("2026", out _);
+            Assert.EndsWith("Show Selection: Succeeded\nExit code: 0", Host.Start(documents, Host.Model(""), "\"Show Selection\"").Replace("\r", ""));
         }
 
         [Fact]

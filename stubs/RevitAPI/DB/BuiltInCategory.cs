@@ -1,5 +1,5 @@
 // Stand-in for the host API's BuiltInCategory: the categories the code names, with the host's values (but for OST_LoadClassifications,
-// OST_MEPSpaceTags, OST_PanelScheduleGraphics, OST_Phases and OST_MultiCategoryTags, whose values are this stand-in's own).
+// OST_MEPSpaceTags, OST_PanelScheduleGraphics and OST_Phases, whose values are this stand-in's own).
 namespace Autodesk.Revit.DB
 {
     public enum BuiltInCategory
@@ -55,7 +55,7 @@ namespace Autodesk.Revit.DB
         OST_WindowTags = -2000450,
         OST_Wire = -2008039,
         OST_TextNotes = -2000300,
-        OST_MultiCategoryTags = -2000301,
+        OST_MultiCategoryTags = -2005022,
         OST_LightingFixtures = -2001120,
         OST_LightingFixtureTags = -2005002,
         OST_MechanicalEquipmentTags = -2005013,

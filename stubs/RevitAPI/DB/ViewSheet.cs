@@ -5,8 +5,8 @@ namespace Autodesk.Revit.DB
 {
     public class ViewSheet : View
     {
-        /// <summary>A number another sheet has is refused, as the host does.</summary>
-        public string SheetNumber { get => get_Parameter(BuiltInParameter.SHEET_NUMBER)?.AsString() ?? Get("number") ?? ""; set { if (Document.Elements.Values.OfType<ViewSheet>().Any(s => s != this && s.SheetNumber == value)) throw new Exceptions.ArgumentException("The sheet number " + value + " is already in use."); var p = get_Parameter(BuiltInParameter.SHEET_NUMBER); if (p != null) p.Set(value); else Set("number", value); } }
+        /// <summary>An empty number, or one another sheet has, is refused, as the host does.</summary>
+        public string SheetNumber { get => get_Parameter(BuiltInParameter.SHEET_NUMBER)?.AsString() ?? Get("number") ?? ""; set { if (string.IsNullOrEmpty(value)) throw new Exceptions.ArgumentException("The sheet number is empty."); if (Document.Elements.Values.OfType<ViewSheet>().Any(s => s != this && s.SheetNumber == value)) throw new Exceptions.ArgumentException("The sheet number " + value + " is already in use."); var p = get_Parameter(BuiltInParameter.SHEET_NUMBER); if (p != null) p.Set(value); else Set("number", value); } }
         public ElementId SheetCollectionId => new ElementId((long)(Get("collection") == null ? -1 : GetDouble("collection")));
         public System.Collections.Generic.ISet<ElementId> GetAllViewports() => new System.Collections.Generic.HashSet<ElementId>(System.Linq.Enumerable.Select(System.Linq.Enumerable.Where(Document.Elements.Values, e => e is Viewport && e.OwnerViewId == Id), e => e.Id));
         public ElementId GetCurrentRevision() => new ElementId((long)(Get("revision") == null ? -1 : GetDouble("revision")));

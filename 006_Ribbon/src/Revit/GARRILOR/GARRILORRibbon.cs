@@ -2,13 +2,14 @@
  * The add-in's start: adds the ribbon tab named by the ToolBarName setting (of the network settings file when
  * UseNetworkSettings is on) with a button for each command, creates the external events of the toolbox, DraftXL and
  * automation handlers, and registers the dockable toolbox pane once the host has a UIApplication to give it; then it
- * starts the task runner when a JalbeNix task list is waiting.
+ * starts the task runner when a JalbeNix task list holds a task for this host's version.
  */
 using Autodesk.Revit.ApplicationServices;
 using Autodesk.Revit.UI;
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 
 namespace Revit.GARRILOR
 {
@@ -100,8 +101,10 @@ namespace Revit.GARRILOR
             // The toolbox page needs a UIApplication, which the host has once it is initialized.
             application.ControlledApplication.ApplicationInitialized += (sender, e) =>
             {
-                // Tasks waiting for the unattended task runner (RF Automator writes them) are run once the host is up.
-                if (File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + @"\RFTools Files\JalbeNix\JalbeNixTaskList.txt")) StartJalbeNixEvent.Raise();
+                // Tasks waiting for the unattended task runner (RF Automator writes them) are run once the host is up,
+                // when one is for this host's version (a line's third tab-separated field).
+                var taskList = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + @"\RFTools Files\JalbeNix\JalbeNixTaskList.txt";
+                if (File.Exists(taskList) && File.ReadAllLines(taskList).Any(l => l.Split('\t').Length > 2 && l.Split('\t')[2] == ((Application)sender).VersionNumber)) StartJalbeNixEvent.Raise();
                 try { RegisterToolbox(application, new UIApplication((Application)sender)); }
                 catch (Exception ex)
                 {
