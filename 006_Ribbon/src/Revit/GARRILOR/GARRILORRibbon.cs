@@ -104,7 +104,7 @@ namespace Revit.GARRILOR
                 // Tasks waiting for the unattended task runner (RF Automator writes them) are run once the host is up,
                 // when one is for this host's version (a line's third tab-separated field).
                 var taskList = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + @"\RFTools Files\JalbeNix\JalbeNixTaskList.txt";
-                if (File.Exists(taskList) && File.ReadAllLines(taskList).Any(l => l.Split('\t').Length > 2 && l.Split('\t')[2] == ((Application)sender).VersionNumber)) StartJalbeNixEvent.Raise();
+                if (File.Exists(taskList) && File.ReadAllLines(taskList).Select(l => l.Split('\t')).Any(f => f.Length > 2 && f[2] == ((Application)sender).VersionNumber)) StartJalbeNixEvent.Raise();
                 try { RegisterToolbox(application, new UIApplication((Application)sender)); }
                 catch (Exception ex)
                 {
