@@ -127,7 +127,11 @@ Class MainWindow
     End Sub
 
     Private Sub EmailLabel_MouseDown(sender As Object, e As MouseButtonEventArgs) Handles EmailLabel.MouseDown
-        System.Diagnostics.Process.Start("mailto:support@addinvendor.example?subject=ZenvaRex Revit Tools Question/Comment")
+        Try
+            System.Diagnostics.Process.Start("mailto:support@addinvendor.example?subject=ZenvaRex Revit Tools Question/Comment")
+        Catch ex As Exception
+            MsgBox("Unable to open an email program.", , "Email error")
+        End Try
     End Sub
 
     ''' <summary>
@@ -170,21 +174,21 @@ Class MainWindow
 
             ProgBar.Value += 1
             'Code to run the updates
-            FileCopyIfRevitClosed(BasePath & "Contents\" & VersionYear.ToString & "AddIns.dll", My.Resources._2027AddIns)
+            If Not FileCopyIfRevitClosed(BasePath & "Contents\" & VersionYear.ToString & "AddIns.dll", My.Resources._2027AddIns) Then Throw New IOException("Install was cancelled or a file could not be written.")
             ProgBar.Value += 1
-            FileCopyIfRevitClosed(BasePath & "Contents\" & VersionYear.ToString & "Bridge.dll", My.Resources._2027Bridge)
+            If Not FileCopyIfRevitClosed(BasePath & "Contents\" & VersionYear.ToString & "Bridge.dll", My.Resources._2027Bridge) Then Throw New IOException("Install was cancelled or a file could not be written.")
             ProgBar.Value += 1
-            FileCopyIfRevitClosed(BasePath & "Contents\" & VersionYear.ToString & "ParameterXfmr.dll", My.Resources._2027ParameterXfmr)
+            If Not FileCopyIfRevitClosed(BasePath & "Contents\" & VersionYear.ToString & "ParameterXfmr.dll", My.Resources._2027ParameterXfmr) Then Throw New IOException("Install was cancelled or a file could not be written.")
             ProgBar.Value += 1
-            FileCopyIfRevitClosed(BasePath & "Contents\" & VersionYear.ToString & "Ribbon.dll", My.Resources._2027Ribbon)
+            If Not FileCopyIfRevitClosed(BasePath & "Contents\" & VersionYear.ToString & "Ribbon.dll", My.Resources._2027Ribbon) Then Throw New IOException("Install was cancelled or a file could not be written.")
             ProgBar.Value += 1
-            FileCopyIfRevitClosed(BasePath & "Contents\Microsoft.CodeAnalysis.CSharp.dll", My.Resources.Microsoft_CodeAnalysis_CSharp)
+            If Not FileCopyIfRevitClosed(BasePath & "Contents\Microsoft.CodeAnalysis.CSharp.dll", My.Resources.Microsoft_CodeAnalysis_CSharp) Then Throw New IOException("Install was cancelled or a file could not be written.")
             ProgBar.Value += 1
-            FileCopyIfRevitClosed(BasePath & "Contents\Microsoft.CodeAnalysis.dll", My.Resources.Microsoft_CodeAnalysis)
+            If Not FileCopyIfRevitClosed(BasePath & "Contents\Microsoft.CodeAnalysis.dll", My.Resources.Microsoft_CodeAnalysis) Then Throw New IOException("Install was cancelled or a file could not be written.")
             ProgBar.Value += 1
             ' The manifest goes in the year folder beside the bundle, not inside it. This is the
             ' file Uninstall deletes.
-            FileCopyIfRevitClosed(PerUserAddinFolder & "LorvoVex" & VersionYear & ".addin", My.Resources.WelvoRia)
+            If Not FileCopyIfRevitClosed(PerUserAddinFolder & "LorvoVex" & VersionYear & ".addin", My.Resources.WelvoRia) Then Throw New IOException("Install was cancelled or a file could not be written.")
             ProgBar.Value += 1
             ' WriteAllText and the image Save calls overwrite without the in-use check that
             ' FileCopyIfRevitClosed does.
@@ -197,7 +201,7 @@ Class MainWindow
             My.Resources.mqdefault_3_.Save(BasePath & "Contents\Help\Resources\mqdefault(3).jpg")
             My.Resources.mqdefault.Save(BasePath & "Contents\Help\Resources\mqdefault.jpg")
             ProgBar.Value += 1
-            FileCopyIfRevitClosed(BasePath & "Contents\Help\Resources\LorvoVexUserGuide.pdf", My.Resources.LorvoVexUserGuide)
+            If Not FileCopyIfRevitClosed(BasePath & "Contents\Help\Resources\LorvoVexUserGuide.pdf", My.Resources.LorvoVexUserGuide) Then Throw New IOException("Install was cancelled or a file could not be written.")
             ProgBar.Value += 1
             My.Resources.resized_5a683c65_cade_40b7_b128_a94a48d22d7d_.Save(BasePath & "Contents\Help\Resources\resized_5c3ce96d-8238-4642-83b6-a7aa0b4a84c2_.png")
             System.IO.File.WriteAllBytes(BasePath & "Contents\Help\Resources\RFT.ico", My.Resources.RFTico)
