@@ -192,8 +192,8 @@ Public Class CompilerRunner
         )
 
         ' Compile the code into a DLL file and save it to the specified output path
-        Using outputStream As New FileStream(outputPath, FileMode.Create, FileAccess.Write)
-            Dim emitResult As Emit.EmitResult = dynamicCompilation.Emit(outputStream)
+        Using assemblyStream As New MemoryStream()
+            Dim emitResult As Emit.EmitResult = dynamicCompilation.Emit(assemblyStream)
 
             If Not emitResult.Success Then
                 Dim failures = emitResult.Diagnostics.Where(Function(diag) diag.IsWarningAsError OrElse diag.Severity = DiagnosticSeverity.[Error])
@@ -201,6 +201,11 @@ Public Class CompilerRunner
                 Throw New Exception($"DLL Compilation Failed:{Environment.NewLine}{errorMessages}")
 
             End If
+
+            assemblyStream.Seek(0, SeekOrigin.Begin)
+            Using outputStream As New FileStream(outputPath, FileMode.Create, FileAccess.Write)
+                assemblyStream.CopyTo(outputStream)
+            End Using
         End Using
 
     End Sub

@@ -10,4 +10,14 @@ Public Class RunnerTests
         Assert.Contains("[ERROR CODE: ID-10-T] Unable to initialize form.", Output)
         Assert.Equal(0, Examples)
     End Sub
+
+    ''' <summary>Compile to DLL: code that does not build leaves the DLL saved before as it was.</summary>
+    <Fact>
+    Public Sub CompileToDllKeepsTheSavedDllWhenTheCodeDoesNotBuild()
+        Dim Dll = IO.Path.GetTempFileName()
+        Revit.GARRILOR.CompilerRunner.CompileAndSaveCSharpCode("public class RFToolsAutomation { }", Nothing, Dll)
+        Dim Saved = IO.File.ReadAllBytes(Dll)
+        Assert.ThrowsAny(Of Exception)(Sub() Revit.GARRILOR.CompilerRunner.CompileAndSaveCSharpCode("public class RFToolsAutomation { int x = ; }", Nothing, Dll))
+        Assert.Equal(Saved, IO.File.ReadAllBytes(Dll))
+    End Sub
 End Class
