@@ -319,6 +319,7 @@ FinishUp:
     ''' circuit tag type.
     ''' </summary>
     Private Sub CircuitTagPlacer_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Dim t As Transaction = Nothing
         Try
             Dim filter As ElementClassFilter = New ElementClassFilter(GetType(FamilySymbol))
 
@@ -349,7 +350,7 @@ FinishUp:
                 End Try
             Next
             If NeedsTagLoading = False Then
-                Dim t As New Transaction(MyDoc, "Load Tag")
+                t = New Transaction(MyDoc, "Load Tag")
                 t.Start()
 
                 'Otherwise, Load a Tag...
@@ -393,6 +394,10 @@ FinishUp:
             Next i
 
         Catch ex As Exception
+            If t IsNot Nothing AndAlso t.GetStatus = TransactionStatus.Started Then
+                t.RollBack()
+            End If
+            MsgBox(ex.Message.ToString, , "Loading Tag Types")
         End Try
     End Sub
     ''' <summary>
