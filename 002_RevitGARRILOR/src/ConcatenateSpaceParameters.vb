@@ -29,8 +29,8 @@ Public Class ConcatenateSpaceParameters
         Dim ECFT As New ElementClassFilter(GetType(ElementType), True)
         Dim ECFand As New LogicalAndFilter(ECF, ECFT)
         collector.WherePasses(ECFand)
-        ' Any exception ends the loop early and is shown to the user, but spaces renumbered before
-        ' it are still committed below.
+        ' Any exception ends the loop early, is shown to the user, and rolls back every change
+        ' made so far.
         Try
             For Each oElem As Element In collector
                 Dim HVACSpace As Mechanical.Space = TryCast(oElem, Mechanical.Space)
@@ -86,14 +86,17 @@ Public Class ConcatenateSpaceParameters
             Next
         Catch ex As Exception
             MsgBox(ex.Message, vbOKOnly + vbApplicationModal, "Error")
+            ExerciseLighting.RollBack()
+            message = ex.Message
+            Return Result.Failed
         End Try
 
         ExerciseLighting.Commit()
 
-        ' The completion message appears whether or not an error interrupted the loop.
+        ' The completion message appears only when no error interrupted the loop.
         MsgBox("Completed concatenation of Number = 'HVAC System' + 'Energy Level ID' + 'HVAC Mechanical Zone' + 'Energy Zone Type' + 'Energy Order Number' + 'Comments' for all spaces in the model.", vbOKOnly + vbApplicationModal, "Completed.")
 
-        ' Success is reported in every case, including after a caught error.
+        ' Success is reported only when every space was processed without error.
         Return Result.Succeeded
     End Function
 End Class
