@@ -51,8 +51,8 @@ Partial Public Class DraftXL
 
         Try
 
-            ' If the file does not exist, nothing is read and ListOfDrawingCommands stays an empty
-            ' list rather than Nothing, so the later steps still run on it.
+            ' If the file does not exist, nothing is read and ListOfDrawingCommands is set to
+            ' Nothing, so no drawing or DXF file is written.
             If File.Exists(FullSourceName) = True Then
                 Dim MyFileInfo As New System.IO.FileInfo(FullSourceName)
                 Dim FileIsLocked As Boolean = False
@@ -205,20 +205,23 @@ Partial Public Class DraftXL
 
             Else
                 'Excel file does not exist
+                ListOfDrawingCommands = Nothing
             End If
         Catch MyException As Exception
             'Give control back to user after error is thrown.
             System.Windows.Forms.Application.DoEvents()
-            ' After the message, execution carries on to the Revit steps with whatever list was
-            ' built before the error.
+            ' After the message, the list is discarded so no drawing or DXF file is written from
+            ' a partial read.
             MsgBox(MyException.Message, MsgBoxStyle.ApplicationModal, "Error")
+            ListOfDrawingCommands = Nothing
             Try
-            Catch excel_exception As Exception
                 Me.mExcelApplication.ScreenUpdating = True
                 For Each w As Microsoft.Office.Interop.Excel.Window In mExcelWorkbook.Windows
                     w.Visible = True
                 Next
                 ReleaseExcel(False)
+            Catch excel_exception As Exception
+                'Do nothing
             End Try
         End Try
 
@@ -232,8 +235,8 @@ Partial Public Class DraftXL
             ' Excel must have canceled
             ProgressBar1.Value = 0
             ProgressLabel.Text = ""
-            ' This branch runs only when a read function returned Nothing; an empty list takes the
-            ' Else branch instead.
+            ' This branch runs when the source is missing, reading failed, or a read function
+            ' returned Nothing; an empty list takes the Else branch instead.
             MsgBox("No Valid Elements Found to Import: " & CurrentDraftXLProjectFile.Range, MsgBoxStyle.ApplicationModal, "Import Incomplete")
         Else
             ProgressBar1.Value = 0

@@ -191,4 +191,27 @@ Public Class DraftXLTests
         Dim Output = Run(TestModel.Copy(ModelFile), Sub(F) Click(F, "LanguageOptionsButton"))
         Assert.True(Output.Contains("[RF Translate"), Output)
     End Sub
+
+    <Fact>
+    Public Sub AMistypedRangeLeavesTheViewAndItsDxfAsTheyWere()
+        Dim Model = TestModel.Copy(ModelFile), Xlsx = Workbook(), Dxf = Path.ChangeExtension(Xlsx, ".dxf"), Before As String = Nothing
+        Run(Model, Sub(F)
+                       Find(F, "ExcelFileNameTextBox").Text = Xlsx
+                       Find(F, "RevitViewNameTextBox").Text = "Loads Table"
+                       Find(F, "SaveAsDXFCheckbox").Checked = True : Find(F, "DXFFilePathTextBox").Text = Dxf
+                       Click(F, "ProcessFileButton")
+                       Before = File.ReadAllText(Dxf)
+                   End Sub,
+            Sub(F)
+                Find(F, "SpecifyRangeRadioButton").Checked = True
+                Find(F, "RevitViewNameTextBox").Text = "Loads Table"
+                Find(F, "TopLeftCellTextBox").Text = "A1" : Find(F, "BottomRightCellTextbox").Text = "B3x"
+                Click(F, "ProcessFileButton")
+            End Sub)
+        ' The range cannot be read: the drafting view keeps its notes and the DXF file its drawing.
+        Dim Saved = XElement.Load(Model).Elements("element")
+        Dim View = Saved.Single(Function(e) e.@class = "ViewDrafting")
+        Assert.Equal(6, Saved.Count(Function(e) e.@class = "TextNote" AndAlso e.@view = View.@id))
+        Assert.Equal(Before, File.ReadAllText(Dxf))
+    End Sub
 End Class
