@@ -195,9 +195,9 @@ Partial Public Class DraftXL
                                 End Try
                             End If
 
-                            ' The override is set in the document's active view whether or not
-                            ' colouring is enabled.
-                            MyDoc.ActiveView.SetElementOverrides(TN.Id, MyOverrides)
+                            ' The override is set in the target view whether or not colouring
+                            ' is enabled.
+                            CurrentView.SetElementOverrides(TN.Id, MyOverrides)
                         End If
 
                     Catch ex As Exception
@@ -228,7 +228,7 @@ Partial Public Class DraftXL
                         Exit For
                     End If
 
-                    ' Rectangle fields: Input1-2 corner, Input3-4 width and height, Input5 fill
+                    ' Rectangle fields: Input1-2 corner, Input3-4 height and width, Input5 fill
                     ' colour, Input7-10 border flags for top, right, bottom and left, and Input11
                     ' the shading flag; Input6 is not read.
                     Try
@@ -262,9 +262,9 @@ Partial Public Class DraftXL
                                     MyLoop.Append(ln)
                                 Next
                                 tmpCurveLoops.Add(MyLoop)
-                                Dim mySect As ElementId = MyDoc.ActiveView.Id
+                                Dim mySect As ElementId = CurrentView.Id
                                 ' FillPattern was chosen or created before the loops, and the
-                                ' region is placed in the active view.
+                                ' region is placed in the target view.
                                 Dim MyFill As FilledRegion = FilledRegion.Create(MyDoc, FillPattern.Id, mySect, tmpCurveLoops)
                                 If Not style Is Nothing Then
                                     MyFill.SetLineStyleId(style)
@@ -299,10 +299,10 @@ Partial Public Class DraftXL
                                 Else
                                     MyOverrides.SetHalftone(True)
                                 End If
-                                MyDoc.ActiveView.SetElementOverrides(MyFill.Id, MyOverrides)
+                                CurrentView.SetElementOverrides(MyFill.Id, MyOverrides)
                                 ' Sending the fill to the back keeps cell borders, lines and text
                                 ' in the view drawn on top of it.
-                                Autodesk.Revit.DB.DetailElementOrderUtils.SendToBack(MyDoc, MyDoc.ActiveView, MyFill.Id)
+                                Autodesk.Revit.DB.DetailElementOrderUtils.SendToBack(MyDoc, CurrentView, MyFill.Id)
                             End If
                         End If
                     Catch ex As Exception
@@ -321,6 +321,11 @@ Partial Public Class DraftXL
                         ProgressBar1.Refresh()  'Refresh the progress bar.
                         Application.DoEvents()
                     End If
+                    If HasCancelled = True Then
+                        MsgBox("User Cancelled.", MsgBoxStyle.ApplicationModal, "User Cancelled")
+                        Exit For
+                    End If
+                    Try
                     ' Line fields: Input1-4 are the two end points and Input7 the line type.
                     Dim x1 As Double = CDbl(MyC.Input1) / 12
                     Dim y1 As Double = CDbl(MyC.Input2) / 12
@@ -350,6 +355,13 @@ Partial Public Class DraftXL
 
 
                     End If
+                    Catch ex As Exception
+                        If ex.Message.Contains("too small") Then
+                            GotSmallLineError = True
+                        Else
+                            Autodesk.Revit.UI.TaskDialog.Show("Line Error", ex.Message)
+                        End If
+                    End Try
                 End If
             Next
         End If
@@ -376,8 +388,8 @@ Partial Public Class DraftXL
                         If MyStringList(i).Trim = "" Then Continue For
                         ' Each line needs at least 16 fields, the type name and Input1-15. A
                         ' shorter line throws on the array index and is reported with its 1-based
-                        ' line number, blank lines included, then skipped; extra fields are
-                        ' ignored.
+                        ' line number, blank lines included, then skipped; a 17th field, when
+                        ' present, is read as Input16, and further fields are ignored.
                         Dim MyArray As String() = MyStringList(i).Split({CType("" & ControlChars.Tab, [String])}, StringSplitOptions.None)
                         Dim MyD As DrawingCommand
                         MyD.TypeName = MyArray(0)
@@ -396,6 +408,7 @@ Partial Public Class DraftXL
                         MyD.Input13 = MyArray(13)
                         MyD.Input14 = MyArray(14)
                         MyD.Input15 = MyArray(15)
+                        If MyArray.Length > 16 Then MyD.Input16 = MyArray(16)
                         MyDrawingList.Add(MyD)
                     Catch ex As Exception
                         Autodesk.Revit.UI.TaskDialog.Show("Read Error", "Error reading line " & CStr(i + 1) & " of file: " & MyFileName & " .  This line will be skipped." & vbCrLf & vbCrLf & _
