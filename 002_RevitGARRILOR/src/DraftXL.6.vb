@@ -293,7 +293,7 @@ Partial Public Class DraftXL
             Loop
             Dim WholeNumberString As String = d.ToString.Split("."c)(0)
 
-            Return CStr(numerator / intA) & "/" & CStr(denominator / intA)
+            Return If(WholeNumberString = "0", "", WholeNumberString & " ") & CStr(numerator / intA) & "/" & CStr(denominator / intA)
         Catch ex As Exception
             Return Math.Round(d, 3).ToString
         End Try
