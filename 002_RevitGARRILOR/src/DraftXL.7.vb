@@ -388,8 +388,10 @@ Partial Public Class DraftXL
                 Return ViewFound
             End If
         Catch ex As Exception
-            ' The transaction is not rolled back here, so the document keeps whatever state the
-            ' transaction left it in.
+            ' A transaction that is still open is rolled back here, so partial changes are not
+            ' kept in the document.
+            If TransactionGroup1.GetStatus() = TransactionStatus.Started Then TransactionGroup1.RollBack()
+            TransactionGroup1.Dispose()
             MsgBox("Error creating drafting view.  Please send this message to support for more information. Error code: " & ErrorCode & vbCrLf & ex.Message, MsgBoxStyle.ApplicationModal, Title:="Error Creating View")
         End Try
     End Function
