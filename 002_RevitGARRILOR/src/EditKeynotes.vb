@@ -92,6 +92,8 @@ Public Class EditKeynotes
             Return Result.Succeeded
         Catch ex As Exception
             MsgBox("Error: " + ex.Message)
+            message = ex.Message
+            Return Result.Failed
         End Try
     End Function
 
