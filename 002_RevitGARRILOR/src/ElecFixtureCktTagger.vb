@@ -14,11 +14,15 @@ Public Class ElecFixtureCktTagger
     Implements IExternalCommand
     Public Function Execute(revit As ExternalCommandData, ByRef message As String, elements As ElementSet) As Result Implements IExternalCommand.Execute
         Dim MyCircuitTagPlacer As New CircuitTagPlacer(revit)
-        ' Errors from the dialog are swallowed, and success is reported whether or not it
-        ' finished.
+        ' Errors from the dialog are returned through message with a failed result, and the
+        ' dialog is released once it closes.
         Try
             MyCircuitTagPlacer.ShowDialog()
         Catch ex As Exception
+            message = ex.Message
+            Return Result.Failed
+        Finally
+            MyCircuitTagPlacer.Dispose()
         End Try
         Return Result.Succeeded
     End Function

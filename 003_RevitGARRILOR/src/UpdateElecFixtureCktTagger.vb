@@ -57,9 +57,11 @@ Public Class UpdateElecFixtureCktTagger
         Dim usecaseobject = asmbly.CreateInstance(UUseCase) 'with usecase, i.e. Revit.Commands.Updatetagger
 
         ' The loaded Execute is late bound and gets the same three arguments; its return value
-        ' becomes this command's Result, and message goes inside the object array, so text
-        ' written into it stays in that array.
-        Return usecaseobject.GetType().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, usecaseobject, New Object() {revit, message, elements})
+        ' becomes this command's Result, and the text it writes into message is copied back.
+        Dim Args As Object() = {revit, message, elements}
+        Dim UseCaseResult As Autodesk.Revit.UI.Result = usecaseobject.GetType().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, usecaseobject, Args)
+        message = CStr(Args(1))
+        Return UseCaseResult
 
     End Function
 End Class
