@@ -26,6 +26,7 @@ Imports System.Runtime.InteropServices
 		Dim revitApp As Autodesk.Revit.DB.Document = revitUIApp.ActiveUIDocument.Document
 		Dim etf As New ElementTagger(revit, message)
 		etf.ShowDialog()
+		etf.Dispose()
 
 		Return Result.Succeeded
 	End Function
@@ -37,6 +38,7 @@ Imports System.Runtime.InteropServices
 			If Message.Contains(System.Diagnostics.Process.GetCurrentProcess.Id.ToString) Then
 				Dim etf As New ElementTagger(revitUIApp, "RFProjects")
 				etf.ShowDialog()
+				etf.Dispose()
 
 			Else
 				System.Windows.Forms.MessageBox.Show("Revit Call Error", "Revit Call Error")
