@@ -569,6 +569,7 @@ Partial Public Class ElementTagger
             collItems = RvtCollect.WherePasses(RvtAndFilter).ToElements()
         Catch ex As Exception
             MsgBox("Unable to filter selected category.")
+            Exit Sub
         End Try
 
         'Add Family Names
