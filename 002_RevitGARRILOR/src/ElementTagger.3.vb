@@ -158,6 +158,7 @@ Partial Public Class ElementTagger
                         ' Elements with no box in this view, or a zero-size box whose Min and Max
                         ' almost coincide, are never queued.
                         Dim ElemBoundsBox As BoundingBoxXYZ = Elem.BoundingBox(MyView)
+                        If ElemBoundsBox IsNot Nothing AndAlso LinkInstanceElement IsNot Nothing Then ElemBoundsBox = TransformBoxToHost(ElemBoundsBox, LinkInstanceElement.GetTotalTransform())
                         Dim AddElement As Boolean = False
                         If ElemBoundsBox IsNot Nothing Then
                             ' When the view box is known, only overlapping elements are queued.
@@ -323,6 +324,7 @@ Partial Public Class ElementTagger
                             ' zero-size boxes are dropped, and overlap is required only when the
                             ' view box exists.
                             Dim ElemBoundsBox As BoundingBoxXYZ = Elem.BoundingBox(MyView)
+                            If ElemBoundsBox IsNot Nothing AndAlso LinkInstanceElement IsNot Nothing Then ElemBoundsBox = TransformBoxToHost(ElemBoundsBox, LinkInstanceElement.GetTotalTransform())
                             Dim AddElement As Boolean = False
                             If ElemBoundsBox IsNot Nothing Then
                                 If Not ElemBoundsBox.Min.IsAlmostEqualTo(ElemBoundsBox.Max) Then
@@ -680,6 +682,33 @@ Partial Public Class ElementTagger
 
 
     End Sub
+
+    ''' <summary>
+    ''' Returns the axis-aligned box, in host coordinates, that encloses the given link box.
+    ''' </summary>
+    Private Function TransformBoxToHost(Box As BoundingBoxXYZ, LinkTransform As Transform) As BoundingBoxXYZ
+        Dim Total As Transform = LinkTransform.Multiply(Box.Transform)
+        Dim MinPt As XYZ = Nothing
+        Dim MaxPt As XYZ = Nothing
+        For Each X As Double In New Double() {Box.Min.X, Box.Max.X}
+            For Each Y As Double In New Double() {Box.Min.Y, Box.Max.Y}
+                For Each Z As Double In New Double() {Box.Min.Z, Box.Max.Z}
+                    Dim P As XYZ = Total.OfPoint(New XYZ(X, Y, Z))
+                    If MinPt Is Nothing Then
+                        MinPt = P
+                        MaxPt = P
+                    Else
+                        MinPt = New XYZ(Math.Min(MinPt.X, P.X), Math.Min(MinPt.Y, P.Y), Math.Min(MinPt.Z, P.Z))
+                        MaxPt = New XYZ(Math.Max(MaxPt.X, P.X), Math.Max(MaxPt.Y, P.Y), Math.Max(MaxPt.Z, P.Z))
+                    End If
+                Next
+            Next
+        Next
+        Dim Result As New BoundingBoxXYZ
+        Result.Min = MinPt
+        Result.Max = MaxPt
+        Return Result
+    End Function
 
 
     ''' <summary>
