@@ -207,21 +207,25 @@ Partial Public Class ElementTagger
         Dim B_Max_Z As Double = Math.Max(BoundingBoxB.Min.Z, BoundingBoxB.Max.Z)
 
         'here's the logic to see if A Overlaps B in the X direction
-        If (A_Min_X > B_Min_X And A_Min_X < B_Max_X) Or
+        If (A_Min_X = B_Min_X And A_Max_X = B_Max_X) Or
+       (A_Min_X > B_Min_X And A_Min_X < B_Max_X) Or
        (A_Max_X > B_Min_X And A_Max_X < B_Max_X) Or
        (B_Min_X > A_Min_X And B_Min_X < A_Max_X) Or
        (B_Max_X > A_Min_X And B_Max_X < A_Max_X) Then
-            ' Each axis uses the same four tests, which pass when an end of one box lies strictly
-            ' inside the other. Y is tested only once X overlaps, and Z only once Y does. Because
-            ' the comparisons are strict, boxes that only meet at a face, such as A from 0 to 10
-            ' and B from 10 to 20 on X, do not count as overlapping.
-            If (A_Min_Y > B_Min_Y And A_Min_Y < B_Max_Y) Or
+            ' Each axis uses the same tests, which pass when both extents coincide or when an end
+            ' of one box lies strictly inside the other. Y is tested only once X overlaps, and Z
+            ' only once Y does. Because the comparisons are otherwise strict, boxes that only meet
+            ' at a face, such as A from 0 to 10 and B from 10 to 20 on X, do not count as
+            ' overlapping.
+            If (A_Min_Y = B_Min_Y And A_Max_Y = B_Max_Y) Or
+           (A_Min_Y > B_Min_Y And A_Min_Y < B_Max_Y) Or
            (A_Max_Y > B_Min_Y And A_Max_Y < B_Max_Y) Or
            (B_Min_Y > A_Min_Y And B_Min_Y < A_Max_Y) Or
            (B_Max_Y > A_Min_Y And B_Max_Y < A_Max_Y) Then
                 'the projection of boxes A and B overlap on the X and Y axes.
                 'check to see if they overlap on the Z axis
-                If (A_Min_Z > B_Min_Z And A_Min_Z < B_Max_Z) Or
+                If (A_Min_Z = B_Min_Z And A_Max_Z = B_Max_Z) Or
+               (A_Min_Z > B_Min_Z And A_Min_Z < B_Max_Z) Or
                (A_Max_Z > B_Min_Z And A_Max_Z < B_Max_Z) Or
                (B_Min_Z > A_Min_Z And B_Min_Z < A_Max_Z) Or
                (B_Max_Z > A_Min_Z And B_Max_Z < A_Max_Z) Then
