@@ -281,8 +281,9 @@ Partial Public Class ElementTagger
         Dim TopLeft As XYZ = Nothing
 
         ' The anchors are corners, edge midpoints and the centre of the unrotated geometry box,
-        ' shifted by the same translation as the base point. Top means max Y and max Z, and bottom
-        ' means min Y and min Z. For example, Min (0,0,0), Max (4,2,3) and zero translation give
+        ' shifted and turned by the same document transform as the base point. Top means max Y and
+        ' max Z, and bottom means min Y and min Z. For example, Min (0,0,0), Max (4,2,3) and the
+        ' identity transform give
         ' TopCenter (2,2,3) and RotatedLeftCenter (0,1,1.5).
         If FamBasedBox IsNot Nothing Then
 
@@ -296,6 +297,16 @@ Partial Public Class ElementTagger
             RotatedBottomLeft = New XYZ(FamBasedBox.Min.X + TransformationForElem.X, FamBasedBox.Min.Y + TransformationForElem.Y, FamBasedBox.Min.Z + TransformationForElem.Z)
             RotatedBottomCenter = New XYZ(((FamBasedBox.Min.X + FamBasedBox.Max.X) / 2) + TransformationForElem.X, FamBasedBox.Min.Y + TransformationForElem.Y, FamBasedBox.Min.Z + TransformationForElem.Z)
             RotatedBottomRight = New XYZ(FamBasedBox.Max.X + TransformationForElem.X, FamBasedBox.Min.Y + TransformationForElem.Y, FamBasedBox.Min.Z + TransformationForElem.Z)
+
+            TopLeft = TrueNorthTransform.OfPoint(TopLeft)
+            TopCenter = TrueNorthTransform.OfPoint(TopCenter)
+            TopRight = TrueNorthTransform.OfPoint(TopRight)
+            RotatedLeftCenter = TrueNorthTransform.OfPoint(RotatedLeftCenter)
+            RotatedCenter = TrueNorthTransform.OfPoint(RotatedCenter)
+            RotatedRightCenter = TrueNorthTransform.OfPoint(RotatedRightCenter)
+            RotatedBottomLeft = TrueNorthTransform.OfPoint(RotatedBottomLeft)
+            RotatedBottomCenter = TrueNorthTransform.OfPoint(RotatedBottomCenter)
+            RotatedBottomRight = TrueNorthTransform.OfPoint(RotatedBottomRight)
 
         End If
 
@@ -446,7 +457,11 @@ Partial Public Class ElementTagger
                     ElseIf CurrentTagCreationProperty.OffsetXOperand = "Times" Then
                         XFromParameter = (ConvertSelectedUnitsToFeet(CurrentTagCreationProperty.OffsetUnits, OffsetX) * CDbl(StrXFromParameter) * CDbl(CurrentTagCreationProperty.XFactor))
                     ElseIf CurrentTagCreationProperty.OffsetXOperand = "Divided By" Then
-                        XFromParameter = (ConvertSelectedUnitsToFeet(CurrentTagCreationProperty.OffsetUnits, OffsetX) / CDbl(StrXFromParameter) * CDbl(CurrentTagCreationProperty.XFactor))
+                        If CDbl(StrXFromParameter) = 0 Then
+                            XFromParameter = ConvertSelectedUnitsToFeet(CurrentTagCreationProperty.OffsetUnits, OffsetX)
+                        Else
+                            XFromParameter = (ConvertSelectedUnitsToFeet(CurrentTagCreationProperty.OffsetUnits, OffsetX) / CDbl(StrXFromParameter) * CDbl(CurrentTagCreationProperty.XFactor))
+                        End If
                     End If
                 Catch ex As Exception
                     ' If reading or converting the parameter fails, the constant offset is used
@@ -512,7 +527,11 @@ Partial Public Class ElementTagger
                     ElseIf CurrentTagCreationProperty.OffsetYOperand = "Times" Then
                         YFromParameter = (ConvertSelectedUnitsToFeet(CurrentTagCreationProperty.OffsetUnits, OffsetY) * CDbl(StrYFromParameter) * CDbl(CurrentTagCreationProperty.Yfactor))
                     ElseIf CurrentTagCreationProperty.OffsetYOperand = "Divided By" Then
-                        YFromParameter = (ConvertSelectedUnitsToFeet(CurrentTagCreationProperty.OffsetUnits, OffsetY) / CDbl(StrYFromParameter) * CDbl(CurrentTagCreationProperty.Yfactor))
+                        If CDbl(StrYFromParameter) = 0 Then
+                            YFromParameter = ConvertSelectedUnitsToFeet(CurrentTagCreationProperty.OffsetUnits, OffsetY)
+                        Else
+                            YFromParameter = (ConvertSelectedUnitsToFeet(CurrentTagCreationProperty.OffsetUnits, OffsetY) / CDbl(StrYFromParameter) * CDbl(CurrentTagCreationProperty.Yfactor))
+                        End If
                     End If
                 Catch ex As Exception
                     YFromParameter = ConvertSelectedUnitsToFeet(CurrentTagCreationProperty.OffsetUnits, OffsetY)

@@ -253,4 +253,14 @@ Public Class TaggerExportTests
         Assert.True(File.Exists(Other))
         Assert.Contains(Other, File.ReadAllText(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files", "RFSettings.ini")))
     End Sub
+
+    <Fact>
+    Public Sub ElementTaggerKeepsTheOffsetWhenDividedByAZeroParameter()
+        Dim Result = Tag(Receptacle2.Replace("</element>", "<param name=""Gap"" storage=""Double"">0</param></element>"),
+                         Sub(F)
+                             Click(F, "RadioButtonAllElements")
+                             Type(F, "ComboBoxOffsetFrom", "Family Insertion", "ComboBoxUnits", "ft", "TextBoxOffsetX", "2", "TextBoxOffsetXParameter", "Gap", "ComboBoxOffsetXOperation", "Divided By")
+                         End Sub)
+        Assert.Matches("tagged=""52""[^>]*>\s*<point xyz=""17,2,", Result)
+    End Sub
 End Class
