@@ -430,11 +430,13 @@ Public Class ExportForm
     Public Function RunExportTask() As String
         Dim errors As String = ""
 
-        ' The timer is created once per form and reused on later runs; a Tick handler is added on
-        ' each call.
-        If timer1 Is Nothing Then timer1 = New Timer()
+        ' The timer is created once per form and reused on later runs; its Tick handler is added
+        ' only when the timer is created.
+        If timer1 Is Nothing Then
+            timer1 = New Timer()
+            AddHandler timer1.Tick, AddressOf timer1_Tick
+        End If
         timer1.Interval = timer_interval
-        AddHandler timer1.Tick, AddressOf timer1_Tick
         HasCancelled = False
 
             'Find an element that is not from a link and ViewSpecific in the current view to show when done. Return an error if not found.
@@ -690,10 +692,11 @@ Public Class ExportForm
 
                         Catch ex As Exception
                                 ' If opening fails, the original open document is used instead.
-                                ' IsDetaching keeps it from being stored as LastDoc, so it is
-                                ' never closed.
+                                ' IsDetaching makes the CAD removal and save stages skip it, and
+                                ' it is never stored as LastDoc, so it is never closed.
                                 LoadedDoc = MyDoc
                                 IsDetaching = True
+                                If Not errors.Contains(ex.Message) Then errors &= vbCrLf & ex.Message
                             End Try
 
                         Else
@@ -711,11 +714,9 @@ Public Class ExportForm
                             End Try
                         End If
 
-                    ' When the fallback to the original document was taken, LastDoc keeps its
-                    ' previous value.
-                    If IsDetaching Then
-                        IsDetaching = False
-                    Else
+                    ' LastDoc is set only when a copy was opened, so the original document is
+                    ' never closed.
+                    If ModelIsOpen Then
                         LastDoc = LoadedDoc
                     End If
 
@@ -728,7 +729,7 @@ Public Class ExportForm
                     End If
 
                     'Remove CADs if requested
-                    If RemoveCADLinksCheckBox.Checked = True Then
+                    If RemoveCADLinksCheckBox.Checked = True And Not IsDetaching Then
                         ' Every ImportInstance in the working document is collected, which covers
                         ' both linked and imported CAD.
                         Dim ImportList As New List(Of Element)
@@ -767,9 +768,9 @@ Public Class ExportForm
 
                     Try
 
-                        ' Skipped when .rvt export is off. A cloud model was still copied so that
-                        ' it could be opened for the NWC stage.
-                        If ExportRVTChecked Then
+                        ' Skipped when .rvt export is off or the copy could not be opened. A cloud
+                        ' model was still copied so that it could be opened for the NWC stage.
+                        If ExportRVTChecked And Not IsDetaching Then
                             ProgressLabel.Text = "Saving detached model " & ProgressCounter & " of " & ExportCount & ": " & MainFileName
                             ProgressLabel.Refresh()
                             ' A detached workshared copy is written with SaveAs at the export path
@@ -805,12 +806,12 @@ Public Class ExportForm
                                 ProgressLabel.Text = "Creating .nwc for model " & ProgressCounter & " of " & ExportCount & ": " & MainFileName
                                 ProgressLabel.Refresh()
 
-                                ' Whole-project export replaces every "rvt" in the name. For
+                                ' Whole-project export swaps the extension for nwc. For
                                 ' example, Tower.rvt becomes Tower.nwc.
                                 If ExportWholeProject Then
 
                                     exportOptions.ExportScope = NavisworksExportScope.Model
-                                    LoadedDoc.Export(ExportPath, MainFileName.Replace("rvt", "nwc"), exportOptions)
+                                    LoadedDoc.Export(ExportPath, Path.ChangeExtension(MainFileName, "nwc"), exportOptions)
                                 Else
                                     'Export only selected views
                                     exportOptions.ExportScope = NavisworksExportScope.View
@@ -943,8 +944,15 @@ Public Class ExportForm
                             ' Each duplicate gets its own subfolder so the copies do not overwrite
                             ' each other. A workshared link uses the last 12 characters of its
                             ' central GUID, as in Link_<last GUID group>\. Any other link uses
-                            ' Link_Duplicate\.
+                            ' Link_Duplicate\, numbered from the second one on, as in
+                            ' Link_Duplicate2\.
+                            Dim DupIndex As Integer = 0
+                            For Each xxLinkedDoc As Document In ActualDocList
+                                If xxLinkedDoc.Equals(Doc1) Then Exit For
+                                If GetDocCentralName(xxLinkedDoc) = FileName Then DupIndex += 1
+                            Next
                             CustomExportPath = "Link_Duplicate\"
+                            If DupIndex > 0 Then CustomExportPath = "Link_Duplicate" & (DupIndex + 1) & "\"
                             If Doc1.IsWorkshared Then
                                 CustomExportPath = "Link_" + Strings.Right(Doc1.WorksharingCentralGUID.ToString, 12) & "\"
                             End If
@@ -955,8 +963,8 @@ Public Class ExportForm
                             Catch ex As Exception
                                 ' If the subfolder cannot be created, the path falls back to the
                                 ' export folder itself.
-                                CustomExportPath = ""
                                 errors &= vbCrLf & "Unable to create subfolder: " & CustomExportPath
+                                CustomExportPath = ""
                             End Try
                         End If
 
@@ -1106,7 +1114,7 @@ Public Class ExportForm
                                         exportOptions.ExportScope = NavisworksExportScope.Model
                                         ' The .nwc goes to the same folder as the link's .rvt
                                         ' copy.
-                                        LoadedDoc.Export(ExportPath & CustomExportPath, FileName.Replace("rvt", "nwc"), exportOptions)
+                                        LoadedDoc.Export(ExportPath & CustomExportPath, Path.ChangeExtension(FileName, "nwc"), exportOptions)
                                     Else
                                         'Export only selected views
                                         exportOptions.ExportScope = NavisworksExportScope.View
@@ -1206,6 +1214,10 @@ CompletionPoint:
             ' A failure outside the per-link handlers ends the export here, keeping the errors
             ' gathered so far.
             errors &= vbCrLf & "Error saving. " & ex.Message
+            If RunningAutomation = False Then
+                RemoveHandler MyApp.DialogBoxShowing, AddressOf AppDialogShowingHandler
+                RemoveHandler MyApp.Application.FailuresProcessing, AddressOf Application_FailuresProcessing
+            End If
         End Try
         ' The form is restored on every path except the early returns for a bad save path, which
         ' happen before any of it changes.

@@ -263,4 +263,21 @@ Public Class TaggerExportTests
                          End Sub)
         Assert.Matches("tagged=""52""[^>]*>\s*<point xyz=""17,2,", Result)
     End Sub
+
+    <Fact>
+    Public Sub ModelExportOfNwcFilesOnlyKeepsTheUsersModelOpen()
+        Dim Target = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()), Tower = CopyModels("Tower.rvt", "Arch.rvt")
+        Dim Model = Path.Combine(Path.GetDirectoryName(Tower), "Carvtown.rvt")
+        Directory.CreateDirectory(Target)
+        File.Move(Tower, Model)
+        Drive(Model, "Model Export", Sub(F)
+                                         F.Controls.Find("SaveLocationComboBox", True)(0).Text = Target
+                                         CType(F.Controls.Find("ExportRVTCheckBox", True)(0), CheckBox).Checked = False
+                                         Click(F, "ExportNWCCheckBox", "ExportButton")
+                                     End Sub)
+        ' Opening the link's copy closes no model of the user's: the export folder it records in the model is saved.
+        Assert.Contains(Target, File.ReadAllText(Model))
+        Assert.True(File.Exists(Path.Combine(Target, "Carvtown.nwc")))
+        Assert.True(File.Exists(Path.Combine(Target, "Arch.nwc")))
+    End Sub
 End Class
