@@ -129,6 +129,7 @@ Public Class FreeMove
 		' This loop walks RevElemSet in the same order as the loop above and advances iCounter for
 		' every element, skipped ones included, so xyzCollection(iCounter) always belongs to
 		' RevElem.
+		Try
 		For Each RevElem In RevElemSet
 			Dim IndeTag As IndependentTag = TryCast(RevElem, IndependentTag)
 			Dim wai As Electrical.Wire = TryCast(RevElem, Electrical.Wire)
@@ -175,6 +176,10 @@ Public Class FreeMove
 			iCounter += 1
 
 		Next
+		Catch
+			RevTrans.RollBack()
+			Throw
+		End Try
 
 
 		RevTrans.Commit()
