@@ -55,6 +55,7 @@ Public Class HomeRunCreator
         Dim uidoc As UIDocument = MyApp.ActiveUIDocument
         Dim activeView As Autodesk.Revit.DB.View = uidoc.Document.ActiveView
         t.Start()
+        Try
 
         Dim viewFilter = New FilteredElementCollector(doc, activeView.Id)
         ' Collects elements of the electrical-circuit category, or of the category with the
@@ -64,10 +65,10 @@ Public Class HomeRunCreator
 
         'Attach all elements in view to new homeruns
         For Each MyEnt As Element In elementsAtt
-            ' Each collected element is used as an ElectricalSystem and asked for arc wiring in
+            ' Each collected element that is an ElectricalSystem is asked for arc wiring in
             ' the active view.
             Dim eSystem As Electrical.ElectricalSystem = TryCast(MyEnt, Electrical.ElectricalSystem)
-            eSystem.NewWires(activeView, Electrical.WiringType.Arcs)
+            If Not eSystem Is Nothing Then eSystem.NewWires(activeView, Electrical.WiringType.Arcs)
         Next
 
 
@@ -86,10 +87,10 @@ Public Class HomeRunCreator
         Dim OffX As Double = 0
         Dim OffY As Double = 0
         ' Offsets are read only when override is ticked; blank fields stay 0 and other text is
-        ' converted to Double implicitly.
+        ' parsed as a Double, giving 0 when it is not a number.
         If OverrideOffset = True Then
-            If Not OffsetDlg.OffsetX = "" Then OffX = OffsetDlg.OffsetX
-            If Not OffsetDlg.OffsetY = "" Then OffY = OffsetDlg.OffsetY
+            If Not OffsetDlg.OffsetX = "" Then Double.TryParse(OffsetDlg.OffsetX, OffX)
+            If Not OffsetDlg.OffsetY = "" Then Double.TryParse(OffsetDlg.OffsetY, OffY)
         End If
         If Not OffsetDlg.SelectedCancel Then
             MultiplierString = OffsetDlg.SelectedMultiplier
@@ -300,5 +301,9 @@ Public Class HomeRunCreator
         ' Wiring, reshaping and deletions are committed together.
         t.Commit()
         MsgBox("Done creating homeruns", vbOKOnly + vbApplicationModal, "Home Run Creator")
+        Finally
+            If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+            t.Dispose()
+        End Try
     End Sub
 End Class
