@@ -36,6 +36,7 @@ Partial Public Class PLink
                 ' once the transfer is finished.
                 ReregisterAutoUpdate = True
                 UpdaterRegistry.UnregisterUpdater(MyUpdaterID)
+                RemoveHandler MyApp.Application.DocumentChanged, AddressOf ApplicationEvent_DocumentChanged_Handler
                 ToggleAutoUpdatesButton.Text = "Enable Auto-Updates"
                 ToggleAutoUpdatesButton.BackColor = System.Drawing.Color.Orange
             End If
@@ -254,6 +255,7 @@ Partial Public Class PLink
 
             If UpdaterRegistry.IsUpdaterRegistered(MyUpdaterID) = True Then
                 UpdaterRegistry.UnregisterUpdater(MyUpdaterID)
+                RemoveHandler MyApp.Application.DocumentChanged, AddressOf ApplicationEvent_DocumentChanged_Handler
                 ToggleAutoUpdatesButton.Text = "Enable Auto-Updates"
                 ToggleAutoUpdatesButton.BackColor = System.Drawing.Color.Orange
 
@@ -605,9 +607,12 @@ Partial Public Class PLink
 
         Try
 
-            ' The schema is rebuilt with this fixed GUID, field name and schema name. The entity
-            ' stored under that schema on project information can then be deleted.
+            ' The schema with this fixed GUID is looked up, or rebuilt with this field name and
+            ' schema name if absent. The entity stored under that schema on project information
+            ' can then be deleted.
             Dim guidSchemaBuilderGuid As New Guid("DF0080CB-DA99-40DC-9415-E53F280AA1FD")
+            Dim revitProjectFilesPathSchema As Schema = Schema.Lookup(guidSchemaBuilderGuid)
+            If revitProjectFilesPathSchema Is Nothing Then
             'create the schema builder
             Dim schemaBuilder As New SchemaBuilder(guidSchemaBuilderGuid)
 
@@ -626,10 +631,8 @@ Partial Public Class PLink
 
             schemaBuilder.SetSchemaName("RFProjects")
 
-            Dim revitProjectFilesPathSchema As Schema
-
-
             revitProjectFilesPathSchema = schemaBuilder.Finish()
+            End If
 
             Dim MyProjectPathObject As New Entity(revitProjectFilesPathSchema)
 
