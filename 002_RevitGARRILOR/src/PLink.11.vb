@@ -166,7 +166,7 @@ NewRuleName:
         ' button can be processed while this long loop runs on the UI thread.
         Application.DoEvents()
 
-        For Each mr As MatchElementsRule In AllMatchElementRules
+        For Each mr As MatchElementsRule In New List(Of MatchElementsRule)(AllMatchElementRules)
 
             ' HasCancelled is checked only at the start of each rule, so a rule already in
             ' progress always finishes. Pairs found before the cancel stay in AllElementMaps, and
