@@ -29,7 +29,7 @@ Partial Public Class PLink
     Private Sub ImportRulesButton_Click(sender As Object, e As EventArgs) Handles ImportRulesButton.Click
         Dim fd As New OpenFileDialog
 
-        ' The dialog starts in the central model's user-visible path when the document is
+        ' The dialog starts in the folder of the central model's user-visible path when the document is
         ' workshared and has one. Otherwise it starts in the folder of the local file.
         Dim sPath As String = ""
         'Find path of central file
@@ -39,7 +39,7 @@ Partial Public Class PLink
             End If
         End If
         If sPath <> "" Then
-            fd.InitialDirectory = sPath
+            fd.InitialDirectory = IO.Path.GetDirectoryName(sPath)
         Else
             ' If FileInfo cannot be built from MyDoc.PathName, the exception is swallowed and the
             ' dialog keeps its default start folder.
@@ -194,12 +194,12 @@ Partial Public Class PLink
             ' destination tree. A level-0 node is rejected in either tree.
             Dim SourceCell As String = ParameterMatchesDataGridView.Rows.Item(selectedRowIndex).Cells(0).EditedFormattedValue
             If SourceCell = "" Then
-                If TreeView1.SelectedNode.Level = 0 Then
+                If TreeView1.SelectedNode Is Nothing OrElse TreeView1.SelectedNode.Level = 0 Then
                     MsgBox("Select a family in the Source TreeView above in order to create a new element.", MsgBoxStyle.ApplicationModal, "Select a Family")
                     Exit Sub
                 End If
             Else
-                If TreeView2.SelectedNode.Level = 0 Then
+                If TreeView2.SelectedNode Is Nothing OrElse TreeView2.SelectedNode.Level = 0 Then
                     MsgBox("Select a family in the Destination TreeView above in order to create a new element.", MsgBoxStyle.ApplicationModal, "Select a Family")
                     Exit Sub
                 End If

@@ -172,6 +172,22 @@ Public Class PLinkTests
     End Sub
 
     <Fact>
+    Public Sub AsksForASourceFamilyBeforePlacingAnElementForADestinationValue()
+        Dim Output = Run({}, "",
+                         Sub(F)
+                             Find(F, "TreeView2").SelectedNode = Find(F, "TreeView2").Nodes("Electrical Equipment")
+                             Find(F, "Elem1ParameterComboBox").Text = "Mark"
+                             Find(F, "Elem2ParameterCombobox").Text = "Equipment Served"
+                             Dim Grid As DataGridView = Find(F, "ParameterMatchesDataGridView")
+                             Grid.ClearSelection()
+                             Grid.Rows(0).Cells(2).Selected = True
+                             Click(F, "ButtonCreateMatchElement")
+                         End Sub)
+        Assert.Contains("[Select a Family] Select a family in the Source TreeView", Output)
+        Assert.DoesNotContain("Step failed", Output)
+    End Sub
+
+    <Fact>
     Public Sub SwapsThenRemovesALink()
         Dim Output = Run({}, Link71To81,
                          Sub(F)
