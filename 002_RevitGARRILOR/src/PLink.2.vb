@@ -169,19 +169,19 @@ Partial Public Class PLink
 
             Dim PEcount As Integer = 1
             For Each SingleElementId As Autodesk.Revit.DB.ElementId In PickedElements
-                Dim SingleElement As Autodesk.Revit.DB.Element = MyDoc.GetElement(SingleElementId)
+                Dim SingleElement As Autodesk.Revit.DB.Element = MyUIDoc.Document.GetElement(SingleElementId)
 
                 ' The order returned by GetElementIds decides which element is the source (first)
-                ' and which is the destination (second); both document names are taken from MyDoc.
+                ' and which is the destination (second); both document names are taken from the active document.
                 If PEcount = 1 Then
                     PickedElementsElementMapVariable.SourceUniqueID = SingleElement.UniqueId.ToString()
                     PickedElementsElementMapVariable.SourceID = SingleElement.Id.ToString()
-                    PickedElementsElementMapVariable.SourceDocumentName = GetDocCentralName(MyDoc)
+                    PickedElementsElementMapVariable.SourceDocumentName = GetDocCentralName(MyUIDoc.Document)
 
                 ElseIf PEcount = 2 Then
                     PickedElementsElementMapVariable.DestinationUniqueID = SingleElement.UniqueId.ToString()
                     PickedElementsElementMapVariable.DestinationID = SingleElement.Id.ToString()
-                    PickedElementsElementMapVariable.DestinationDocumentName = GetDocCentralName(MyDoc)
+                    PickedElementsElementMapVariable.DestinationDocumentName = GetDocCentralName(MyUIDoc.Document)
                 Else
                     Exit For
                 End If
@@ -359,8 +359,8 @@ Partial Public Class PLink
         ' becomes ParameterLinkerDataTransfer.txt in the same folder.
         If System.IO.File.Exists(newfilepath) Then
             ' Records the last step reached, from "1" to "10"; the catch copies it into LastError.
-            ' Because the delete is the final step, any failure leaves the transfer file in place
-            ' for the next load.
+            ' On any failure the catch reports it and removes the transfer file, so it is not
+            ' replayed on the next load.
             Dim PreviousLevelIndicator As String = ""
             Try
                 ' Switches the form to create-by-match mode before any value is restored.
@@ -452,6 +452,11 @@ Partial Public Class PLink
             Catch ex1 As System.Exception
 
                 Dim LastError As String = PreviousLevelIndicator
+                MsgBox("Unable to restore Parameter Linker values (step " & LastError & "): " & ex1.Message, MsgBoxStyle.ApplicationModal, "Parameter Linker")
+                Try
+                    System.IO.File.Delete(newfilepath)
+                Catch
+                End Try
 
             End Try
 
