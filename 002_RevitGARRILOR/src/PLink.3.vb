@@ -123,7 +123,7 @@ Partial Public Class PLink
                 ' newVal is set only when the edited text differs from the stored value, so an
                 ' unchanged cell copies nothing.
                 If GridView.Rows(cell.RowIndex).Cells(cell.ColumnIndex).EditedFormattedValue IsNot Nothing _
-                   And GridView.Rows(cell.RowIndex).Cells(cell.ColumnIndex).EditedFormattedValue <> GridView.Rows(cell.RowIndex).Cells(cell.ColumnIndex).Value.ToString() Then
+                   AndAlso GridView.Rows(cell.RowIndex).Cells(cell.ColumnIndex).EditedFormattedValue <> Convert.ToString(GridView.Rows(cell.RowIndex).Cells(cell.ColumnIndex).Value) Then
                     newVal = CStr(GridView.Rows(cell.RowIndex).Cells(cell.ColumnIndex).EditedFormattedValue)
                 End If
                 If newVal IsNot Nothing Then
@@ -369,6 +369,10 @@ Partial Public Class PLink
             For Each Map In ElementMaps
                 OrigElementMaps.Add(Map)
             Next
+            OrigMatchElementRules.Clear()
+            For Each Map In MatchElementRules
+                OrigMatchElementRules.Add(Map)
+            Next
             ' Recording the new timestamp keeps this form's own write from counting as another
             ' user's change next time.
             Dim fiaunderscorereportMapFile As New System.IO.FileInfo(TextFileName)
@@ -482,6 +486,9 @@ Partial Public Class PLink
                 ' an empty result means cancel and leads to the My Documents fallback.
                 JBSharedFilesPath = GetAndStoreUserSelectedProjectFilesPath(MyDoc)
                 If JBSharedFilesPath <> "" Then
+                    If JBSharedFilesPath.StartsWith("%UserProfile%") Then
+                        JBSharedFilesPath = JBSharedFilesPath.Replace("%UserProfile%", Environment.GetFolderPath(Environment.SpecialFolder.UserProfile))
+                    End If
                     FolderPath = JBSharedFilesPath
                     If Microsoft.VisualBasic.Right(FolderPath, 1) <> "\" Then
                         FolderPath &= "\"
@@ -517,6 +524,7 @@ Partial Public Class PLink
             RFToolsFilesPath = MyDocsPath + "\RFTools Files\"
             FileIO.FileSystem.CreateDirectory(RFToolsFilesPath)
             FolderPath = MyDocsPath + "\RFTools Files\Parameter Linker Files\"
+            FileIO.FileSystem.CreateDirectory(FolderPath)
         End Try
         ' Example: "C:\Proj\" and ProjNum "1234" give "C:\Proj\ParameterLinkerMaps_1234.txt".
         Dim ReturnPath As String = FolderPath + "ParameterLinkerMaps_" + ProjNum + ".txt"

@@ -152,6 +152,24 @@ Public Class PLinkTests
     End Sub
 
     <Fact>
+    Public Sub KeepsImportedRulesOnceWhenAnotherUserSavesMeanwhile()
+        Dim Other = Path.Combine(CopyFolder("PLink"), "Standards.txt")
+        File.WriteAllText(Other, "MatchElementsRule|Project.xml|Mechanical Equipment|||Mark|Equals|Project.xml|Electrical Equipment|||Equipment Served|AHU Disconnects|Power||".Replace("|", vbTab))
+        Dim Output = Run({}, "", Sub(F) Click(F, "ImportParamSetsButton"), Sub(D) ChooseFile(D, Other),
+                         Sub(F)
+                             ' Another user of the project saves a set to the maps file, then this user adds one.
+                             Dim Maps As String = F.GetType().GetMethod("GetPLinkFilePath").Invoke(F, Nothing)
+                             File.AppendAllText(Maps, "ParameterMap|Lighting|Mark|Mark||||".Replace("|", vbTab) & vbCrLf, Text.Encoding.Unicode)
+                             File.SetLastWriteTime(Maps, Date.Now.AddMinutes(1))
+                             Click(F, "CreateAndSetCurrentButton")
+                         End Sub,
+                         Sub(Box) Answer(Box, "Fire"))
+        Dim Saved = Output.Substring(Output.LastIndexOf("</model>"))
+        Assert.Contains("ParameterMap|Lighting|Mark|Mark", Saved)
+        Assert.Single(Saved.Split({vbCrLf, vbLf}, StringSplitOptions.None).Where(Function(L) L.StartsWith("MatchElementsRule|")))
+    End Sub
+
+    <Fact>
     Public Sub PlacesAnElementMatchingAMissingValue()
         Dim Output = Run({<pick type="point" xyz="50,10,0"/>}, "",
                          Sub(F)
