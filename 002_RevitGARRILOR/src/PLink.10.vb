@@ -58,7 +58,7 @@ Partial Public Class PLink
 
         ' Each map resolves its own source and destination documents by name, so host-to-link and
         ' link-to-host maps can be mixed in the list.
-        For Each MyElementMap In AllElementMaps
+        For Each MyElementMap In AllElementMaps.ToList()
             i += 1
             ProgressBar1.Maximum = AllElementMaps.Count
             ProgressBar1.Value = i

@@ -61,6 +61,9 @@ Partial Public Class PLink
         ProgressBar1.Value = 0
         ProgressTextBox.Text = "Reading " & AllElementMaps.Count & " Element Maps..."
         Dim I As Integer = 0
+        Dim WasFormEnabled As Boolean = Me.Enabled
+        Me.Enabled = False
+        Try
         Application.DoEvents()
         For Each Map As ElementMap In AllElementMaps
             I += 1
@@ -598,6 +601,9 @@ Partial Public Class PLink
             End If
 
         Next 'map for each loop
+        Finally
+            Me.Enabled = WasFormEnabled
+        End Try
         ' Progress is reset only after every map has been processed.
         ProgressBar1.Value = 0
         ProgressTextBox.Text = "Idle..."
