@@ -122,8 +122,8 @@ Partial Public Class ElementTagger
 
                     'Check Link Instance
                     For Each LEL As Element In AllLinkedInstanceElementCollection
-                        ' The instance and transform stay Nothing if no instance name starts with
-                        ' this document's title. The pairs are then queued without a link
+                        ' The instance and transform stay Nothing if no instance links this
+                        ' document. The pairs are then queued without a link
                         ' instance, and no link reference is made for them later.
                         Try
                             'Need to get the link instance
@@ -131,9 +131,9 @@ Partial Public Class ElementTagger
                             If LInst Is Nothing Then
                                 Continue For
                             End If
-                            ' The first instance in collector order whose name starts with the
-                            ' document title wins. Other instances of the same link are not used.
-                            If LInst.Name.StartsWith(LinkDoc.Title) Then
+                            ' The first instance in collector order that links this document
+                            ' wins. Other instances of the same link are not used.
+                            If LinkDoc.Equals(LInst.GetLinkDocument()) Then
                                 LinkInstanceElement = LInst
                                 LinkInstanceTransform = GetLinkTransform(LinkDoc)
                                 Exit For
@@ -298,7 +298,7 @@ Partial Public Class ElementTagger
                                 If LInst Is Nothing Then
                                     Continue For
                                 End If
-                                If LInst.Name.StartsWith(LinkDoc.Title) Then
+                                If LinkDoc.Equals(LInst.GetLinkDocument()) Then
                                     LinkInstanceElement = LInst
                                     LinkInstanceTransform = GetLinkTransform(LinkDoc)
                                     Exit For

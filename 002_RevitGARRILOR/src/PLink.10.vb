@@ -58,6 +58,7 @@ Partial Public Class PLink
 
         ' Each map resolves its own source and destination documents by name, so host-to-link and
         ' link-to-host maps can be mixed in the list.
+        Try
         For Each MyElementMap In AllElementMaps.ToList()
             i += 1
             ProgressBar1.Maximum = AllElementMaps.Count
@@ -83,6 +84,11 @@ Partial Public Class PLink
                 MyError += vbCrLf & NewMyError
             End If
         Next
+        Catch ex As Exception
+            MyTran.RollBack()
+            MyTran.Dispose()
+            Throw
+        End Try
         ProgressBar1.Value = 0
         ProgressTextBox.Text = "Idle..."
         MyTran.Commit()

@@ -46,6 +46,7 @@ Partial Public Class PLink
                 'Parameter Link updaters on, turning off temporarily
                 AutoUpdatesWereOn = True
                 UpdaterRegistry.UnregisterUpdater(ListUpdaters)
+                RemoveHandler MyApp.Application.DocumentChanged, AddressOf ApplicationEvent_DocumentChanged_Handler
                 ToggleAutoUpdatesButton.Text = "Enable Auto-Updates"
                 ToggleAutoUpdatesButton.BackColor = Drawing.Color.Orange
 
@@ -67,6 +68,7 @@ Partial Public Class PLink
         ' of the collected text is skipped, so two maps that return the same note show it once.
         Dim MyNotes As String = ""
 
+        Try
         For Each SelectedmapObject In SelectedMaps
 
             Dim SourceDoc As Document = GetDocumentFromDocumentName(SelectedmapObject.SourceDocumentName)
@@ -83,6 +85,13 @@ Partial Public Class PLink
             End If
 
         Next
+        Catch ex As Exception
+            MyTran.RollBack()
+            MyTran.Dispose()
+            Throw
+        End Try
+
+        Dim CommitFailed As Boolean = False
 
         Try
 
@@ -91,8 +100,13 @@ Partial Public Class PLink
             MyTran.Commit()
 
         Catch ex As Exception
-
+            CommitFailed = True
+            If MyTran.GetStatus() = TransactionStatus.Started Then
+                MyTran.RollBack()
+            End If
+            MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, "Parameter Linker")
         End Try
+        MyTran.Dispose()
 
         If MyNotes <> "" Then
             MsgBox(MyNotes, MsgBoxStyle.ApplicationModal, "Parameter Linker Notes:")
@@ -135,7 +149,9 @@ Partial Public Class PLink
         End If
 
 
-        MsgBox("Done Updating Values", MsgBoxStyle.ApplicationModal, "Parameter Linker")
+        If Not CommitFailed Then
+            MsgBox("Done Updating Values", MsgBoxStyle.ApplicationModal, "Parameter Linker")
+        End If
 
     End Sub
 
@@ -197,10 +213,10 @@ Partial Public Class PLink
                     Dim L_DocLink As RevitLinkInstance = TryCast(element, RevitLinkInstance)
 
                     If L_DocLink IsNot Nothing Then
-                        ' Instances are matched when their name begins with the linked document's
-                        ' title. The first match ends the search, so when a link is placed several
+                        ' Instances are matched when their linked document is this linked
+                        ' document. The first match ends the search, so when a link is placed several
                         ' times only one instance's position is used.
-                        If L_DocLink.Name.StartsWith(LinkedDocument.Title) Then
+                        If LinkedDocument.Equals(L_DocLink.GetLinkDocument()) Then
                             DocumentTransform = L_DocLink.GetTotalTransform
                             Exit For
                         End If

@@ -360,9 +360,8 @@ Partial Public Class PLink
                                                 Dim MyRevitLinkInstance As RevitLinkInstance = TryCast(MyElement3, RevitLinkInstance)
                                                 If MyRevitLinkInstance IsNot Nothing Then
                                                     ' A linked document is paired with the first link
-                                                    ' instance whose name begins with the document's
-                                                    ' title.
-                                                    If MyRevitLinkInstance.Name.StartsWith(RelevantDocument.Title) Then
+                                                    ' instance whose linked document it is.
+                                                    If RelevantDocument.Equals(MyRevitLinkInstance.GetLinkDocument()) Then
                                                         TransformElement = MyRevitLinkInstance.GetTotalTransform()
                                                         Exit For
                                                     End If
