@@ -288,10 +288,9 @@ Partial Public Class PLink
             End If
 
 
-            ' In VB, And binds tighter than Or, so this reads as IncludeSpace False Or
-            ' (IncludesRoom False And not view-specific). Example: with IncludeSpace False,
-            ' IncludesRoom True and a view-specific element, the block is still entered.
-            If (IncludeSpace = False Or (IncludesRoom = False) And (MyElement.ViewSpecific = False)) Then
+            ' The block runs while a room or a space is still missing, and only for elements
+            ' that are not view-specific.
+            If ((IncludeSpace = False Or IncludesRoom = False) And (MyElement.ViewSpecific = False)) Then
 
 
                 ' Add Room Properites
