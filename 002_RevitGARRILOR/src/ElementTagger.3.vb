@@ -62,11 +62,10 @@ Partial Public Class ElementTagger
                 Try
                     Dim LinkType As RevitLinkType = TryCast(Link, RevitLinkType)
                     ' Searches the application's open documents and keeps the first one whose
-                    ' title is a prefix of the link type name. For example, a type named
-                    ' "ArchModel.rvt" matches a document titled "ArchModel", and so would a
-                    ' document titled "Arch" if it is enumerated first.
+                    ' title is the link type name, with or without its extension. For example, a
+                    ' type named "ArchModel.rvt" matches a document titled "ArchModel".
                     For Each Doc As Document In MyApp.Application.Documents
-                        If LinkType.Name.StartsWith(Doc.Title) Then
+                        If LinkType.Name = Doc.Title OrElse System.IO.Path.GetFileNameWithoutExtension(LinkType.Name) = Doc.Title Then
                             ValidLinkDocs.Insert(Doc)
                             Exit For
                         End If

@@ -66,8 +66,9 @@ Partial Public Class PLink
 
     ''' <summary>
     ''' Builds the set of open documents that back the Revit link types in the given document. A
-    ''' link type matches the first open document whose Title is a prefix of the type's name. For
-    ''' example, a link type named "Mech.rvt" matches an open document titled "Mech".
+    ''' link type matches the first open document whose Title equals the type's name, with or
+    ''' without its extension. For example, a link type named "Mech.rvt" matches an open document
+    ''' titled "Mech".
     ''' </summary>
     Private Function GetLinkedDocuments(ByVal MyCurrentDocument As Document) As DocumentSet
 
@@ -84,7 +85,7 @@ Partial Public Class PLink
 
                 For Each CurrentRevitDoc As Autodesk.Revit.DB.Document In MyApp.Application.Documents
 
-                    If CurrentRevitLinkType.Name.StartsWith(CurrentRevitDoc.Title) Then
+                    If CurrentRevitLinkType.Name = CurrentRevitDoc.Title OrElse System.IO.Path.GetFileNameWithoutExtension(CurrentRevitLinkType.Name) = CurrentRevitDoc.Title Then
                         FoundedLinkedDocuments.Insert(CurrentRevitDoc)
                         ' Stops at the first matching title, so each link type adds at most one
                         ' document.
@@ -627,9 +628,9 @@ Partial Public Class PLink
                 Dim MysourceArray() As String = CurrentElementMap.SourceParameterSet.Split(MySourceSplitArray, StringSplitOptions.None)
                 Dim MysourceString As String = MysourceArray(0)
                 If MysourceString = CurrentParamSetComboBox.Text Then
-                    ' Direction is kept by looking for "Element1" in the old source string; any
-                    ' other source is rewritten as an Element2-to-Element1 link.
-                    If CurrentElementMap.SourceParameterSet.Contains("Element1") Then
+                    ' Direction is kept by checking whether the old source string ends with
+                    ' "-[Element1]"; any other source is rewritten as an Element2-to-Element1 link.
+                    If CurrentElementMap.SourceParameterSet.EndsWith("-[Element1]") Then
                         CurrentElementMap.SourceParameterSet = NewParameterMapName & "-[Element1]"
                         CurrentElementMap.DestinationParameterSet = NewParameterMapName & "-[Element2]"
                     Else

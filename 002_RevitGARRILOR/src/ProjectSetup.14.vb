@@ -32,7 +32,7 @@ Partial Public Class ProjectSetup
                 Try
                     linkType = TryCast(linkElement, RevitLinkType)
                     For Each openDoc As Document In MyApp.Application.Documents
-                        If linkType.Name.StartsWith(openDoc.Title) Then
+                        If linkType.Name = openDoc.Title OrElse Path.GetFileNameWithoutExtension(linkType.Name) = openDoc.Title Then
                             If Path.GetFileName(openDoc.PathName).ToLower() = LinkedModelComboBox.Text.ToLower() Then
                                 Dim roomBoundingParam As Parameter = linkType.Parameter(BuiltInParameter.WALL_ATTR_ROOM_BOUNDING)
                                 ' Each matching link type gets its own transaction. Exit For only
@@ -81,7 +81,7 @@ Partial Public Class ProjectSetup
                 Try
                     linkType = TryCast(linkElement, RevitLinkType)
                     For Each openDoc In MyApp.Application.Documents
-                        If linkType.Name.StartsWith(openDoc.Title) Then
+                        If linkType.Name = openDoc.Title OrElse Path.GetFileNameWithoutExtension(linkType.Name) = openDoc.Title Then
                             If Path.GetFileName(openDoc.PathName).ToLower() = LinkedModelComboBox.Text.ToLower() Then
                                 roomBoundingParam = linkType.Parameter(BuiltInParameter.WALL_ATTR_ROOM_BOUNDING)
                                 ' Lowered around the text change so

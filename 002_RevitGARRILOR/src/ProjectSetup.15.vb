@@ -226,8 +226,8 @@ Partial Public Class ProjectSetup
 
             currentStep = "S3"
 
-            ' Takes the phase map of a link type whose name begins with an open document's title
-            ' and whose document's file name equals the combo box text. The last such match wins,
+            ' Takes the phase map of a link type whose name, with or without its extension, is an
+            ' open document's title and whose document's file name equals the combo box text. The last such match wins,
             ' and failures are ignored.
             For Each lcRoom In linkedModels
                 Try
@@ -237,7 +237,7 @@ Partial Public Class ProjectSetup
 
                     For Each currentDoc As Document In MyApp.Application.Documents
 
-                        If linkedModel.Name.StartsWith(currentDoc.Title) Then
+                        If linkedModel.Name = currentDoc.Title OrElse Path.GetFileNameWithoutExtension(linkedModel.Name) = currentDoc.Title Then
 
                             If Path.GetFileName(currentDoc.PathName).ToLower = LinkedModelComboBox.Text.ToLower Then
                                 phaseMap = linkedModel.GetPhaseMap()

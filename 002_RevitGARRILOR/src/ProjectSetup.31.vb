@@ -187,10 +187,10 @@ Partial Public Class ProjectSetup
             DoneInitializing = True
 
             ErrorCode = "A7"
-            ' For each link type, a document is found whose title starts the link's name and whose
-            ' file name matches the selected linked model, ignoring case. The link's room-bounding
-            ' parameter is then shown in the combo box, with 1 giving "True" and any other value
-            ' giving "False".
+            ' For each link type, a document is found whose title is the link's name (with or
+            ' without its extension) and whose file name matches the selected linked model,
+            ' ignoring case. The link's room-bounding parameter is then shown in the combo box,
+            ' with 1 giving "True" and any other value giving "False".
             Dim collector As New FilteredElementCollector(MyDoc)
             Dim RevitLinks As IList(Of Element) = collector.OfCategory(BuiltInCategory.OST_RvtLinks).OfClass(GetType(RevitLinkType)).ToElements()
             ErrorCode = "A8"
@@ -199,7 +199,7 @@ Partial Public Class ProjectSetup
                     Dim revitlink As RevitLinkType = TryCast(oLink, RevitLinkType)
                     Dim revitlinkdoc As Document
                     For Each revitlinkdoc In MyApp.Application.Documents
-                        If revitlink.Name.StartsWith(revitlinkdoc.Title) Then
+                        If revitlink.Name = revitlinkdoc.Title OrElse Path.GetFileNameWithoutExtension(revitlink.Name) = revitlinkdoc.Title Then
                             If Path.GetFileName(revitlinkdoc.PathName).ToLower = LinkedModelComboBox.Text.ToLower Then
                                 Dim cParam As Parameter = revitlink.Parameter(BuiltInParameter.WALL_ATTR_ROOM_BOUNDING)
                                 DoneInitializing = False

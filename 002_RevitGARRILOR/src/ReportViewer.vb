@@ -199,9 +199,9 @@ Partial Public Class ReportViewer
     End Sub
 
     ''' <summary>
-    ''' Pairs each link type in the document with open documents by name prefix. A link type named
-    ''' "Mech.rvt" matches an open document titled "Mech". Errors for one link type are caught so
-    ''' the remaining link types are still checked.
+    ''' Pairs each link type in the document with open documents by name, with or without its
+    ''' extension. A link type named "Mech.rvt" matches an open document titled "Mech". Errors for
+    ''' one link type are caught so the remaining link types are still checked.
     ''' </summary>
     Private Function GetLinkedDocuments(MyCurrentDocument As Document) As DocumentSet '24233
         Dim ListOfLinkeDocs = New DocumentSet
@@ -214,7 +214,7 @@ Partial Public Class ReportViewer
                 ' Only documents already open in the session are scanned, so a link whose model is
                 ' not loaded adds nothing.
                 For Each CurrentDoc As Document In MyApp.Application.Documents
-                    If CurrentRevitLinkType.Name.StartsWith(CurrentDoc.Title) Then
+                    If CurrentRevitLinkType.Name = CurrentDoc.Title OrElse System.IO.Path.GetFileNameWithoutExtension(CurrentRevitLinkType.Name) = CurrentDoc.Title Then
                         ListOfLinkeDocs.Insert(CurrentDoc)
                     End If
                 Next

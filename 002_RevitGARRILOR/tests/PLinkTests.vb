@@ -102,6 +102,17 @@ Public Class PLinkTests
     End Sub
 
     <Fact>
+    Public Sub RenamesASetKeepingTheDirectionOfItsLinks()
+        Dim Output = Run({}, "ParameterMap|Element1 Feeds|Voltage|Voltage" & vbCrLf & "ElementMap|rf-81|81|Project.xml|Element1 Feeds-[Element2]|rf-71|71|Project.xml|Element1 Feeds-[Element1]" & vbCrLf,
+                         Sub(F)
+                             Find(F, "CurrentParamSetComboBox").Text = "Element1 Feeds"
+                             Click(F, "SaveAsNewSetButton")
+                         End Sub,
+                         Sub(Box) Answer(Box, "Feeds"))
+        Assert.Contains("ElementMap|rf-81|81|Project.xml|Feeds-[Element2]|rf-71|71|Project.xml|Feeds-[Element1]", Output)
+    End Sub
+
+    <Fact>
     Public Sub PushesTheValuesOfAllLinks()
         Dim Output = Run({}, Link71To81, Sub(F) Click(F, "UpdateAllElementMapsButton"))
         Assert.Contains("[Parameter Linker] Done Updating Values", Output)
