@@ -387,7 +387,7 @@ Partial Public Class DraftXL
             If SaveAsDXFCheckBox.Checked = True Then
                 If DXFFilePathTextBox.Text = "" Then
                     Dim FileLocation As SaveFileDialog = New SaveFileDialog
-                    FileLocation.InitialDirectory = CentralModelPath
+                    FileLocation.InitialDirectory = Path.GetDirectoryName(CentralModelPath)
                     If item IsNot Nothing Then
                         FileLocation.FileName = Strings.Right(item, Len(item) - 1) & ".dxf"
                     Else

@@ -77,7 +77,7 @@ Partial Public Class PLink
                     tempMap.SourceID = tempElementMap.SourceID
                     tempMap.SourceParameterSet = tempElementMap.SourceParameterSet
                     tempMap.SourceDocumentName = tempElementMap.SourceDocumentName
-                    tempMap.SortingParameter = tempElementMap.SortingParameter
+                    tempMap.SortingParameter = tempElementMap.SortingParameter & tempMap.DestinationID
                     tempMap.DestinationParameterSet = tempElementMap.DestinationParameterSet
                 Else
                     Continue For
@@ -247,7 +247,7 @@ Partial Public Class PLink
         ' as the starting location.
         If MyDoc.IsWorkshared = True Then
             If MyDoc.GetWorksharingCentralModelPath Is Nothing = False Then
-                tempFolder = ModelPathUtils.ConvertModelPathToUserVisiblePath(MyDoc.GetWorksharingCentralModelPath())
+                tempFolder = Path.GetDirectoryName(ModelPathUtils.ConvertModelPathToUserVisiblePath(MyDoc.GetWorksharingCentralModelPath()))
             End If
         End If
         If tempFolder <> "" Then
