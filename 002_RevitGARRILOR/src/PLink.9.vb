@@ -16,6 +16,13 @@ Partial Public Class PLink
     ''' </summary>
     Private Sub RefreshParameterMapsDataGrid(ListToReset As String)
 
+        Static IsRefreshing As Boolean = False
+        Static RefreshPending As Boolean = False
+        If IsRefreshing Then
+            RefreshPending = True
+            Return
+        End If
+
         ' Only the two primary parameter combos decide this early exit. It clears the grid but
         ' leaves both cached key lists untouched.
         If Elem1ParameterComboBox.Text = "" And Elem2ParameterCombobox.Text = "" Then
@@ -24,6 +31,8 @@ Partial Public Class PLink
         End If
 
         Dim aGeneralTools As New GeneralTools
+        IsRefreshing = True
+        Try
 
         If ListToReset = "2" Or ListToReset = "Both" Then
             Parameter2ValueListMap.Clear()
@@ -271,6 +280,13 @@ Partial Public Class PLink
 
 
         ProgressTextBox.Text = "Idle..."
+        Finally
+            IsRefreshing = False
+        End Try
+        If RefreshPending Then
+            RefreshPending = False
+            RefreshParameterMapsDataGrid("Both")
+        End If
 
     End Sub
 
@@ -457,7 +473,7 @@ Partial Public Class PLink
                             ' UniqueId, then destination ID.
                             NewElementMap.SortingParameter = SortParameterCombinedString & "_" & NewElementMap.SourceUniqueID & NewElementMap.DestinationID
                             NewElementMap.ShowParameters = "+"
-                            If AllElementMaps.Contains(PickedElementsElementMapVariable) = False Then
+                            If AllElementMaps.Contains(NewElementMap) = False Then
                                 AllElementMaps.Add(NewElementMap)
                             Else
                             End If
