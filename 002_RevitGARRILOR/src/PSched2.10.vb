@@ -424,6 +424,7 @@ UserModifiable As Boolean
         If CurrentDocumentRadioButton.Checked Then
 
 
+            Dim MyTransaction As Transaction = Nothing
             Try
                 ' Define MyDoc, MyApp and Transaction:
                 Dim MyApp As Autodesk.Revit.ApplicationServices.Application = MyDoc.Application
@@ -446,7 +447,7 @@ UserModifiable As Boolean
                     End If
                     ' All removals share one transaction. A failure on one parameter is caught
                     ' inside the loop, so the rest are still removed and committed.
-                    Dim MyTransaction As Transaction = New Transaction(MyDoc, "Delete Parameters")
+                    MyTransaction = New Transaction(MyDoc, "Delete Parameters")
                     MyTransaction.Start()
                     Dim SelectedRowCount As Integer = SPListDataGrid.SelectedRows.Count
                     If SelectedRowCount <> 0 Then
@@ -511,6 +512,12 @@ UserModifiable As Boolean
             Catch ex As Exception
                 MsgBox(ex.Message,
                        MsgBoxStyle.ApplicationModal)
+                If MyTransaction IsNot Nothing Then
+                    If MyTransaction.GetStatus() = TransactionStatus.Started Then
+                        MyTransaction.RollBack()
+                    End If
+                    MyTransaction.Dispose()
+                End If
 
             End Try
 
@@ -533,9 +540,9 @@ UserModifiable As Boolean
                 ' Exit the function if 'No' is clicked
                 Exit Sub
             End If
-            ' SelectedItem is read without a check, so a template must be selected in
-            ' ScheduleTypeListBox.
-            Dim SelectedScheduleName As String = ScheduleTypeListBox.SelectedItem.ToString
+            ' With no template selected in ScheduleTypeListBox, the name is empty and nothing is
+            ' deleted.
+            Dim SelectedScheduleName As String = If(ScheduleTypeListBox.SelectedItem Is Nothing, "", ScheduleTypeListBox.SelectedItem.ToString)
             If SelectedScheduleName <> "" Then
                 ' Create Sub List of parameters in ALL_FROM_TemplateList that
                 ' have templatename = SelectedScheduleName,
