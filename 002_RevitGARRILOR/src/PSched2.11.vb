@@ -291,12 +291,14 @@ Partial Public Class PSched2
                 ProgressCancelButton.Visible = ProgressBar1.Visible
                 Dim strg As String = ""
                 Dim famDoc As Document
+                Dim CancelledRFA As Boolean = False
                 For Each FLFile As System.IO.FileInfo In FileListRFA
-                    ' Exit For leaves only this loop. Because the flag is cleared here, the .rft
-                    ' loop that follows still runs.
+                    ' Exit For leaves only this loop. The flag is cleared here, so CancelledRFA
+                    ' tells the .rft loop that follows to stop as well.
                     If HasCancelled = True Then
                         HasCancelled = False
                         MsgBox("User Cancelled.", MsgBoxStyle.OkOnly, "Cancelled")
+                        CancelledRFA = True
                         Exit For
                     End If
                     Try
@@ -315,6 +317,7 @@ Partial Public Class PSched2
                         End Try
                         ' Opens the file without showing it in the UI. A file that is not a family
                         ' is opened but not changed.
+                        famDoc = Nothing
                         famDoc = MyApp.Application.OpenDocumentFile(strg)
                         If famDoc.IsFamilyDocument Then
                             SetFamilyDocumentParameters(famDoc, SelectedParameterList)
@@ -325,12 +328,19 @@ Partial Public Class PSched2
                             Try 'only close a family file after it has been edited and don't close the current file
                                 famDoc.Close(True)
                             Catch ex As Exception
+                                Throw
                             End Try
                         End If
                     Catch ex As Exception
                         ' Reports the error for this file only. The loop goes on to the label, so
                         ' progress still advances.
                         MsgBox("Cannot complete changes.  Please verify that the family is editable or cancel and try again.  Error: " & ex.Message)
+                        If famDoc IsNot Nothing AndAlso strg <> MyApp.ActiveUIDocument.Document.PathName Then
+                            Try
+                                famDoc.Close(False)
+                            Catch ex2 As Exception
+                            End Try
+                        End If
                     End Try
 skipfile1:
                     ' Refresh repaints the bar, and DoEvents handles queued window messages,
@@ -341,6 +351,7 @@ skipfile1:
                 Next
                 ' Same steps as the .rfa loop, applied to template files.
                 For Each FLFile As System.IO.FileInfo In FileListRFT
+                    If CancelledRFA Then Exit For
                     If HasCancelled = True Then
                         HasCancelled = False
                         MsgBox("User Cancelled.", MsgBoxStyle.OkOnly, "Cancelled")
@@ -357,6 +368,7 @@ skipfile1:
                         Catch ex As Exception
                             Dim nothing1 As String = ""
                         End Try
+                        famDoc = Nothing
                         famDoc = MyApp.Application.OpenDocumentFile(strg)
                         If famDoc.IsFamilyDocument Then
                             SetFamilyDocumentParameters(famDoc, SelectedParameterList)
@@ -367,10 +379,17 @@ skipfile1:
                                 famDoc.Close(True)
                             Catch ex As Exception
                                 Dim nothing1 As String = ""
+                                Throw
                             End Try
                         End If
                     Catch ex As Exception
                         MsgBox("Cannot complete changes.  Please verify that the family is editable or cancel and try again.  Error: " & ex.Message)
+                        If famDoc IsNot Nothing AndAlso strg <> MyApp.ActiveUIDocument.Document.PathName Then
+                            Try
+                                famDoc.Close(False)
+                            Catch ex2 As Exception
+                            End Try
+                        End If
                     End Try
 skipfile2:
                     ProgressBar1.Value = ProgressBar1.Value + 1
@@ -448,13 +467,18 @@ skipfile2:
                         FoundInplaceElem = True
                         GoTo NextElem
                     End Try
-                    SetFamilyDocumentParameters(doc, SelectedParameterList)
-                    ' LoadFamily receives these options, which answer how to treat the family
-                    ' already loaded in the project.
-                    Dim options As IFamilyLoadOptions = New LoadFamilyOption()
-                    ' Loading back into MyDoc puts the edited family into the project. The family
-                    ' document is then closed with False, which does not save it to disk.
-                    doc.LoadFamily(MyDoc, options)
+                    Try
+                        SetFamilyDocumentParameters(doc, SelectedParameterList)
+                        ' LoadFamily receives these options, which answer how to treat the family
+                        ' already loaded in the project.
+                        Dim options As IFamilyLoadOptions = New LoadFamilyOption()
+                        ' Loading back into MyDoc puts the edited family into the project. The family
+                        ' document is then closed with False, which does not save it to disk.
+                        doc.LoadFamily(MyDoc, options)
+                    Catch ex As Exception
+                        doc.Close(False)
+                        Throw
+                    End Try
                     doc.Close(False)
                     SelectedFamilies.Add(famStr)
                 Else

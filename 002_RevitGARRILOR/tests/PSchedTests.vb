@@ -96,6 +96,25 @@ Public Class PSchedTests
     End Sub
 
     <Fact>
+    Public Sub LeavesTheTemplatesOfTheFolderWhenCancelled()
+        Dim Output = Run("Project.xml", FromFile.Append(Sub(F, D)
+                                                            File.Copy(Path.Combine(D, "Families", "Switch.rfa"), Path.Combine(D, "Families", "Switch.rft"))
+                                                            ' The user clicks Cancel once the first family is done.
+                                                            Dim Cancel As New Timer With {.Interval = 1}
+                                                            AddHandler Cancel.Tick, Sub()
+                                                                                        If Find(F, "ProgressBar1").Value = 0 Then Return
+                                                                                        Cancel.Stop()
+                                                                                        Click(F, "ProgressCancelButton")
+                                                                                    End Sub
+                                                            Cancel.Start()
+                                                            Click(F, "ProcessFolderOfFamiliesButton")
+                                                        End Sub).Append(
+                         Sub(Dialog, D) PLinkTests.ChooseFile(Dialog, Path.Combine(D, "Families", "[CURRENT FOLDER]"))).ToArray())
+        Assert.Contains("[Cancelled] User Cancelled.", Output)
+        Assert.DoesNotMatch("== Families.Switch\.rft\n((?!\n== )[\s\S])*RF_Airflow", Output)
+    End Sub
+
+    <Fact>
     Public Sub SavesTheSelectionAsATemplateAndBacksUpTheFile()
         Dim Output = Run("Project.xml", FromFile.Concat({Sub(F, D) Click(F, "SaveTemplateButton"),
                          Sub(Box, D)
