@@ -22,7 +22,7 @@ Partial Public Class PSched2
                 Dim collectorSchedules As New Autodesk.Revit.DB.FilteredElementCollector(MyDoc)
                 Dim FiltSchedules As New Autodesk.Revit.DB.ElementClassFilter(GetType(Autodesk.Revit.DB.ViewSchedule))
                 Dim preFiltSchedules As System.Collections.Generic.ICollection(Of Autodesk.Revit.DB.Element) = collectorSchedules.WherePasses(FiltSchedules).ToElements()
-                Dim MySchedule As Autodesk.Revit.DB.View
+                Dim MySchedule As Autodesk.Revit.DB.View = Nothing
                 For Each el As Autodesk.Revit.DB.Element In preFiltSchedules
                     Dim FoundSchedule As Autodesk.Revit.DB.ViewSchedule = TryCast(el, Autodesk.Revit.DB.ViewSchedule)
                     ' Revision schedules and view templates are skipped, so a picked name that
