@@ -231,6 +231,7 @@ Partial Public Class PSched2
                     End Try
                 Next
                 If MissingParamsList <> "" Then
+                    MsgBox("The following parameters could not be read from the schedule and will be omitted: " & MissingParamsList & ".", Title:="Parameters not found")
                 End If
                 ' Shown once, after all fields are processed, rather than once per missing field.
                 If UnusedParamsList <> "" Then
@@ -317,6 +318,7 @@ Partial Public Class PSched2
                     Next
                 End If
                 If FamilyDoc Is Nothing = False Then
+                    Try
                     Dim DocParamList As New List(Of ParameterInfo)
                     ' Filters the rows down to this family's rows, so each family document
                     ' receives only the parameters meant for it.
@@ -332,7 +334,9 @@ Partial Public Class PSched2
                     FamilyDoc.LoadFamily(MyDoc, LoadOptions)
                     ' Closing without saving discards the family document after its changes have
                     ' already been loaded into the project. The project copy keeps them.
-                    FamilyDoc.Close(False)
+                    Finally
+                        FamilyDoc.Close(False)
+                    End Try
                 End If
                 ProgressBar1.Value += 1
                 Me.Refresh()
