@@ -495,6 +495,7 @@ Partial Public Class PSched2
             ' appended one after another, and the same parameter found in two schedules is added
             ' twice.
             For Each PotentialItemName As String In Me.ListBoxSchedules.SelectedItems
+                SelectedSchedule = Nothing
                 ' Find the associated schedule view
                 Dim FEc As New FilteredElementCollector(MyDoc)
                 ' All schedule views in the document are collected again for every selected name.
