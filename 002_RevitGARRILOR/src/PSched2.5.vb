@@ -75,6 +75,8 @@ Partial Public Class PSched2
         NoFoundParametersLabel.Visible = False
 
         Dim tmpParameterInfo As ParameterInfo
+        Dim tempTransaction As Transaction = Nothing
+        Dim PreviousSelectedIDs As ICollection(Of ElementId) = Nothing
 
         Try
             Dim myApplication As Autodesk.Revit.ApplicationServices.Application = MyDoc.Application
@@ -106,14 +108,14 @@ Partial Public Class PSched2
             Else
 
                 'Perform from Project Document, first, get List of Selected item IDs before modifying project
-                Dim PreviousSelectedIDs As ICollection(Of ElementId) = MyUIDoc.Selection.GetElementIds
+                PreviousSelectedIDs = MyUIDoc.Selection.GetElementIds
 
                 'Create a Parameter Iterator for Project Parameters
                 Dim tempDefinitionBindingMapIterator As DefinitionBindingMapIterator
 
                 'Get Current Project Parameter Iterator **************************************************************
 
-                Dim tempTransaction As New Transaction(MyDoc, "TempParameter")
+                tempTransaction = New Transaction(MyDoc, "TempParameter")
                 ' Wall creation and ReInsert both change the document and need an open
                 ' transaction. The whole transaction is rolled back at the end, so nothing done
                 ' here persists.
@@ -299,6 +301,11 @@ Partial Public Class PSched2
         Catch ex As Exception
             ' Any error outside the per-parameter Try blocks, such as the missing-level case, is
             ' reported to the user. The list then keeps whatever was added before the error.
+            If tempTransaction IsNot Nothing Then
+                If tempTransaction.GetStatus = TransactionStatus.Started Then tempTransaction.RollBack()
+                tempTransaction.Dispose()
+                If PreviousSelectedIDs IsNot Nothing Then MyUIDoc.Selection.SetElementIds(PreviousSelectedIDs)
+            End If
             MsgBox(ex.Message)
         End Try
 
@@ -382,13 +389,17 @@ Partial Public Class PSched2
     End Function
 
     ''' <summary>
-    ''' Same mapping as SetParamInfoFromFamilyParam, with three differences: the caller supplies the
-    ''' instance or type label, Formula and Data are always empty, and GUID has no fallback. Any
+    ''' Same mapping as SetParamInfoFromFamilyParam, with two differences: the caller supplies the
+    ''' instance or type label, and Formula and Data are always empty. Any
     ''' exception goes to the caller's Try, which skips that parameter.
     ''' </summary>
     Private Function SetParamInfoFromProjectParam(CurrentParam As Parameter, TypeOrInstanceString As String) As ParameterInfo
         Dim tempParameterInfo As ParameterInfo
-        tempParameterInfo.GUID = CurrentParam.GUID.ToString
+        If CurrentParam.IsShared Then
+            tempParameterInfo.GUID = CurrentParam.GUID.ToString
+        Else
+            tempParameterInfo.GUID = "<Not Shared>"
+        End If
 
         Dim tmpForgeTypeId As ForgeTypeId = CurrentParam.Definition.GetDataType
         Dim tmpDataType = GetDataTypeStringFromForgeTypeID(tmpForgeTypeId)
@@ -514,7 +525,7 @@ Partial Public Class PSched2
 
         Try
             ' The list is cleared only after the open succeeds. If the open returns Nothing,
-            ' reading Groups throws, the Catch swallows the error, and the list is left empty.
+            ' reading Groups throws, the Catch reports the error, and the list is left empty.
             Dim tmpDefinitionFile As DefinitionFile = MyApp.Application.OpenSharedParameterFile()
 
             CurrentParameterList.Clear()
@@ -567,6 +578,7 @@ Partial Public Class PSched2
 
         Catch ex As Exception
             Dim errorInfo = ""
+            MsgBox("Cannot load File: " & SPFileName & vbCrLf & "Error: " & ex.Message)
 
         End Try
 
