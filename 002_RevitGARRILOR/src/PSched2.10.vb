@@ -686,9 +686,9 @@ UserModifiable As Boolean
                 CurrentTemplateFileBox.Items.Add(previous_template_file_path)
                 RefreshVisibilityFromRadionSelection()
                 If ScheduleTemplatesRadioButton.Checked Then
-                    ' Only a path ending exactly in lowercase xlsx goes to the Excel reader; every
-                    ' other path goes to the text reader.
-                    If MyTemplatesFilePath.EndsWith("xlsx") Then
+                    ' Only a path ending in xlsx, in any letter case, goes to the Excel reader;
+                    ' every other path goes to the text reader.
+                    If MyTemplatesFilePath.EndsWith("xlsx", StringComparison.OrdinalIgnoreCase) Then
                         ReadExcelTemplateToArray()
                     Else
                         ReadTextTemplateToArray()
@@ -733,7 +733,7 @@ UserModifiable As Boolean
         FileRoutines.WriteorCreateValueAndIni(RFToolsIniPath, "ParameterSchedulerTemplatePath", NewTemplateFilePath)
 
         If ScheduleTemplatesRadioButton.Checked Then
-            If MyTemplatesFilePath.EndsWith("xlsx") Then
+            If MyTemplatesFilePath.EndsWith("xlsx", StringComparison.OrdinalIgnoreCase) Then
                 ReadExcelTemplateToArray()
             Else
                 ReadTextTemplateToArray()
@@ -758,7 +758,7 @@ UserModifiable As Boolean
         ' Rereads the file when the loaded data came from another path, so the merge below does
         ' not write the old file's templates into the new one.
         If LastReadTemplateFile <> MyTemplatesFilePath Then
-            If MyTemplatesFilePath.EndsWith("xlsx") Then
+            If MyTemplatesFilePath.EndsWith("xlsx", StringComparison.OrdinalIgnoreCase) Then
                 ReadExcelTemplateToArray()
             Else
                 ReadTextTemplateToArray()

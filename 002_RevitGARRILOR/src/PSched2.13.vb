@@ -488,7 +488,7 @@ Partial Public Class PSched2
         ' The file is re-read only when the path differs from the last one read. An "xlsx" ending
         ' selects the Excel reader, and any other path is read as text.
         If LastReadTemplateFile <> MyTemplatesFilePath Then
-            If MyTemplatesFilePath.EndsWith("xlsx") Then     'If you have selected a Select Box Option and have clicked on an item it will proceed to open that item
+            If MyTemplatesFilePath.EndsWith("xlsx", StringComparison.OrdinalIgnoreCase) Then     'If you have selected a Select Box Option and have clicked on an item it will proceed to open that item
                 ReadExcelTemplateToArray()
             Else
                 ReadTextTemplateToArray()

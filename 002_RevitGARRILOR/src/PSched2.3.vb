@@ -149,7 +149,7 @@ Partial Public Class PSched2
         ' An older .xlsx setting is switched to the .rfps file of the same name, but only when
         ' that file exists. For example, "T.xlsx" loses its last 5 characters and becomes
         ' "T.rfps". In this branch a missing file is never created.
-        If MyTemplatesFilePath.EndsWith(".xlsx") Then
+        If MyTemplatesFilePath.EndsWith(".xlsx", StringComparison.OrdinalIgnoreCase) Then
             If IO.File.Exists(MyTemplatesFilePath.Substring(0, MyTemplatesFilePath.Length - 5) & ".rfps") Then
                 MyTemplatesFilePath = MyTemplatesFilePath.Substring(0, MyTemplatesFilePath.Length - 5) & ".rfps"
                 WriteorCreateValueAndIni(IniFilePath, "ParameterSchedulerTemplatePath", MyTemplatesFilePath)

@@ -15,7 +15,7 @@ Partial Public Class PSched2
             ' False, which is true when the path differs from the file last parsed; the extension
             ' decides which reader runs.
             If LastReadTemplateFile = MyTemplatesFilePath = False Then
-                If MyTemplatesFilePath.EndsWith("xlsx") Then
+                If MyTemplatesFilePath.EndsWith("xlsx", StringComparison.OrdinalIgnoreCase) Then
                     ReadExcelTemplateToArray()
                 Else
                     ReadTextTemplateToArray()
@@ -340,6 +340,17 @@ Retry:
             End If
         Catch ex As Exception
             MsgBox(ex.Message, vbApplicationModal, Nothing)
+            Try
+                If mExcelWorkbook IsNot Nothing Then mExcelWorkbook.Close(False)
+                mExcelWorkbook = Nothing
+                If mExcelApplication IsNot Nothing AndAlso mExcelApplication.Workbooks.Count = 0 Then
+                    mExcelApplication.Quit()
+                    mExcelApplication = Nothing
+                End If
+            Catch ex2 As Exception
+            End Try
+            WaitLabel.Visible = False
+            Exit Sub
         End Try
         Dim ExcelFilePath As String = MyTemplatesFilePath
         ' Replaces the ".xlsx" extension with ".rfps": "C:\T\Sched.xlsx" becomes

@@ -393,7 +393,7 @@ NextRow:
             WatchVideoButton.Visible = True
         End If
 
-        If MyTemplatesFilePath.EndsWith("xlsx") Then
+        If MyTemplatesFilePath.EndsWith("xlsx", StringComparison.OrdinalIgnoreCase) Then
             ReadExcelTemplateToArray()
         Else
             ReadTextTemplateToArray()

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Windows.Forms
+Imports ClosedXML.Excel
 Imports Xunit
 
 ''' <summary>
@@ -14,10 +15,15 @@ Public Class PSchedTests
 
     ''' <summary>Runs the scheduler on a copy of the folder with this model open; gives the host's output, then each file's text.</summary>
     Private Shared Function Run(Model As String, ParamArray Steps() As Action(Of Form, String)) As String
+        Return Run(Model, Function(Folder) Folder & "\Templates.rfps", Steps)
+    End Function
+
+    ''' <summary>The same, with the templates file that Template gives for the test's folder.</summary>
+    Private Shared Function Run(Model As String, Template As Func(Of String, String), ParamArray Steps() As Action(Of Form, String)) As String
         Dim Folder = PLinkTests.CopyFolder("PSched")
         Dim Ini = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\RFTools Files\RFSettings.ini"
         Directory.CreateDirectory(Path.GetDirectoryName(Ini.Replace("\", "/")))
-        Revit.GARRILOR.FileRoutines.WriteorCreateValueAndIni(Ini, "ParameterSchedulerTemplatePath", Folder & "\Templates.rfps")
+        Revit.GARRILOR.FileRoutines.WriteorCreateValueAndIni(Ini, "ParameterSchedulerTemplatePath", Template(Folder))
         Dim Pending As New Queue(Of Action(Of Form, String))(Steps)
         Dim Pump As Action(Of Form) = Sub(F) If Pending.Count > 0 AndAlso Not Environment.StackTrace.Contains("_Load") Then Pending.Dequeue()(F, Folder)
         Dim Output = Drive(Path.Combine(Folder, Model), "Parameter Scheduler", Enumerable.Repeat(Pump, Steps.Length * 3 + 2).ToArray())
@@ -125,6 +131,22 @@ Public Class PSchedTests
                          Sub(Dialog, D) PLinkTests.ChooseFile(Dialog, Path.Combine(D, "Templates_Backup.rfps"))}).ToArray())
         Assert.Matches("== Templates.rfps\n[^=]*Receptacles\t5a3c1e2b-7d41-4f0e-9b6a-1c2d3e4f5a01\tRF_Circuit Description", Output)
         Assert.Matches("== Templates_Backup.rfps\n[^=]*Receptacles\t", Output)
+    End Sub
+
+    <Fact>
+    Public Sub ConvertsATemplatesWorkbookWhoseExtensionIsInCapitals()
+        Dim Output = Run("Project.xml", Function(Folder)
+                                            Using Book As New XLWorkbook()
+                                                Dim Sheet = Book.AddWorksheet("Templates")
+                                                Sheet.Cell("A1").Value = "Template" : Sheet.Cell("B1").Value = "GUID" : Sheet.Cell("C1").Value = "Name" : Sheet.Cell("D1").Value = "Data Type"
+                                                Sheet.Cell("A2").Value = "Lighting" : Sheet.Cell("B2").Value = "5a3c1e2b-7d41-4f0e-9b6a-1c2d3e4f5a09" : Sheet.Cell("C2").Value = "RF_Lamp" : Sheet.Cell("D2").Value = "TEXT"
+                                                Sheet.Cell("H2").Value = "Instance" : Sheet.Cell("J2").Value = Folder & "\SharedParams.txt"
+                                                Book.SaveAs(Folder & "/Templates.XLSX")
+                                            End Using
+                                            Return Folder & "\Templates.XLSX"
+                                        End Function)
+        Assert.Contains("[Template Converted]", Output)
+        Assert.Matches("== Templates.rfps\n[^=]*Lighting\t5a3c1e2b-7d41-4f0e-9b6a-1c2d3e4f5a09\tRF_Lamp\tTEXT", Output)
     End Sub
 
     <Fact>
