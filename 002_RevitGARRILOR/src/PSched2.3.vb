@@ -260,6 +260,8 @@ Partial Public Class PSched2
             Using fs As IO.FileStream = IO.File.Create(TempFilePath)
             End Using
             ExportSelectedParametersToFile(TempFilePath, SelectedParameterList)
+            IO.File.Delete(TempFilePath)
+            IO.File.Delete(TempFilePath.Substring(0, TempFilePath.Length - 4))
 
             ' The grid is rebuilt from SelectedParameterList, which now includes the new
             ' parameter.

@@ -56,6 +56,7 @@ Partial Public Class PSched2
                 maxWidth = newWidth
             End If
         Next
+        g.Dispose()
         SPFilePathBox.DropDownWidth = maxWidth
     End Sub
 
@@ -267,6 +268,9 @@ NextRow:
             ' GUID.
             MsgBox(ex.Message)
             Return ""
+        Finally
+            System.IO.File.Delete(NewFileName)
+            System.IO.File.Delete(NewFullFileName)
         End Try
 
     End Function
@@ -409,7 +413,7 @@ NextRow:
 
         'Add "Project Paramaters File" as filepath option in case it is not there yet
         Dim SPFileNameFound As Boolean = False
-        For Each ThisItem As String In SPFilePathBox.Items
+        For Each ThisItem As String In New System.Collections.ArrayList(SPFilePathBox.Items)
             ' The comparison ignores case, so the application's current shared parameter file is
             ' added to the box only when no path in it matches.
             If ThisItem.ToLower = MyDoc.Application.SharedParametersFilename.ToLower Then
@@ -505,6 +509,11 @@ NextRow:
         Dim MyTransaction As New Transaction(MyDoc, "Parameter Scheduler")
         MyTransaction.Start()
 
+        'Store the SharedParamsFileLocation so it can be restored later.
+        Dim OldSharedParamsFile As String = MyDoc.Application.SharedParametersFilename
+
+        Try
+
         Dim CatSet As IList(Of Category)
         ' With individual selection off, the categories are chosen once, and CatSet is then used
         ' for every parameter.
@@ -517,8 +526,7 @@ NextRow:
         'IF IT ASKING IF THE SHARED PARAMETER ALREADY EXISTS IN THE FILE, IT DOES NOT SAVE PROPERLY SO WE CANNOT ge tthe GUID
         'ALT:  Query revit for the parameters we are using and simply add the GUID to the project document.  
 
-        'Store the SharedParamsFileLocation and change it to point to a temp file.  We might also be able to store it using the API?
-        Dim OldSharedParamsFile As String = MyDoc.Application.SharedParametersFilename
+        'Change the SharedParamsFileLocation to point to a temp file.  We might also be able to store it using the API?
 
         Dim fileName As String = System.IO.Path.GetTempFileName() + ".txt"
 
@@ -603,9 +611,21 @@ NextParameter:
 DoneUpdatingParams:
         'Return back to the original shared params file
         MyDoc.Application.SharedParametersFilename = OldSharedParamsFile
+        ' Deletes the temp file and the empty one GetTempFileName made.
+        System.IO.File.Delete(fileName)
+        System.IO.File.Delete(fileName.Substring(0, fileName.Length - 4))
         ' Commits whatever bindings succeeded, and this point is reached after a failed export as
         ' well.
         MyTransaction.Commit()
+        Catch ex As Exception
+            MyDoc.Application.SharedParametersFilename = OldSharedParamsFile
+            If MyTransaction.GetStatus() = TransactionStatus.Started Then
+                MyTransaction.RollBack()
+            End If
+            Throw
+        Finally
+            MyTransaction.Dispose()
+        End Try
     End Sub
 
 
@@ -621,6 +641,8 @@ DoneUpdatingParams:
 
         'Store the SharedParamsFileLocation and change it to point to a temp file.  We might also be able to store it using the API?
         Dim OldSharedParamsFile As String = MyDoc.Application.SharedParametersFilename
+
+        Try
 
         Dim fileName As String = System.IO.Path.GetTempFileName() + ".txt"
 
@@ -687,10 +709,21 @@ NextParameter:
         End If
         'Return back to the original shared params file
         MyDoc.Application.SharedParametersFilename = OldSharedParamsFile
+        System.IO.File.Delete(fileName)
+        System.IO.File.Delete(fileName.Substring(0, fileName.Length - 4))
 
         ' The transaction is committed after the shared parameter file path is restored, so
         ' bindings made against the temporary file are kept.
         MyTransaction.Commit()
+        Catch ex As Exception
+            MyDoc.Application.SharedParametersFilename = OldSharedParamsFile
+            If MyTransaction.GetStatus() = TransactionStatus.Started Then
+                MyTransaction.RollBack()
+            End If
+            Throw
+        Finally
+            MyTransaction.Dispose()
+        End Try
 
     End Sub
 
