@@ -75,6 +75,7 @@ TryAgain:
                 If ThisResult = DialogResult.Retry Then
                     GoTo TryAgain
                 Else
+                    MyDoc.Application.SharedParametersFilename = OriginalSharedParamFile
                     MyTrans.RollBack()
                     Exit Sub
                 End If
@@ -582,7 +583,7 @@ NextParameterInfo:
             'create a port to the definition list here so it can be used within the loop copying the parameters to the new shared file
             Try
                 Dim ThisParameterDef As ParameterInfo
-                For Each ThisParameterDef In MyParameterList
+                For Each ThisParameterDef In New List(Of ParameterInfo)(MyParameterList)
                     Try
                         Dim ThisParameterDefGUID As String = ThisParameterDef.GUID
                         Dim ParameterDefName As String = ThisParameterDef.Name
@@ -643,8 +644,8 @@ NextParameterInfo:
                                                                                                 UserModifiableBool)
 
                             ' If the definition is not an ExternalDefinition, reading GUID on the
-                            ' next lines throws, and the per-entry Catch skips that entry with no
-                            ' message.
+                            ' next lines throws, and the per-entry Catch skips that entry with a
+                            ' warning.
                             Dim NewExternalDefinition As ExternalDefinition = TryCast(newDefinition, ExternalDefinition)
                             Dim NewGUIDPair As GUIDPair
 
@@ -677,11 +678,14 @@ NextParameterInfo:
                         End If
 
                     Catch ex As Exception
-
+                        GetParamTypeSpecWarnings.Add("Parameter '" & ThisParameterDef.Name & "' was skipped: " & ex.Message)
                     End Try
 
                 Next
             Catch ex As Exception
+                app.SharedParametersFilename = oldSharedParamPath
+                MsgBox(ex.Message)
+                Return False
             End Try
             ' Each warning goes on its own line in a single message box.
             If GetParamTypeSpecWarnings.Count > 0 Then
