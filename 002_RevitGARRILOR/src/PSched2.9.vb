@@ -52,7 +52,7 @@ Partial Public Class PSched2
         LegacyDataTypeDictionary.Add("FAMILYTYPE", Nothing)
         LegacyDataTypeDictionary.Add("FIXTUREUNIT", SpecTypeId.Number) 'in case still using Revit 2019 or earlier
         LegacyDataTypeDictionary.Add("FORCE", SpecTypeId.Force)
-        LegacyDataTypeDictionary.Add("FORCELENGTHPERANGLE", SpecTypeId.Length)
+        LegacyDataTypeDictionary.Add("FORCELENGTHPERANGLE", SpecTypeId.RotationalPointSpringCoefficient)
         LegacyDataTypeDictionary.Add("FORCEPERLENGTH", SpecTypeId.Force)
 
         LegacyDataTypeDictionary.Add("HVACAIRFLOW", SpecTypeId.AirFlow)
@@ -323,8 +323,8 @@ Partial Public Class PSched2
 
     End Function
     ''' <summary>
-    ''' Resolves a group name by removing underscores, upper-casing it and looking it up in
-    ''' ForgeGroupNameToDataTypeDictionary. The result is never Nothing: a Nothing or unknown name
+    ''' Resolves a group name by upper-casing it and looking it up in
+    ''' ForgeGroupNameToDataTypeDictionary, first as given and then with underscores removed. The result is never Nothing: a Nothing or unknown name
     ''' gives an empty ForgeTypeId, as does the empty string through the sentinel entry.
     ''' </summary>
     Private Function ReturnParameterGroupFromName(TempParamGroupName As String) As ForgeTypeId
@@ -332,7 +332,9 @@ Partial Public Class PSched2
 
         'Something goofy going on with error. Not finding " in list"
         If TempParamGroupName IsNot Nothing Then
-            TempParamGroupName = TempParamGroupName.Replace("_", "")
+            If Not ForgeGroupNameToDataTypeDictionary.ContainsKey(TempParamGroupName.ToUpper) Then
+                TempParamGroupName = TempParamGroupName.Replace("_", "")
+            End If
             If ForgeGroupNameToDataTypeDictionary.ContainsKey(TempParamGroupName.ToUpper) Then
                 returnedID = ForgeGroupNameToDataTypeDictionary(TempParamGroupName.ToUpper)
             End If

@@ -42,7 +42,7 @@ namespace Autodesk.Revit.DB
             A("reinforcementArea"), ReinforcementAreaPerUnitLength = A("reinforcementAreaPerUnitLength"),
             ReinforcementCover = A("reinforcementCover"), ReinforcementLength = A("reinforcementLength"),
             ReinforcementSpacing = A("reinforcementSpacing"), ReinforcementVolume = A("reinforcementVolume"), Rotation
-            = A("rotation"), SectionArea = A("sectionArea"), SectionDimension = A("sectionDimension"), SectionModulus
+            = A("rotation"), RotationalPointSpringCoefficient = A("rotationalPointSpringCoefficient"), SectionArea = A("sectionArea"), SectionDimension = A("sectionDimension"), SectionModulus
             = A("sectionModulus"), SectionProperty = A("sectionProperty"), Slope = A("slope"), SpecificHeat =
             A("specificHeat"), SpecificHeatOfVaporization = A("specificHeatOfVaporization"), Speed = A("speed"),
             Stationing = A("stationing"), Stress = A("stress"), StructuralFrequency = A("structuralFrequency"),
