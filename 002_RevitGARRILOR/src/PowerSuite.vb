@@ -46,11 +46,13 @@ Public Class PowerSuite
     Private Declare Function GetWindowTextLength Lib "user32" Alias "GetWindowTextLengthA" (ByVal hwnd As Long) As Long
     Public Declare Function EndTask Lib "user32.dll" (ByVal hWnd As IntPtr) As Integer
     ''' <summary>
-    ''' Progress dialog shown while the worker copies the database from the network. DoWork fills
-    ''' its labels, progress bar and byte boxes. The completion handler closes it and sets this
+    ''' Progress dialog shown while the worker copies the database from the network. DoWork reports
+    ''' progress that fills its progress bar and byte boxes. The completion handler closes it and sets this
     ''' field to Nothing, so it serves one copy per command instance.
     ''' </summary>
     Dim NewNetworkForm As New NetworkUpdateForm
+    ' Error raised by the network copy, if any; set by the completion handler.
+    Dim NetworkCopyError As Exception
     ''' <summary>
     ''' Declared WithEvents so that assigning a new BackgroundWorker in Execute attaches the DoWork
     ''' and RunWorkerCompleted handlers through their Handles clauses.
@@ -151,6 +153,7 @@ Public Class PowerSuite
         Dim FilePath2 As String = "C:\Revit\Common\RevitPanels.dat"
         Dim FileStream2 As System.IO.FileStream = New System.IO.FileStream(FilePath2, System.IO.FileMode.Create, System.IO.FileAccess.Write)
         Dim StreamW2 As StreamWriter = New StreamWriter(FileStream2, Encoding.Unicode)
+        Try
         ' Header of the panel file: 32 named columns, each followed by a tab. Both row builders in
         ' the equipment loop fill these columns by position, so adding a field means editing this
         ' header and both row strings together.
@@ -563,10 +566,12 @@ Public Class PowerSuite
                 End If
             End If
         Next 'end equipment loop
+        Finally
         ' Closing both writers flushes the two files to disk before ExportMech runs and before the
         ' database is opened.
         StreamW.Close()
         StreamW2.Close()
+        End Try
         ' Writes the third export file, for mechanical equipment, from the same active document.
         ExportMech(revit)
 
@@ -664,11 +669,13 @@ Public Class PowerSuite
                     ' while ShowDialog blocks here. Once the completion handler closes the dialog,
                     ' the staged local file is copied to the project path.
                     BackgroundWorker = New BackgroundWorker
+                    BackgroundWorker.WorkerReportsProgress = True
                     BackgroundWorker.RunWorkerAsync()
                     NewNetworkForm.Label1.Text = "Loading latest version of Power Suite from the network.  Please wait..."
                     NewNetworkForm.Text = "Power Suite New Project Initialization"
                     NewNetworkForm.ShowDialog()
                     Try
+                        If NetworkCopyError IsNot Nothing Then Throw NetworkCopyError
                         FileCopy("C:\Revit\Common\Power Suite.accdb", DatabaseFilePath)
                     Catch ex As Exception
                         MsgBox("Unable to copy file from [" & networkpath & "] to [" & DatabaseFilePath & "]" & vbCrLf & ex.Message, MsgBoxStyle.ApplicationModal, "Unable to copy")
@@ -780,40 +787,54 @@ Public Class PowerSuite
 
         ' Create the source and destination streams
         Dim SourceStream As FileStream = New FileStream(SourcePath, FileMode.Open)
+        Dim DestinationStream As FileStream = Nothing
+        Try
         ' FileMode.Create replaces any copy staged by an earlier run.
-        Dim DestinationStream = New FileStream(DestinationPath, FileMode.Create)
+        DestinationStream = New FileStream(DestinationPath, FileMode.Create)
         ' FileLength is the index of the last byte, so the loop from 0 to FileLength copies
         ' exactly Length bytes.
         Dim FileLength As Long = SourceStream.Length - 1
-        NewNetworkForm.TotalBytesBox.Text = CStr(Math.Round(FileLength / 1000, 0))
-        NewNetworkForm.ProgressBar1.Value = 0
-        NewNetworkForm.Refresh()
+        BackgroundWorker.ReportProgress(0, New String() {CStr(Math.Round(FileLength / 1000, 0)), Nothing})
         For i As Long = 0 To FileLength
             ' Read the next byte from the source stream and write it to the destination
             DestinationStream.WriteByte(CByte(SourceStream.ReadByte()))
             ' Progress is refreshed only on multiples of 1000, at 0, 1000, 2000 and so on, to
             ' limit dialog redraws.
             If i Mod 1000 = 0 Then
-                NewNetworkForm.ProgressBar1.Value = CInt((i * 100) / FileLength)
-                NewNetworkForm.BytesReadBox.Text = CStr(Math.Round(i / 1000, 0))
-                NewNetworkForm.Refresh()
+                BackgroundWorker.ReportProgress(CInt((i * 100) / FileLength), New String() {Nothing, CStr(Math.Round(i / 1000, 0))})
             End If
         Next
 
         ' Resets the bar and closes both streams. Closing the destination flushes the staged file
         ' before RunWorkerCompleted lets Execute copy it onward.
-        NewNetworkForm.ProgressBar1.Value = 0
+        BackgroundWorker.ReportProgress(0)
+        Finally
         SourceStream.Close()
-        DestinationStream.Close()
-        NewNetworkForm.Refresh()
+        If DestinationStream IsNot Nothing Then DestinationStream.Close()
+        End Try
     End Sub
     ''' <summary>
-    ''' Closing the dialog ends the ShowDialog call in Execute, which then copies the staged file.
+    ''' Closing the dialog ends the ShowDialog call in Execute, which then copies the staged file
+    ''' unless the copy raised an error.
     ''' The field is cleared afterwards.
     ''' </summary>
     Private Sub BackgroundWorker_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BackgroundWorker.RunWorkerCompleted
+        NetworkCopyError = e.Error
         NewNetworkForm.Close()
         NewNetworkForm = Nothing
+    End Sub
+    ''' <summary>
+    ''' Applies the worker's progress to the dialog on the thread that owns it.
+    ''' </summary>
+    Private Sub BackgroundWorker_ProgressChanged(sender As Object, e As ProgressChangedEventArgs) Handles BackgroundWorker.ProgressChanged
+        If NewNetworkForm Is Nothing Then Return
+        NewNetworkForm.ProgressBar1.Value = e.ProgressPercentage
+        Dim Texts() As String = TryCast(e.UserState, String())
+        If Texts IsNot Nothing Then
+            If Texts(0) IsNot Nothing Then NewNetworkForm.TotalBytesBox.Text = Texts(0)
+            If Texts(1) IsNot Nothing Then NewNetworkForm.BytesReadBox.Text = Texts(1)
+        End If
+        NewNetworkForm.Refresh()
     End Sub
     ''' <summary>
     ''' Writes RevitEquipment.dat, with one row per mechanical equipment instance that has at least
@@ -832,6 +853,7 @@ Public Class PowerSuite
         Dim FilePath As String = "C:\Revit\Common\RevitEquipment.dat"
         Dim FileStream As System.IO.FileStream = New System.IO.FileStream(FilePath, System.IO.FileMode.Create, System.IO.FileAccess.Write)
         Dim StreamW As StreamWriter = New StreamWriter(FileStream, Encoding.Unicode)
+        Try
         ' The header has 35 columns, and the row at the end fills them by position. Several
         ' variables feed columns of another name: DevLevel fills Num, DevUniqueID Description,
         ' DevContinuous FLA, DevNonCoincident MCA, DevDemandFactor MOCP, DevLoadCount WattageHeat
@@ -1100,7 +1122,7 @@ Public Class PowerSuite
                                         DevPhaseALoad &= ";" & CStr(Math.Round(Val(thisckt.ApparentLoadPhaseA) / 10.76391, 0))
                                         DevPhaseBLoad &= ";" & CStr(Math.Round(Val(thisckt.ApparentLoadPhaseB) / 10.76391, 0))
                                         DevPhaseCLoad &= ";" & CStr(Math.Round(Val(thisckt.ApparentLoadPhaseC) / 10.76391, 0))
-                                        If thisckt.PanelName = vbNullString Then DevPanelName &= ";Utility"
+                                        If thisckt.PanelName = vbNullString Then DevPanelName &= "Utility"
                                         DevLength &= ";" & CStr(thisckt.Length)
                                         DevWireSize &= ";"
                                         DevVoltDrop &= ";"
@@ -1130,8 +1152,10 @@ Public Class PowerSuite
                 End If
             End If
         Next
+        Finally
         ' Closing the writer flushes RevitEquipment.dat before control returns to Execute.
         StreamW.Close()
+        End Try
     End Sub
 
     ''' <summary>

@@ -170,4 +170,21 @@ Public Class SmallCommandsTests
     Public Sub AshraeViewerRunsTheViewerLibrary()
         Assert.Contains("ASHRAE Viewer: Succeeded", RunHost(Electrical(), "ASHRAE Viewer"))
     End Sub
+
+    <Fact>
+    Public Sub PowerSuiteListsEachCircuitOfAUnitOnceInItsPanelColumn()
+        Dim folder As String = Nothing
+        Directory.CreateDirectory("C:/Revit/Common")
+        Dim model = ModelInFolder(folder)
+        ' A rooftop unit on two circuits: one from LP-1, one not yet on a panel (the utility's).
+        File.WriteAllText(model, File.ReadAllText(model).Replace("</model>",
+            "<element id=""80"" class=""Family"" category=""OST_MechanicalEquipment"" name=""Rooftop Unit"" />" &
+            "<element id=""81"" class=""FamilySymbol"" category=""OST_MechanicalEquipment"" name=""RTU"" familyName=""Rooftop Unit"" />" &
+            "<element id=""82"" class=""FamilyInstance"" category=""OST_MechanicalEquipment"" name=""RTU"" type=""81"" level=""10"" connectors=""DomainElectrical PowerCircuit;DomainElectrical PowerCircuit""><point xyz=""30,5,10"" /></element>" &
+            "<element id=""72"" class=""Electrical.ElectricalSystem"" category=""OST_ElectricalCircuit"" name=""5"" panel=""LP-1"" circuit=""5"" voltage=""208"" rating=""30"" poles=""2"" elements=""82"" />" &
+            "<element id=""73"" class=""Electrical.ElectricalSystem"" category=""OST_ElectricalCircuit"" name=""7"" circuit=""7"" voltage=""208"" rating=""30"" poles=""2"" elements=""82"" /></model>"))
+        RunHost(model, "Power Suite")
+        Dim Row = File.ReadAllLines("C:/Revit/Common/RevitEquipment.dat").Single(Function(l) l.Contains(vbTab & "RTU" & vbTab))
+        Assert.Equal({"2", "LP-1;Utility", "5;7"}, Row.Split(ControlChars.Tab).Skip(12).Take(3))
+    End Sub
 End Class
