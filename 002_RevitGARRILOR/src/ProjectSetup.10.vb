@@ -84,11 +84,11 @@ Partial Public Class ProjectSetup
                     iWrite += 1
                 End While
             Catch ex As Exception
-                MsgBox(ex.Message)
+                Throw
             End Try
 
-            ' This save runs even if clearing or writing failed partway, because that inner error
-            ' is only shown, not rethrown.
+            ' This save only runs when clearing and writing finished, because an inner error is
+            ' rethrown to the outer handler.
             mExcelWorkbook.Save()
             mExcelApplication.ScreenUpdating = True
 
@@ -116,6 +116,7 @@ Partial Public Class ProjectSetup
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            ReleaseExcel(False)
         End Try
     End Sub
 
