@@ -47,8 +47,8 @@ Partial Public Class ProjectSetup
             Dim iOffset As Integer = 5
             Dim iWriteCount As Integer = 3
 
-            ' Any error while clearing or writing is swallowed. The workbook is still saved below
-            ' with whatever rows were written before the error.
+            ' Any error while clearing or writing is passed on, so the workbook is not saved below
+            ' with partial rows.
             Try
                 'First - clear any old data from the spreadsheet - below row 5
                 iCell = 0
@@ -87,6 +87,7 @@ Partial Public Class ProjectSetup
                     iCell += 1
                 Loop
             Catch ex As Exception
+                Throw
             End Try
 
             ' The file is saved before control goes back to the user. The reload handler reopens
@@ -112,6 +113,7 @@ Partial Public Class ProjectSetup
             ReleaseExcel(False)
         Catch ex As Exception
             MsgBox(ex.Message)
+            ReleaseExcel(False)
         End Try
     End Sub
 
