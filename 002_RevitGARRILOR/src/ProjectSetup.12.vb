@@ -13,6 +13,7 @@ Partial Public Class ProjectSetup
     ''' </summary>
     Private Sub ModifySheetsExcelTemplateButton_Click(sender As Object, e As EventArgs) Handles ModifySheetsExcelTemplateButton.Click
 #Enable Warning IDE1006 ' Naming Styles
+        Dim excelStarted As Boolean = False
         Try
             ' An empty or malformed path makes FileInfo throw, which lands in the outer Catch and
             ' shows only the message.
@@ -46,12 +47,13 @@ Partial Public Class ProjectSetup
                             ' message text, so it shows the in-use hint; any other failure shows
                             ' the full exception.
                             If ex.Message.Contains("cannot access") Then
-                                MsgBox("Excel File is in use: '" & MyFilePath & "'." & vbNewLine & vbNewLine &
+                                MsgBox("Excel File is in use: '" & saveFileDialog1.FileName & "'." & vbNewLine & vbNewLine &
                                        "Please close the current Excel file before overwriting it.", MsgBoxStyle.ApplicationModal, "File In Use")
                             Else
-                                MsgBox("Failed to create new Excel File: " & MyFilePath & " from template." & vbNewLine &
+                                MsgBox("Failed to create new Excel File: " & saveFileDialog1.FileName & " from template." & vbNewLine &
                                         "Error: " & ex.ToString, MsgBoxStyle.ApplicationModal)
                             End If
+                            Exit Sub
                         End Try
                     End If
 
@@ -82,6 +84,7 @@ Partial Public Class ProjectSetup
             ' Opens the chosen path maximized; after this call mExcelApplication and
             ' mExcelWorkbook must be set, as every later step uses them.
             InitializeExcel(myFile, True, xlMaximized, False)
+            excelStarted = True
 
             ' Determine Sheet Name is "Sheet2"
             Dim DestinationWorksheet As Microsoft.Office.Interop.Excel.Worksheet = Nothing
@@ -186,10 +189,10 @@ Partial Public Class ProjectSetup
 
 
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
             ' The sheet blocks have their own Try, so they are still written when the view blocks
-            ' fail; errors in the view blocks are dropped without a message.
+            ' fail; errors in the view blocks show their message.
             Try
                 CurrentRow = 0
                 ' Clears S and T down to the first blank S cell.
@@ -232,6 +235,7 @@ Partial Public Class ProjectSetup
             ' is handed to ReleaseExcel.
             mExcelWorkbook.Save()
             mExcelApplication.ScreenUpdating = True
+            excelStarted = False
             ReleaseExcel(False)
             ' The confirmation is modeless, so the dialog stays usable while it shows; its text
             ' says it will close by itself.
@@ -240,9 +244,10 @@ Partial Public Class ProjectSetup
             myMessage.Show()
         Catch ex As Exception
             ' Catches failures from the steps with no handler of their own, such as building the
-            ' FileInfo, opening the workbook, saving or releasing Excel, and shows only the
-            ' message.
+            ' FileInfo, opening the workbook, saving or releasing Excel, shows only the
+            ' message and releases Excel if it was opened.
             MsgBox(ex.Message)
+            If excelStarted Then ReleaseExcel(False)
         End Try
 
 
