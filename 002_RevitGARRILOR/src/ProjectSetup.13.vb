@@ -31,6 +31,7 @@ Partial Public Class ProjectSetup
     ''' ReleaseExcel(False) ends the session.
     ''' </summary>
     Private Sub ModifyViewsExcelTemplateButton_Click(sender As Object, e As EventArgs) Handles ModifyViewsExcelTemplateButton.Click
+        Dim ExcelOpened As Boolean = False
         Try
             ' The current path in the text box only seeds the dialog's starting folder and file
             ' name; nothing is read from it here.
@@ -57,12 +58,13 @@ Partial Public Class ProjectSetup
                         Catch ex As Exception
                             ' The in-use case is recognised only by the exception text containing
                             ' "cannot access"; any other failure shows the full exception. In both
-                            ' cases execution continues and the path is still stored.
+                            ' cases the method returns and the path is not stored.
                             If ex.Message.Contains("cannot access") Then
-                                MsgBox("Excel File is in use: '" & MyFilePath & "'." & vbCrLf & vbCrLf & "Please close the current Excel file before overwriting it.", MsgBoxStyle.ApplicationModal, "File In Use")
+                                MsgBox("Excel File is in use: '" & DialogFileSaver.FileName & "'." & vbCrLf & vbCrLf & "Please close the current Excel file before overwriting it.", MsgBoxStyle.ApplicationModal, "File In Use")
                             Else
-                                MsgBox("Failed to create new Excel File: " & MyFilePath & " from template." & vbCrLf & "Error: " & ex.ToString, MsgBoxStyle.ApplicationModal)
+                                MsgBox("Failed to create new Excel File: " & DialogFileSaver.FileName & " from template." & vbCrLf & "Error: " & ex.ToString, MsgBoxStyle.ApplicationModal)
                             End If
+                            Return
                         End Try
                     End If
 
@@ -86,6 +88,7 @@ Partial Public Class ProjectSetup
             Dim FullPath As String = SelectedTemplateTextBox.Text
 
             InitializeExcel(FullPath, True, xlMaximized, False)
+            ExcelOpened = True
 
             Dim ExcelSheet As Microsoft.Office.Interop.Excel.Worksheet = Nothing
             ' Worksheet names are unique in a workbook, so at most one sheet matches "Sheet2".
@@ -214,7 +217,7 @@ ExitForSecondColumn:
 ExitForFirstColumn:
 
                 ' This loop shares its Try with the per-project loops, so an error in any of them
-                ' silently skips everything after it in that block.
+                ' skips everything after it in that block.
                 For ii = 0 To ViewsPerLevelDataGrid.Rows.Count - 2 Step 1
                     ExcelSheet.Range("L" & (ii + vStartingRow)).Value = ViewsPerLevelDataGrid.Rows(ii).Cells(1).FormattedValue
                     ExcelSheet.Range("M" & (ii + vStartingRow)).Value = ViewsPerLevelDataGrid.Rows(ii).Cells(2).FormattedValue
@@ -226,6 +229,7 @@ ExitForFirstColumn:
                     ExcelSheet.Range(FirstColumn & (ii + vStartingRow)).Value = ViewsPerLevelDataGrid.Rows(ii).Cells(0).FormattedValue
                 Next
             Catch ex As Exception
+                MsgBox(ex.Message)
             End Try
 
 
@@ -235,7 +239,7 @@ ExitForFirstColumn:
                 ' and their errors are shown in a message box.
                 For ii = 0 To 9999 Step 1
 
-                    If ExcelSheet.Range("S" & (ii + vStartingRow)).Value = "" Then
+                    If CStr(ExcelSheet.Range("S" & (ii + vStartingRow)).Value) = "" Then
                         GoTo ExitForPerProjectSheetsSecondColumn
                     End If
 
@@ -256,7 +260,7 @@ ExitForPerProjectSheetsSecondColumn:
                 ' written.
                 For ii = 0 To 9999 Step 1
 
-                    If ExcelSheet.Range("V" & (ii + vStartingRow)).Value = "" Then
+                    If CStr(ExcelSheet.Range("V" & (ii + vStartingRow)).Value) = "" Then
                         GoTo ExitForPerLevelSheetsSecondColumn
                     End If
 
@@ -280,13 +284,15 @@ ExitForPerLevelSheetsSecondColumn:
             ' is saved as well.
             mExcelWorkbook.Save()
             mExcelApplication.ScreenUpdating = True
+            ExcelOpened = False
             ReleaseExcel(False)
             Dim ExternalMessage As New ModelessMessage("Finished Writing to Excel." & vbCrLf & vbCrLf & "Note: This message can be ignored and will automatically close.", "Finished Write to Excel", 0.75, 3)
             ExternalMessage.Show()
         Catch ex As Exception
-            ' The outer handler shows only the exception message, and in that case the save and
-            ' ReleaseExcel above are skipped.
+            ' The outer handler shows the exception message and, once Excel is open, releases
+            ' it; the save above is skipped.
             MsgBox(ex.Message)
+            If ExcelOpened Then ReleaseExcel(False)
         End Try
     End Sub
 
