@@ -161,7 +161,7 @@ Partial Public Class ProjectSetup
         If Not e.ColumnIndex < 0 Then
             selected = ViewsToCreateDataGrid.SelectedCells
         Else
-            ViewsToCreateDataGrid.Rows(e.RowIndex).Selected = True
+            If e.RowIndex >= 0 Then ViewsToCreateDataGrid.Rows(e.RowIndex).Selected = True
         End If
     End Sub
 
@@ -289,6 +289,7 @@ Partial Public Class ProjectSetup
     Private Sub RenameScopeBoxesButton_Click(sender As Object, e As EventArgs) Handles RenameScopeBoxesButton.Click
         Dim renameTransaction As New Transaction(MyDoc, "Rename Scope Boxes")
         renameTransaction.Start()
+        Try
         Dim scopeBoxRow As DataGridViewRow
         Dim oldName, newName As String
         Dim currentScopeBoxes As ICollection(Of Element)
@@ -310,6 +311,10 @@ Partial Public Class ProjectSetup
                 End If
             End If
         Next
+        Catch ex As Exception
+            renameTransaction.RollBack()
+            Throw
+        End Try
         ' Committed before the refresh, so the lists show the names as stored.
         renameTransaction.Commit()
         RefreshCurrentScopeBoxesLists()
