@@ -140,8 +140,13 @@ Partial Public Class ProjectSetup
         End If
 
 
-        ' Commits every deletion and creation made in any branch, including the no-op Else branch.
-        st.Commit()
+        ' Commits every deletion and creation made in any branch, including the no-op Else branch,
+        ' unless a linked copy was asked for with no linked model selected.
+        If (CopyLinkedSpacesRadio.Checked Or CopyLinkedRoomsRadio.Checked) And LinkedModelComboBox.Text = "" Then
+            st.RollBack()
+        Else
+            st.Commit()
+        End If
 
         ProgressLabel.Text = ""
         ProgressLabel.Visible = False
@@ -301,6 +306,7 @@ Partial Public Class ProjectSetup
                 Dim sourcePhase As Element = Nothing
                 Dim ActiveViewPhase As Phase = Nothing
                 Dim linkedPhase As Phase = Nothing
+                Dim phaseMapped As Boolean = False
 
                 Try
                     ' Each room starts from the active view's phase, and linkedPhase keeps that
@@ -328,6 +334,7 @@ Partial Public Class ProjectSetup
                         If pair.Value = roomElement.Parameter(BuiltInParameter.ROOM_PHASE).AsElementId Then
                             sourcePhase = MyDoc.GetElement(pair.Key)
                             ActiveViewPhase = TryCast(sourcePhase, Phase)
+                            phaseMapped = True
                             Exit For
                         End If
 
@@ -471,14 +478,14 @@ Partial Public Class ProjectSetup
                     Dim StringValue As String
                     createMatched = Nothing
 
-                    ' With matching on, a space is created only when the room's mapped phase, or
-                    ' the active view phase when no mapping matched, equals the active view phase.
+                    ' With matching on, a space is created only when the room's own phase, mapped
+                    ' to the host for a linked model, equals the active view phase.
                     ' With matching off, the mapped phase is passed to NewSpace when there is one.
                     If matchPhases Then
 
 
                         If ActiveViewPhase IsNot Nothing And linkedPhase IsNot Nothing Then
-                            If ActiveViewPhase.Id = linkedPhase.Id Then
+                            If (TargetModel Is MyDoc AndAlso roomElement.Parameter(BuiltInParameter.ROOM_PHASE).AsElementId = linkedPhase.Id) OrElse (TargetModel IsNot MyDoc AndAlso phaseMapped AndAlso ActiveViewPhase.Id = linkedPhase.Id) Then
                                 createMatched = MyDoc.Create.NewSpace(nvLevel, pLoc2)
 
                             End If
@@ -834,10 +841,24 @@ Partial Public Class ProjectSetup
                         newRoom.SpaceType = currentRoom.SpaceType
                         currentStep = "E23"
 
-                        ' The upper limit is copied only when the source space has one. Otherwise
-                        ' the new space keeps its default.
+                        ' The upper limit is set to the nearest host level only when the source
+                        ' space has one. Otherwise the new space keeps its default.
                         If currentRoom.UpperLimit IsNot Nothing Then
-                            newRoom.UpperLimit = currentRoom.UpperLimit
+                            Dim nvLevel2 As Level = Nothing
+                            cVal = -1
+                            For Each LcLvl In levelsInProject
+                                Dim nvCheck As Level
+                                nvCheck = TryCast(LcLvl, Level)
+                                Dim checkDist As Double
+                                checkDist = Math.Abs(nvCheck.ProjectElevation - (currentRoom.UpperLimit.ProjectElevation + zVect.Z))
+                                If cVal = -1 Or checkDist < cVal Then
+                                    nvLevel2 = nvCheck
+                                    cVal = checkDist
+                                End If
+                            Next
+                            If nvLevel2 IsNot Nothing Then
+                                newRoom.UpperLimit = nvLevel2
+                            End If
                         End If
 
                         currentStep = "E24"

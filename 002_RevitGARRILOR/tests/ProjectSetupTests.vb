@@ -292,4 +292,40 @@ Public Class ProjectSetupTests
         Assert.Contains("category=""OST_Matchline""", Output)
         Assert.Contains("bip=""BASEPOINT_ANGLETON_PARAM"">-0.5<", Output)
     End Sub
+
+    ''' <summary>As Run, on the two models with the MEP model's text changed first.</summary>
+    Private Shared Function RunOn(Change As Func(Of String, String), ParamArray Steps() As Action(Of Form)) As String
+        GetType(Revit.GARRILOR.ProjectSetup).Assembly.GetName()
+        Dim Model = CopyModels("ProjectSetup.xml", "PSArch.xml")
+        File.WriteAllText(Model, Change(File.ReadAllText(Model)))
+        Return Drive(Model, "Project Setup", Steps) & File.ReadAllText(Model)
+    End Function
+
+    ''' <summary>An "Existing" phase, a room in each phase on Level 1 and a space.</summary>
+    Private Shared Function WithRoomsAndASpace(Model As String) As String
+        Return Model.Replace("  <extra ", "  <element id=""7"" class=""Phase"" category=""OST_Phases"" name=""Existing"" />
+  <element id=""90"" class=""Architecture.Room"" category=""OST_Rooms"" name=""Office 201"" level=""10""><point xyz=""10,10,0"" /><box min=""0,0,0"" max=""20,30,12"" /><param name=""Number"" storage=""String"" bip=""ROOM_NUMBER"">201</param><param name=""Phase"" storage=""ElementId"" bip=""ROOM_PHASE"">5</param></element>
+  <element id=""91"" class=""Architecture.Room"" category=""OST_Rooms"" name=""Storage 202"" level=""10""><point xyz=""30,10,0"" /><box min=""20,0,0"" max=""40,30,12"" /><param name=""Number"" storage=""String"" bip=""ROOM_NUMBER"">202</param><param name=""Phase"" storage=""ElementId"" bip=""ROOM_PHASE"">7</param></element>
+  <element id=""92"" class=""Mechanical.Space"" category=""OST_MEPSpaces"" name=""Old Space"" level=""10"" number=""1""><point xyz=""35,35,0"" /><box min=""30,30,0"" max=""40,40,12"" /></element>
+  <extra ")
+    End Function
+
+    <Fact>
+    Public Sub SpacesOnlyForTheRoomsOfTheActivePhase()
+        Dim Output = RunOn(AddressOf WithRoomsAndASpace, Sub(F) Click(F, "CopyCurrentModelRoomsRadioButton", "OnlyRoomsOfSamePhaseCheckBox", "CreateSpacesButton"))
+        Assert.Matches("added \d+ Mechanical.Space 'Office'", Output)
+        Assert.DoesNotContain("Mechanical.Space 'Storage'", Output)
+    End Sub
+
+    <Fact>
+    Public Sub SpacesAreKeptWhenNoLinkedModelIsPicked()
+        Dim Output = RunOn(AddressOf WithRoomsAndASpace,
+                           Sub(F)
+                               Click(F, "CopyLinkedRoomsRadio")
+                               Find(F, "LinkedModelComboBox").Text = ""
+                               Click(F, "CreateSpacesButton")
+                           End Sub)
+        Assert.Contains("[No Linked Model Selected] Select a linked model.", Output)
+        Assert.Contains("name=""Old Space""", Output)
+    End Sub
 End Class
