@@ -614,9 +614,8 @@ Partial Public Class ElementTagger
         ComboBoxTagType.DroppedDown = False
     End Sub
     ''' <summary>
-    ''' Returns the total transform of the first link instance whose type name appears in the given
-    ''' document's PathName. If no instance matches, the identity transform is returned. The match
-    ''' is a substring test, so a type named Arch also matches any path that contains "Arch".
+    ''' Returns the total transform of the first link instance whose loaded document is the given
+    ''' document. If no instance matches, the identity transform is returned.
     ''' </summary>
     Private Function GetLinkTransform(MyLink As Document) As Transform
         Dim LinkTransform As Transform = Transform.Identity
@@ -629,7 +628,7 @@ Partial Public Class ElementTagger
                 ' The link's name is read from its type element, not from the instance.
                 LinkType = MyDoc.GetElement(LinkInstance.GetTypeId())
                 linkedDocName = LinkType.Name
-                If MyLink.PathName.Contains(linkedDocName) Then
+                If TryCast(LinkInstance, RevitLinkInstance)?.GetLinkDocument()?.Equals(MyLink) = True Then
                     LinkTransform = LinkInstance.GetTotalTransform
                     Exit For
                 End If

@@ -411,7 +411,7 @@ Partial Public Class ProjectSetup
                             Dim linkedDoc As Document = linkInstance.GetLinkDocument()
                             If linkedDoc IsNot Nothing Then
                                 Try
-                                    If linkedDoc.WorksharingCentralGUID = matchLineDoc.WorksharingCentralGUID Then
+                                    If linkedDoc.Equals(matchLineDoc) OrElse (matchLineDoc.IsWorkshared AndAlso linkedDoc.WorksharingCentralGUID = matchLineDoc.WorksharingCentralGUID) Then
                                         linkTransform = linkInstance.GetTotalTransform()
                                         Exit For
                                     End If

@@ -36,13 +36,12 @@ Partial Public Class ProjectSetup
             Dim revitlink As Instance = TryCast(elem, Instance)
             If revitlink IsNot Nothing Then
                 Dim typename As String
-                ' The link's type element carries the name that is compared against the linked
-                ' document's path.
+                ' The link's type element carries the link's name.
                 Dim RevitLinkElem As Element = MyDoc.GetElement((revitlink.GetTypeId))
                 typename = RevitLinkElem.Name
-                ' A link is matched when its type name appears anywhere in the linked document's
-                ' full path, and the first such match wins.
-                If MyLink.PathName.Contains(typename) Then
+                ' A link is matched when its loaded document is the linked document, and the
+                ' first such match wins.
+                If TryCast(revitlink, RevitLinkInstance)?.GetLinkDocument()?.Equals(MyLink) = True Then
 
                     ' GetTotalTransform is used here, so the result also includes the type's own
                     ' transform, not just the instance placement.
@@ -74,7 +73,7 @@ Partial Public Class ProjectSetup
                 Dim typename As String
                 Dim RevitLinkElem As Element = MyDoc.GetElement((revitlink.GetTypeId))
                 typename = RevitLinkElem.Name
-                If MyLink.PathName.Contains(typename) Then
+                If TryCast(revitlink, RevitLinkInstance)?.GetLinkDocument()?.Equals(MyLink) = True Then
 
                     ' GetTransform here gives the instance transform alone, so the origin can
                     ' differ from GetTotalTransform's origin.
@@ -149,10 +148,10 @@ Partial Public Class ProjectSetup
                     If OtherDoc2 IsNot Nothing Then
 
                         Try
-                            ' Documents are matched by their worksharing central GUID, so the
-                            ' instance of the chosen model is found even if the two documents are
-                            ' reached by different names.
-                            If OtherDoc2.WorksharingCentralGUID = OtherDoc.WorksharingCentralGUID Then
+                            ' Workshared documents are matched by their worksharing central GUID,
+                            ' so the instance of the chosen model is found even if the two
+                            ' documents are reached by different names; others must be the same document.
+                            If OtherDoc2.Equals(OtherDoc) OrElse (OtherDoc.IsWorkshared AndAlso OtherDoc2.WorksharingCentralGUID = OtherDoc.WorksharingCentralGUID) Then
                                 Transformation = RevitLink.GetTotalTransform()
                                 Dim LinkTypeID As ElementId = RevitLink.GetTypeId()
                                 Dim Rlt As RevitLinkType = TryCast(MyDoc.GetElement(LinkTypeID), RevitLinkType)
@@ -191,7 +190,7 @@ Partial Public Class ProjectSetup
             Dim RoomSpaceElem As Autodesk.Revit.DB.Mechanical.Space = TryCast(RoomSpace, Autodesk.Revit.DB.Mechanical.Space)
             Try
                 Dim KeepGoing As Boolean = False
-                Dim LinkedRoom As Autodesk.Revit.DB.Architecture.Room
+                Dim LinkedRoom As Autodesk.Revit.DB.Architecture.Room = Nothing
 
                 If RoomSpaceElem IsNot Nothing Then
                     Try
@@ -237,10 +236,9 @@ Partial Public Class ProjectSetup
                     If SearchPoint IsNot Nothing Then
                         'Check room boundaries
                         If LinkedRoom Is Nothing Then
-                            ' Only the translation of the link transform is passed on;
-                            ' GetRoomFromXYZ subtracts it to move the point into the link's
-                            ' coordinates.
-                            LinkedRoom = GetRoomFromXYZ(SearchPoint, OtherDoc, Transformation.Origin, ListOfLinkedSeparationRooms, ListOfLinkedPhases, LinkedPhaseID)
+                            ' The point is moved into the link's coordinates by the inverse
+                            ' link transform, so no further translation is passed on.
+                            LinkedRoom = GetRoomFromXYZ(Transformation.Inverse.OfPoint(SearchPoint), OtherDoc, XYZ.Zero, ListOfLinkedSeparationRooms, ListOfLinkedPhases, LinkedPhaseID)
                         End If
 
                     End If
@@ -336,9 +334,9 @@ Partial Public Class ProjectSetup
                             Dim RootIntersectionPoint As XYZ = New XYZ(LocationPointCorridor.Point.X, LocationPointCorridor.Point.Y, LocationPointCorridor.Point.Z)
 
                             ' IsAlmostEqualTo allows a small tolerance, so only a room whose
-                            ' insertion point nearly coincides with the adjusted point (including
-                            ' its one-unit lift) is taken.
-                            If AdjustedCurrentXyz.IsAlmostEqualTo(RootIntersectionPoint) Then
+                            ' insertion point nearly coincides with the adjusted point (with
+                            ' its one-unit lift removed) is taken.
+                            If (AdjustedCurrentXyz - New XYZ(0, 0, 1)).IsAlmostEqualTo(RootIntersectionPoint) Then
 
                                 ThisRoom = LinkedRevitRoom
                                 SearchRoom = ThisRoom

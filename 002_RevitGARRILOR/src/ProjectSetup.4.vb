@@ -338,10 +338,11 @@ Partial Public Class ProjectSetup
                                                                                             Dim LinkedDocument As DB.Document = MyRevitLinkInstance.GetLinkDocument
                                                                                             If LinkedDocument IsNot Nothing Then
                                                                                                 Try
-                                                                                                    ' Matching uses the worksharing central GUID first;
+                                                                                                    ' Matching uses the same document or, when workshared,
+                                                                                                    ' the worksharing central GUID;
                                                                                                     ' if reading or comparing the GUIDs throws, the
                                                                                                     ' titles are compared instead.
-                                                                                                    If LinkedDocument.WorksharingCentralGUID = SelectedLinkedDoc.WorksharingCentralGUID Then
+                                                                                                    If LinkedDocument.Equals(SelectedLinkedDoc) OrElse (SelectedLinkedDoc.IsWorkshared AndAlso LinkedDocument.WorksharingCentralGUID = SelectedLinkedDoc.WorksharingCentralGUID) Then
                                                                                                         TotalTransform = MyRevitLinkInstance.GetTotalTransform()
                                                                                                         Exit For
                                                                                                     End If
@@ -428,7 +429,7 @@ Partial Public Class ProjectSetup
                                                                                                 Dim LinkedDocument As DB.Document = MyRevitLinkInstance.GetLinkDocument
                                                                                                 If LinkedDocument IsNot Nothing Then
                                                                                                     Try
-                                                                                                        If LinkedDocument.WorksharingCentralGUID = SelectedLinkedDoc.WorksharingCentralGUID Then
+                                                                                                        If LinkedDocument.Equals(SelectedLinkedDoc) OrElse (SelectedLinkedDoc.IsWorkshared AndAlso LinkedDocument.WorksharingCentralGUID = SelectedLinkedDoc.WorksharingCentralGUID) Then
                                                                                                             TotalTransform = MyRevitLinkInstance.GetTotalTransform()
                                                                                                             Exit For
                                                                                                         End If

@@ -219,8 +219,9 @@ Partial Public Class ProjectSetup
         Dim myTransform As Transform
 
         Dim collector As New FilteredElementCollector(MyDoc)
-        ' The link instance is found by its link document's worksharing central GUID; when reading
-        ' that throws, the link titles are compared instead. The first match wins, so with several
+        ' The link instance is found by its link document (the same document, or for a workshared
+        ' one the same worksharing central GUID); when reading that throws, the link titles are
+        ' compared instead. The first match wins, so with several
         ' instances of one link only the first one's placement is used.
         Dim allLinks As IList(Of Element) = collector.OfCategory(BuiltInCategory.OST_RvtLinks).OfClass(GetType(RevitLinkInstance)).ToElements()
         For Each e1 As Element In allLinks
@@ -230,7 +231,7 @@ Partial Public Class ProjectSetup
                 Dim linkDoc As Document = rvtLink.GetLinkDocument()
                 If linkDoc IsNot Nothing Then
                     Try
-                        If (linkDoc.WorksharingCentralGUID = myLinkedDoc.WorksharingCentralGUID) Then
+                        If linkDoc.Equals(myLinkedDoc) OrElse (myLinkedDoc.IsWorkshared AndAlso linkDoc.WorksharingCentralGUID = myLinkedDoc.WorksharingCentralGUID) Then
                             myTransform = rvtLink.GetTotalTransform()
                             ' The rotation about Z is read from the link's X basis: a BasisX of
                             ' (0, 1, 0) gives Atan2(1, 0), a quarter turn of π/2.

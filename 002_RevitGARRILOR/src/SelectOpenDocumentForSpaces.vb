@@ -474,8 +474,8 @@ Public Class SelectOpenDocumentForSpaces
 
 
     ''' <summary>
-    ''' Finds the first Revit link instance in the active model whose type name appears in the given
-    ''' document's path, and returns that instance's transform origin. If none matches, for example
+    ''' Finds the first Revit link instance in the active model whose loaded document is the given
+    ''' document, and returns that instance's transform origin. If none matches, for example
     ''' when the document is only open and not linked, it returns zero.
     ''' </summary>
     Private Function GetLinkTransformXYZ(MyLink As Document) As XYZ
@@ -491,9 +491,9 @@ Public Class SelectOpenDocumentForSpaces
                 Dim SimpleInstanceLinkType As Autodesk.Revit.DB.Element = MyDoc.GetElement(instanceType.GetTypeId())
                 Dim SimpleLinkType As String = SimpleInstanceLinkType.Name
 
-                ' Contains is a substring test, so a type name that is part of a longer path also
-                ' matches, and the first such link in collector order is the one used.
-                If MyLink.PathName.Contains(SimpleLinkType) Then
+                ' The link whose loaded document is MyLink matches; the first such link in
+                ' collector order is the one used.
+                If TryCast(instanceType, RevitLinkInstance)?.GetLinkDocument()?.Equals(MyLink) = True Then
                     Dim LinkTransform As Transform = instanceType.GetTransform()
                     LinkLocation = New XYZ(LinkTransform.Origin.X, LinkTransform.Origin.Y, LinkTransform.Origin.Z)
                     Exit For
