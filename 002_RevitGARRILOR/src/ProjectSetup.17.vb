@@ -39,6 +39,7 @@ Partial Public Class ProjectSetup
                     objWorksheet = aWorksheet
                 End If
             Next
+            mExcelWorksheet = objWorksheet
             ' If no worksheet has been set yet, the first worksheet in the workbook is used and
             ' the loop stops after one pass.
             If mExcelWorksheet Is Nothing Then
@@ -103,6 +104,10 @@ Partial Public Class ProjectSetup
             MsgBox("Finished reloading from Excel.", , "Finished Reload")
         Catch ex As Exception
             MsgBox(ex.Message)
+            Try
+                CloseExcelWithoutSave()
+            Catch
+            End Try
         End Try
 
     End Sub

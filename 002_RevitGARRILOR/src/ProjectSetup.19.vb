@@ -240,6 +240,7 @@ Partial Public Class ProjectSetup
 
         Catch ex As Exception
             MsgBox(ex.Message, vbApplicationModal)
+            CloseExcelWithoutSave()
 
         End Try
 

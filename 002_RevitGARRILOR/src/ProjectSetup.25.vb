@@ -30,10 +30,9 @@ Partial Public Class ProjectSetup
             ' to leave the workbook open and reachable through them.
             InitializeExcel(SheetFile, True, xlMinimized, True)
 
-            Dim thesheet As Microsoft.Office.Interop.Excel.Worksheet
             For Each sheetitem As Microsoft.Office.Interop.Excel.Worksheet In mExcelWorkbook.Worksheets()
                 If sheetitem.Name = "Sheet1" Then
-                    thesheet = sheetitem
+                    mExcelWorksheet = sheetitem
                 End If
             Next
 
@@ -222,6 +221,7 @@ Partial Public Class ProjectSetup
             MsgBox("Finished reloading from Excel." & vbNewLine & vbNewLine & "You must click 'Apply Changes' to affect the Revit model.", MsgBoxStyle.ApplicationModal, "Finished Reload")
         Catch ex As Exception
             MsgBox(ex.Message)
+            CloseExcelWithoutSave()
         End Try
     End Sub
 

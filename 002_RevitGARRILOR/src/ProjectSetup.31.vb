@@ -25,10 +25,9 @@ Partial Public Class ProjectSetup
 
             InitializeExcel(PurchaseOrderFilepath, True, xlMinimized, True)
 
-            Dim ISSWorksheet As Excel.Worksheet = Nothing
             For Each WorksheetItem As Excel.Worksheet In mExcelWorkbook.Worksheets
                 If WorksheetItem.Name = "Sheet1" Then
-                    ISSWorksheet = WorksheetItem
+                    mExcelWorksheet = WorksheetItem
                 End If
             Next
             ' If no worksheet is set yet, the first worksheet in the workbook is used.
@@ -137,6 +136,7 @@ Partial Public Class ProjectSetup
             MsgBox("Finished reloading from Excel." & vbCrLf & vbCrLf & "You must click 'Apply Changes' to affect the Revit model.", vbApplicationModal, "Finished Reload")
         Catch ex As Exception
             MsgBox(ex.Message)
+            CloseExcelWithoutSave()
         End Try
 
     End Sub

@@ -328,4 +328,20 @@ Public Class ProjectSetupTests
         Assert.Contains("[No Linked Model Selected] Select a linked model.", Output)
         Assert.Contains("name=""Old Space""", Output)
     End Sub
+
+    <Fact>
+    Public Sub UnplacedRoomsFromSheet1OfTheWorkbook()
+        Dim Folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files")
+        Directory.CreateDirectory(Folder)
+        Using Book As New XLWorkbook()
+            Book.AddWorksheet("Notes").Cell("A2").Value = "Rooms go on Sheet1"
+            Dim Sheet = Book.AddWorksheet("Sheet1")
+            Sheet.Cell("A1").Value = "Room Number" : Sheet.Cell("B1").Value = "Room Name"
+            Sheet.Cell("A2").Value = "B01" : Sheet.Cell("B2").Value = "Storage"
+            Book.SaveAs(Path.Combine(Folder, "RoomsToCreate.xlsx"))
+        End Using
+        Dim Output = Run(Sub(F) Click(F, "ReloadRoomsFromExcelButton", "CreateUnplacedRoomsButton"))
+        Assert.Contains("class=""Architecture.Room"" category=""OST_Rooms"" name=""Storage""", Output)
+        Assert.DoesNotContain("Rooms go on Sheet1", Output)
+    End Sub
 End Class
