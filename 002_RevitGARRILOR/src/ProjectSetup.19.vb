@@ -33,10 +33,10 @@ Partial Public Class ProjectSetup
 
             Call InitializeExcel(mFileName, True, xlMinimized, True)
 
-            Dim mExcelSheet As Excel.Worksheet
+            mExcelWorksheet = Nothing
             For Each mWorksheet As Excel.Worksheet In mExcelWorkbook.Worksheets
                 If mWorksheet.Name = "Sheet1" Then
-                    mExcelSheet = mWorksheet
+                    mExcelWorksheet = mWorksheet
 
                 End If
 
@@ -278,11 +278,12 @@ Partial Public Class ProjectSetup
 
         Else
             MsgBox("Select multiple views above first by click-and-drag, CTRL key, or SHIFT key.", vbApplicationModal, "No Views Selected")
+            Exit Sub
 
         End If
 
-        ' This count is of selected cells, not rows, and it is also true when nothing was
-        ' selected, so that case shows this message as well.
+        ' This count is of selected cells, not rows; the no-selection case has already
+        ' returned above.
         If Me.ManageViewsDataGridView.SelectedCells.Count < 2 Then
             MsgBox("Select additional rows above to include them in Find/Replace." + vbCrLf + vbCrLf + "Done replacing values on SELECTED rows.  Review changes above and click 'Apply Changes' to apply them to the model.", vbApplicationModal, "Done Replacing Values - VERIFY VIEW SELECTION")
 
@@ -364,7 +365,11 @@ Partial Public Class ProjectSetup
                 ' through to the rebuild.
                 Call RefreshProjectViewsLists(Me.ManageViewportLocationsCheckBox.Checked)
 
-                MsgBox("Completed delete.", vbApplicationModal, "Delete Elements")
+                If mDeleteCount > 0 Then
+                    MsgBox("Completed delete. " + CStr(mDeleteCount) + " element(s) could not be deleted.", vbApplicationModal, "Delete Elements")
+                Else
+                    MsgBox("Completed delete.", vbApplicationModal, "Delete Elements")
+                End If
 
             Case CType(10, DialogResult) ' TryAgain
 

@@ -342,9 +342,9 @@ Partial Public Class ProjectSetup
             Next
         Else
             MsgBox("Select multiple sheets above first by click-and-drag, CTRL key, or SHIFT key.", MsgBoxStyle.ApplicationModal, "No Sheets Selected")
+            Exit Sub
         End If
-        ' Fewer than two selected cells adds a hint to select more rows. With zero selected, this
-        ' message follows the "no sheets selected" one.
+        ' Fewer than two selected cells adds a hint to select more rows.
         If ManageSheetsDataGridView.SelectedCells.Count < 2 Then
             MsgBox("Select additional rows above to include them in Find/Replace." & vbNewLine & vbNewLine & "Done replacing values on SELECTED rows.  Review changes above and click 'Apply Changes' to apply them to the model.", MsgBoxStyle.ApplicationModal, "Done Replacing Values - VERIFY SHEET SELECTION")
         Else
