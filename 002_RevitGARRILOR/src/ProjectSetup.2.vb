@@ -416,11 +416,11 @@ Partial Public Class ProjectSetup
                 mExcelApplication.Quit()
             End If
 
-            ReleaseExcel()
-
         Catch ex As Exception
             Dim currenterror As String = ex.Message
 
+        Finally
+            ReleaseExcel()
         End Try
 
     End Sub
@@ -455,6 +455,7 @@ Partial Public Class ProjectSetup
             g.FillRectangle(Brushes.WhiteSmoke, e.Bounds)
 
             ' Replaces the bold font set above, so unselected tabs are drawn smaller and regular.
+            selectedTextFont.Dispose()
             selectedTextFont = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Pixel)
         End If
 
@@ -464,7 +465,10 @@ Partial Public Class ProjectSetup
 
 
         ' Draw the text.
-        g.DrawString(tp.Text, selectedTextFont, brush, br, New StringFormat(sf))
+        g.DrawString(tp.Text, selectedTextFont, brush, br, sf)
+        sf.Dispose()
+        brush.Dispose()
+        selectedTextFont.Dispose()
 
     End Sub
 
