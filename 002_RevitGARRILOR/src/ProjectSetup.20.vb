@@ -68,13 +68,18 @@ Partial Public Class ProjectSetup
         If NeedToBumpExistingNumbers = True Then
             Dim BumpExistingNumbersTransaction As New Transaction(MyDoc, "Reuse Existing Sheet Numbers")
             BumpExistingNumbersTransaction.Start()
-            For Each BumpElementID In SheetsToBumpExistingNumbers
-                Dim BumpSheet As ViewSheet = MyDoc.GetElement(BumpElementID)
-                If BumpSheet IsNot Nothing Then
-                    BumpSheet.Parameter(BuiltInParameter.SHEET_NUMBER).Set(BumpSheet.Parameter(BuiltInParameter.SHEET_NUMBER).AsString & "_")
-                End If
-            Next
-            BumpExistingNumbersTransaction.Commit()
+            Try
+                For Each BumpElementID In SheetsToBumpExistingNumbers
+                    Dim BumpSheet As ViewSheet = MyDoc.GetElement(BumpElementID)
+                    If BumpSheet IsNot Nothing Then
+                        BumpSheet.Parameter(BuiltInParameter.SHEET_NUMBER).Set(BumpSheet.Parameter(BuiltInParameter.SHEET_NUMBER).AsString & "_")
+                    End If
+                Next
+                BumpExistingNumbersTransaction.Commit()
+            Catch ex As Exception
+                BumpExistingNumbersTransaction.RollBack()
+                ErrorMessages.Add("Unable to free existing sheet numbers: " & ex.Message)
+            End Try
         End If
 
         'Apply Table Changes
@@ -391,7 +396,7 @@ Partial Public Class ProjectSetup
             End Try
             DeleteTransaction.Commit()
             RefreshCurrentSheetsLists()
-            MsgBox("Completed delete.", MsgBoxStyle.ApplicationModal, "Delete Elements")
+            MsgBox("Completed delete." & If(counter > 0, " " & counter & " sheet(s) could not be deleted.", ""), MsgBoxStyle.ApplicationModal, "Delete Elements")
         End If
     End Sub
 
