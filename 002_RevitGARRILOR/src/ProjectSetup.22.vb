@@ -32,7 +32,7 @@ Partial Public Class ProjectSetup
         Dim myRoomTagList As New List(Of String)
         myRoomTagList = GetFamilyTypeListFromCategory(BuiltInCategory.OST_RoomTags, MyDoc)
 
-        Dim ManageData As New RoomTagOptions
+        Using ManageData As New RoomTagOptions
         ManageData.RoomTagTypeComboBox.Items.Clear()
         ManageData.RoomTagTypeComboBox.Items.AddRange(myRoomTagList.ToArray)
         ManageData.SpaceTagTypeComboBox.Items.Clear()
@@ -61,8 +61,8 @@ Partial Public Class ProjectSetup
         ' model untouched because no transaction has started yet.
         If ManageData.StatusCancel = True Then Exit Sub
         ' Room and linked-room modes need a room tag type, so an empty room tag choice stops here;
-        ' space mode skips this check.
-        If ManageData.TagHostSpacesRadioButton.Checked = False And ManageData.RoomTagTypeComboBox.Text = "" Then
+        ' space mode needs a space tag type in the same way.
+        If (ManageData.TagHostSpacesRadioButton.Checked = False And ManageData.RoomTagTypeComboBox.Text = "") Or (ManageData.TagHostSpacesRadioButton.Checked = True And ManageData.SpaceTagTypeComboBox.Text = "") Then
             MsgBox("Please select a tag type.",, "No Tag Type Selected")
             Exit Sub
         End If
@@ -77,7 +77,7 @@ Partial Public Class ProjectSetup
         End If
 
         Dim TagFamilyString As String = TagFamilyTypeString(0)
-        Dim TagTypeString As String = TagFamilyTypeString(1).Trim
+        Dim TagTypeString As String = If(TagFamilyTypeString.Length > 1, TagFamilyTypeString(1).Trim, "")
 
         Dim collector As FilteredElementCollector
         If ManageData.TagHostSpacesRadioButton.Checked = True Then
@@ -125,6 +125,7 @@ Partial Public Class ProjectSetup
         Dim TagsTagged As Integer = 0
         Try
             Dim Temp_List As New List(Of ElementId)
+            Dim Purged_List As New List(Of ElementId)
 
             Temp_List.Clear()
             ' For host rooms or host spaces the link selection is replaced with a single
@@ -146,7 +147,7 @@ Partial Public Class ProjectSetup
                 ' references and to match existing linked tags.
                 Dim myRevitLinkInstances As IList(Of Element) = linkcollectorTemp.OfCategory(BuiltInCategory.OST_RvtLinks).OfClass(GetType(RevitLinkInstance)).ToElements()
 
-                Dim MyLinkInstance As RevitLinkInstance
+                Dim MyLinkInstance As RevitLinkInstance = Nothing
                 For Each myREV As Element In myRevitLinkInstances
                     Try
                         Dim tempLinkInstance As RevitLinkInstance = TryCast(myREV, RevitLinkInstance)
@@ -155,9 +156,10 @@ Partial Public Class ProjectSetup
                             Dim LinkDocument As Document = tempLinkInstance.GetLinkDocument()
                             If LinkDocument IsNot Nothing Then
                                 Try
-                                    ' Documents are matched by worksharing central GUID first; if
-                                    ' reading it throws, the titles are compared instead.
-                                    If LinkDocument.WorksharingCentralGUID = LinkDoc.WorksharingCentralGUID Then
+                                    ' Documents match when they are the same document or, when
+                                    ' workshared, have the same worksharing central GUID; if reading
+                                    ' it throws, the titles are compared instead.
+                                    If LinkDocument.Equals(LinkDoc) OrElse (LinkDoc.IsWorkshared AndAlso LinkDocument.WorksharingCentralGUID = LinkDoc.WorksharingCentralGUID) Then
                                         MyLinkInstance = tempLinkInstance
                                         Exit For
                                     End If
@@ -174,6 +176,10 @@ Partial Public Class ProjectSetup
                     End Try
                 Next
 
+                ' A linked model with no link instance in the host cannot be tagged.
+                If ManageData.TagLinkedRoomsRadioButton.Checked = True And MyLinkInstance Is Nothing Then
+                    Continue For
+                End If
                 ' The link transform gives the rotation angle and origin, and the XYZ is added to
                 ' each location as an offset before rotating, so tag points land in host
                 ' coordinates.
@@ -276,7 +282,7 @@ Partial Public Class ProjectSetup
                     ' Purge Existing Tags if selected
 
                     If ManageData.PurgeExistingCheckBox.Checked = True Then
-                        If Temp_List.Contains(tempView.Id) = False Then
+                        If Purged_List.Contains(tempView.Id) = False Then
                             If ManageData.TagHostSpacesRadioButton.Checked = True Then
                                 ' Every visible tag of the active kind is deleted; the For Each
                                 ' casts each element to SpaceTag or RoomTag to match the category
@@ -289,7 +295,7 @@ Partial Public Class ProjectSetup
                                     MyDoc.Delete(myTag.Id)
                                 Next
                             End If
-                            Temp_List.Add(tempView.Id)
+                            Purged_List.Add(tempView.Id)
                         End If
                         ' After deleting, the tag list is read again so the later steps do not
                         ' reach deleted tags.
@@ -550,6 +556,7 @@ Partial Public Class ProjectSetup
         myTransaction.Commit()
 
         MsgBox("Done tagging elements in the views selected.",, "Tag All")
+        End Using
     End Sub
     ''' <summary>
     ''' Collects every element type in the given category of the given document and returns its

@@ -344,4 +344,42 @@ Public Class ProjectSetupTests
         Assert.Contains("class=""Architecture.Room"" category=""OST_Rooms"" name=""Storage""", Output)
         Assert.DoesNotContain("Rooms go on Sheet1", Output)
     End Sub
+
+    ''' <summary>Copies the two models with a second link, a copy of the architectural model under another name, and a room tag type.</summary>
+    Private Shared Function CopyModelsWithTwoLinks() As String
+        GetType(Revit.GARRILOR.ProjectSetup).Assembly.GetName()
+        Dim Model = CopyModels("ProjectSetup.xml", "PSArch.xml"), Folder = Path.GetDirectoryName(Model)
+        File.WriteAllText(Path.Combine(Folder, "PSArch2.xml"), File.ReadAllText(Path.Combine(Folder, "PSArch.xml")).Replace("Tower Arch", "Tower Arch 2"))
+        File.WriteAllText(Model, File.ReadAllText(Model).Replace("<element id=""80""", "<element id=""72"" class=""RevitLinkType"" category=""OST_RvtLinks"" name=""PSArch2.xml"" />" &
+            "<element id=""73"" class=""RevitLinkInstance"" category=""OST_RvtLinks"" name=""PSArch2.xml"" type=""72"" file=""PSArch2.xml"" />" &
+            "<element id=""90"" class=""Family"" category=""OST_RoomTags"" name=""Room Tag"" />" &
+            "<element id=""91"" class=""FamilySymbol"" category=""OST_RoomTags"" name=""Standard"" familyName=""Room Tag"" /><element id=""80"""))
+        Return Model
+    End Function
+
+    <Fact>
+    Public Sub RoomsOfTwoLinksTaggedEachThroughItsOwnLink()
+        Dim Model = CopyModelsWithTwoLinks()
+        Dim Output = Drive(Model, "Project Setup",
+                           Sub(F)
+                               Find(F, "TabControl1").SelectedIndex = 4
+                               For Each Row As DataGridViewRow In Find(F, "ManageViewsDataGridView").Rows
+                                   Row.Selected = (Row.Cells(0).Value = "20")
+                               Next
+                               Click(F, "ManageViewsTagRoomsButton")
+                           End Sub,
+                           Sub(Options)
+                               Dim Links = Find(Options, "ListBox_Links")
+                               Links.ClearSelected()
+                               Links.SetSelected(Links.Items.IndexOf("PSArch.xml"), True)
+                               Links.SetSelected(Links.Items.IndexOf("PSArch2.xml"), True)
+                               Find(Options, "PurgeExistingCheckBox").Checked = True
+                               Find(Options, "RemoveOrphanedTagsCheckBox").Checked = False
+                               Click(Options, "OKButton")
+                           End Sub) & File.ReadAllText(Model)
+        Assert.Contains("[Tag All] Done tagging elements in the views selected.", Output)
+        ' Each link's two rooms keep a tag that refers to that link.
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(Output, "class=""Architecture.RoomTag""[^>]* link=""71""").Count)
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(Output, "class=""Architecture.RoomTag""[^>]* link=""73""").Count)
+    End Sub
 End Class
