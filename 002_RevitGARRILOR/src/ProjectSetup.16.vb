@@ -554,6 +554,7 @@ Partial Public Class ProjectSetup
             SetForegroundWindow(hwndSpreadSheet)
         Catch ex As Exception
             MsgBox(ex.Message)
+            ReleaseExcel(False)
         End Try
 
     End Sub

@@ -530,6 +530,7 @@ Partial Public Class ProjectSetup
             ' Any other failure, including one from the dialog or while opening Excel, is
             ' reported in a message box instead of escaping the click handler.
             MsgBox(ex.Message)
+            ReleaseExcel(False)
         End Try
     End Sub
 End Class

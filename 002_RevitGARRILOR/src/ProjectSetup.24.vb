@@ -239,6 +239,11 @@ Partial Public Class ProjectSetup
             ' This catch handles errors outside the inner export block, such as failures in the
             ' dialog, the folder setup, opening the workbook, or choosing the worksheet.
             MsgBox(ex.Message)
+            Try
+                ReleaseExcel(False)
+            Catch releaseEx As Exception
+
+            End Try
         End Try
     End Sub
 

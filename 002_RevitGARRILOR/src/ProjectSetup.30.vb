@@ -367,6 +367,7 @@ Partial Class ProjectSetup
         Catch ex As Exception
             ' Errors from the dialog, the template, opening or saving all end up here.
             MsgBox(ex.Message)
+            ReleaseExcel(False)
         End Try
     End Sub
 
