@@ -424,11 +424,14 @@ Partial Public Class ProjectSetup
 
                 Catch ex As Exception
                     Dim errormess As String = ""
+                    HasError = True
                 End Try
 
             Next
         Catch ex As Exception
             Dim errormess As String = ""
+            HasError = True
+            MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, "Compute Selected Viewports")
         End Try
 
         'Turn back dynamic reloading
@@ -442,6 +445,11 @@ Partial Public Class ProjectSetup
         ProgressBarBottom.Value = 0
         ProgressBottomLabel.Visible = False
         ProgressBarBottom.Visible = False
+
+        If HasError Then
+            MsgBox("Not all selected viewports could be computed.", MsgBoxStyle.ApplicationModal, "Compute Selected Viewports")
+            Exit Sub
+        End If
 
         Dim theform As New ModelessMessage("Done computing selected viewports." & vbNewLine & vbNewLine & "Note: This message can be ignored and will automatically close.", "Compute Selected Viewports", 0.75, 3)
 
