@@ -204,10 +204,9 @@ Partial Public Class ProjectSetup
 
     Private Sub CheckBoxAnnotationsOff_CheckedChanged(sender As Object, e As EventArgs)
 
-        ' Nothing happens while the flag is off or the checkbox is unchecked. When it runs, both
+        ' Nothing happens while the flag is off. When it runs, both
         ' the project and linked view lists are rebuilt with the checkbox state.
         If Not DoneInitializing Then Exit Sub
-        If ManageViewportLocationsCheckBox.Checked = False Then Exit Sub
         RefreshProjectViewsLists(ManageViewportLocationsCheckBox.Checked)
         RefreshLinkedViewsLists(ManageViewportLocationsCheckBox.Checked)
 
@@ -341,7 +340,7 @@ Partial Public Class ProjectSetup
                     Dim v2 As ViewSchedule = TryCast(e, ViewSchedule)
                     If v2.ViewSpecific = True Then
                         'add nothing
-                    Else
+                    ElseIf Not CurrentListOfInsertViewsAvailable.Contains(v) Then
                         CurrentListOfInsertViewsAvailable.Add(v)
                     End If
                 End If
@@ -404,9 +403,9 @@ Partial Public Class ProjectSetup
 
             For Each GrpTypeId In ListOfTopLevelAttachDetailGroupsInFiles
                 Try
-                    ' Removes every list entry whose own type ID equals one of the collected IDs.
+                    ' Removes every list entry whose own element ID equals one of the collected IDs.
                     ' Errors from this are ignored.
-                    CurrentListOfInsertGroupsAvailable.RemoveAll(Function(x) x.GetTypeId = GrpTypeId)
+                    CurrentListOfInsertGroupsAvailable.RemoveAll(Function(x) x.Id = GrpTypeId)
                 Catch ex As Exception
                 End Try
             Next
