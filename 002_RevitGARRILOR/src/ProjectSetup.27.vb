@@ -21,13 +21,16 @@ Partial Public Class ProjectSetup
 
         'collect existing views, compare by name of selected view, only copy those views with unique names.
         Dim ExistingViewlist As New List(Of View)
-        ' Snapshot of the views already in the target, taken before anything is copied. Rows whose
-        ' name and view type match one of these are skipped later, and sheet-placed drafting views
-        ' are checked against it.
+        ' Snapshot of the views, sheets and schedules already in the target, taken before anything
+        ' is copied. Rows whose name and view type match one of these are skipped later, and
+        ' sheet-placed drafting views are checked against it.
         Dim MyViewports = ReturnElementCollectionFromCategory(BuiltInCategory.OST_Views, MyDoc)
         For Each _vp In MyViewports
             Dim CurrView As View = TryCast(_vp, View)
             ExistingViewlist.Add(CurrView)
+        Next
+        For Each _vs In New FilteredElementCollector(MyDoc).WherePasses(New LogicalOrFilter(New ElementCategoryFilter(BuiltInCategory.OST_Sheets), New ElementCategoryFilter(BuiltInCategory.OST_Schedules))).WhereElementIsNotElementType
+            ExistingViewlist.Add(TryCast(_vs, View))
         Next
 
         Dim SelectedRowsCount = DataGridViewInsertViewsSelected.Rows.Count
@@ -169,7 +172,9 @@ Partial Public Class ProjectSetup
                             'before we add, check to see if the view already exists and if that view is already on the list.
                             'add the view if it is not already listed and if the view has never been copied before
                             For Each _v In ExistingViewlist
-                                If _v.Name = CurrRowViewName And _v.ViewType.ToString = CurrRowViewType Then
+                                Dim _vName As String = _v.Name
+                                If _v.ViewType = ViewType.DrawingSheet Then _vName = $"{DirectCast(_v, ViewSheet).SheetNumber}: {_v.Name}"
+                                If _vName = CurrRowViewName And _v.ViewType.ToString = CurrRowViewType Then
                                     ViewExists = True
                                     Exit For
                                 End If
@@ -196,7 +201,7 @@ Partial Public Class ProjectSetup
 FinishedCollectingDataEntries:
         ' All copies run inside this single transaction. If it fails to start, nothing is copied,
         ' but the finished message and list refresh still follow.
-        Dim t2 = New Transaction(MyDoc, "Insert Views")
+        Using t2 = New Transaction(MyDoc, "Insert Views")
         ' The identity transform keeps copied elements at their original coordinates.
         Dim Tf As Transform = Transform.Identity
         If t2.Start = TransactionStatus.Started Then
@@ -291,7 +296,7 @@ FinishedCollectingDataEntries:
                         'match each copied view to its original so that we can copy the contents of the stuff on the sheet
                         For Each Id In NewElementIds
                             Dim AnElement As Element = MyDoc.GetElement(Id)
-                            If AnElement IsNot Nothing Then
+                            If AnElement IsNot Nothing AndAlso TypeOf AnElement Is View Then
                                 Dim V As View = TryCast(AnElement, View) 'this is the view on the sheet
                                 'find new elements on copied view and then copy over on this one, if it exists!
                                 Dim V2original As View = Nothing
@@ -301,10 +306,12 @@ FinishedCollectingDataEntries:
                                     ' Pairs a copied view with its source by ViewType and either
                                     ' the same name or the copied name minus its last character.
                                     ' For example, a copy named "Detail1" pairs with a source
-                                    ' named "Detail". The first match wins.
-                                    If (V.Name = V2.Name Or V.Name.Substring(0, V.Name.Length - 1) = V2.Name) And V.ViewType = V2.ViewType Then
+                                    ' named "Detail". An exact name match wins over a shortened one.
+                                    If V.Name = V2.Name And V.ViewType = V2.ViewType Then
                                         V2original = V2 'get this view on the old sheet
                                         Exit For
+                                    ElseIf V2original Is Nothing And V.Name.Substring(0, V.Name.Length - 1) = V2.Name And V.ViewType = V2.ViewType Then
+                                        V2original = V2
                                     End If
                                 Next
                                 If V2original IsNot Nothing Then
@@ -340,6 +347,7 @@ FinishedCollectingDataEntries:
                                             ElementTransformUtils.CopyElements(V2original, MyElements, V, Tf, copyPasteOtions)  'copy everything else!
                                         Catch ex As Exception
                                             Dim Test = ""
+                                            CheckString &= vbCrLf & "● Could not copy contents of view: " & V.Name & ", " & ex.Message
                                         End Try
                                     End If
                                 End If
@@ -395,6 +403,7 @@ FinishedCollectingDataEntries:
             ' Commits even after a cancel, so items copied before the cancel stay in the project.
             t2.Commit()
         End If
+        End Using
         MsgBox("Done inserting views/groups.  Check your Project Browser for the newly created views/groups." & vbCrLf & CheckString, vbApplicationModal, "Finished Inserting Views/Groups")
         '31-OCT-2023
 

@@ -382,4 +382,16 @@ Public Class ProjectSetupTests
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(Output, "class=""Architecture.RoomTag""[^>]* link=""71""").Count)
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(Output, "class=""Architecture.RoomTag""[^>]* link=""73""").Count)
     End Sub
+
+    <Fact>
+    Public Sub APresetInsertedTwiceSkipsItsSheet()
+        WritePresets()
+        Dim Output = Run(Sub(F)
+                             PickThePreset(F)
+                             Click(F, "ApplySelectedParametersButton", "ApplySelectedParametersButton")
+                         End Sub)
+        Assert.Contains("● Existing View Skipped: M501: DETAILS", Output)
+        Assert.DoesNotContain("Could not Insert Item", Output)
+        Assert.Single(Text.RegularExpressions.Regex.Matches(Output, "added \d+ ViewSheet 'DETAILS'"))
+    End Sub
 End Class
