@@ -272,8 +272,8 @@ Partial Public Class ProjectSetup
         Try
             ' If the new name is not in the reloaded list, IndexOf gives -1 and SetSelected
             ' throws; the Catch swallows that so the finish message still shows.
-            ListBoxInsertViewsPresets.SetSelected(ListBoxInsertViewsPresets.Items.IndexOf(NewName), True)
             ListBoxInsertViewsPresets.SetSelected(0, False)
+            ListBoxInsertViewsPresets.SetSelected(ListBoxInsertViewsPresets.Items.IndexOf(NewName), True)
         Catch ex As Exception
             Dim myResult As String = ""
         End Try
@@ -337,6 +337,7 @@ Partial Public Class ProjectSetup
     Private Sub ConvertInsertViewsDataGridPathsAndVersions(ConvertToClosest As Boolean)
         'Get path/version and compare to all open models.  If the path exists or the version matches, automatically Update the row with that path or version.
 
+        If Not ConvertToClosest Then Exit Sub
         Dim numRows As Integer = DataGridViewInsertViewsSelected.Rows.Count
         ' An empty grid returns at once, so the loop never runs with zero rows.
         If numRows = 0 Then Exit Sub
@@ -425,7 +426,7 @@ Partial Public Class ProjectSetup
             End If
 
             'Get ID from row
-            Dim ThisEleIDString As String
+            Dim ThisEleIDString As String = ""
             If ThisRow.Cells(0).Value IsNot Nothing Then
                 ThisEleIDString = ThisRow.Cells(0).Value.ToString()
             End If
