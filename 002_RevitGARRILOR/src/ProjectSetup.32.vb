@@ -200,11 +200,10 @@ Partial Public Class ProjectSetup
                         Dim sites1b As IList(Of Element) = col1b.OfCategory(DB.BuiltInCategory.OST_ProjectBasePoint).WhereElementIsNotElementType().ToElements()
                         For Each bnk1b In sites1b
                             Dim BPnt As BasePoint = TryCast(bnk1b, BasePoint)
-                            ' The test is on pt_ThisSheetPBP, which was just reset to XYZ.Zero. As
-                            ' a result, the first collected element is always used and the loop
+                            ' Only the first element that casts to BasePoint is used, and the loop
                             ' then exits.
-                            If Not pt_ThisSheetPBP Is Nothing Then
-                                pt_ThisSurveyPoint = N_TopLeft + New XYZ(BPnt.Parameter(BuiltInParameter.BASEPOINT_EASTWEST_PARAM).AsDouble, BPnt.Parameter(BuiltInParameter.BASEPOINT_NORTHSOUTH_PARAM).AsDouble, BPnt.Parameter(BuiltInParameter.BASEPOINT_ELEVATION_PARAM).AsDouble)
+                            If Not BPnt Is Nothing Then
+                                pt_ThisSheetPBP = N_TopLeft + New XYZ(BPnt.Parameter(BuiltInParameter.BASEPOINT_EASTWEST_PARAM).AsDouble, BPnt.Parameter(BuiltInParameter.BASEPOINT_NORTHSOUTH_PARAM).AsDouble, BPnt.Parameter(BuiltInParameter.BASEPOINT_ELEVATION_PARAM).AsDouble)
                                 Exit For
                             End If
                         Next

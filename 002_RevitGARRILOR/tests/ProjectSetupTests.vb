@@ -394,4 +394,16 @@ Public Class ProjectSetupTests
         Assert.DoesNotContain("Could not Insert Item", Output)
         Assert.Single(Text.RegularExpressions.Regex.Matches(Output, "added \d+ ViewSheet 'DETAILS'"))
     End Sub
+
+    <Fact>
+    Public Sub CoordinatesReportShowsTheLinksProjectBasePoint()
+        GetType(Revit.GARRILOR.ProjectSetup).Assembly.GetName()
+        Dim Model = CopyModels("ProjectSetup.xml", "PSArch.xml"), Arch = Path.Combine(Path.GetDirectoryName(Model), "PSArch.xml")
+        File.WriteAllText(Arch, File.ReadAllText(Arch).Replace("<element id=""82""", "<element id=""80"" class=""BasePoint"" category=""OST_ProjectBasePoint"" name=""Project Base Point"">" &
+            "<param name=""E/W"" storage=""Double"" bip=""BASEPOINT_EASTWEST_PARAM"">30</param><param name=""N/S"" storage=""Double"" bip=""BASEPOINT_NORTHSOUTH_PARAM"">40</param>" &
+            "<param name=""Elev"" storage=""Double"" bip=""BASEPOINT_ELEVATION_PARAM"">0</param></element><element id=""82"""))
+        Dim Output = Drive(Model, "Project Setup", Sub(F) Console.WriteLine(Find(F, "WebBrowser1").DocumentText))
+        ' The link's base point, 30 east and 40 north of its origin, which sits at (-100, -200) in the host's shared frame.
+        Assert.Matches("<u>PSArch.xml</u>[\s\S]*color:red;"">\(-70 , -160 , 0\)", Output)
+    End Sub
 End Class
