@@ -28,7 +28,7 @@ Partial Public Class ProjectSetup
 
             ' All duplicates and scope box assignments go into one transaction, so the whole batch
             ' commits together and is one undo step.
-            Dim CreateDependentViews As Transaction = New Transaction(MyDoc, "Create Dependent Views") 'Start a new transaction
+            Using CreateDependentViews As Transaction = New Transaction(MyDoc, "Create Dependent Views") 'Start a new transaction
 
             CreateDependentViews.Start()
 
@@ -58,7 +58,7 @@ Partial Public Class ProjectSetup
 
                 ' The id is used only when column 0 still holds the current name of the element it
                 ' points to, so a grid that is out of date with the model creates nothing.
-                If row.Cells(0).Value.ToString <> ParentView.Name Then Continue For
+                If ParentView Is Nothing OrElse row.Cells(0).Value.ToString <> ParentView.Name Then Continue For
 
                 For Each PlanView As String In ProjectScopeBoxesCheckedListBox.CheckedItems
 
@@ -112,6 +112,7 @@ Partial Public Class ProjectSetup
             ProgressBarBottom.Visible = False
 
             CreateDependentViews.Commit()
+            End Using
 
             ' The view lists are rebuilt after the commit so they show the new dependents.
             RefreshProjectViewsLists(ManageViewportLocationsCheckBox.Checked)
@@ -249,6 +250,11 @@ Partial Public Class ProjectSetup
             Catch ex As Exception
             End Try
         Next
+
+        If myTransform Is Nothing Then
+            MsgBox("Unable to find the Linked Model in the current model", MsgBoxStyle.ApplicationModal + MsgBoxStyle.OkOnly, "Scope Box Copy From Link")
+            Exit Sub
+        End If
 
         Dim CurrentScopeBoxesTransaction As Transaction = New Transaction(MyDoc, "Scope Box Copy From Link")
         CurrentScopeBoxesTransaction.Start()
