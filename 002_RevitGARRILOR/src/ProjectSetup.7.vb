@@ -92,7 +92,7 @@ Partial Public Class ProjectSetup
                         Dim TransformedSheetName As String
 
                         'The Level Number needs to go next after a level letter
-                        TransformedSheetNumber = strSheetNumber.Replace("#", CurrentFlag)
+                        TransformedSheetNumber = If(strSheetNumber, "").Replace("#", CurrentFlag)
 
                         ' The checkbox sets the order; for example template "FLOOR PLAN" on level
                         ' "Level 2" gives "FLOOR PLAN - LEVEL 2" when checked and "LEVEL 2 - FLOOR
@@ -320,7 +320,7 @@ Partial Public Class ProjectSetup
         Dim counter As Integer = 0
         For Each l As Element In levels
 
-            Dim FlagString As String
+            Dim FlagString As String = ""
             Try
                 If InStr(l.Name, "first") Then
                     FlagString = "1"
@@ -347,7 +347,7 @@ Partial Public Class ProjectSetup
                 ' The default flag is the upper-cased level name with "LEVEL" removed and trimmed;
                 ' for example "Level 2" gives "2", "Roof Level" gives "ROOF", and a level named
                 ' just "Level" gives "" and then "X".
-                FlagString = Trim(UCase(l.Name).Replace("LEVEL", ""))
+                If FlagString = "" Then FlagString = Trim(UCase(l.Name).Replace("LEVEL", ""))
                 If FlagString = "" Then FlagString = "X"
             Catch ex As Exception
                 FlagString = "X"

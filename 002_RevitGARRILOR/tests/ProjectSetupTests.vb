@@ -406,4 +406,17 @@ Public Class ProjectSetupTests
         ' The link's base point, 30 east and 40 north of its origin, which sits at (-100, -200) in the host's shared frame.
         Assert.Matches("<u>PSArch.xml</u>[\s\S]*color:red;"">\(-70 , -160 , 0\)", Output)
     End Sub
+
+    <Fact>
+    Public Sub LevelFlagsOfOrdinalAndOtherLevelNames()
+        Dim Output = RunOn(Function(M) M.Replace("name=""Level 1"" elevation", "name=""first floor"" elevation").Replace("name=""Level 2"" elevation", "name=""Roof"" elevation"),
+                           Sub(F)
+                               Find(F, "TabControl1").SelectedIndex = 1
+                               For Each Row As DataGridViewRow In Find(F, "LevelDataGrid").Rows
+                                   Console.WriteLine("Flag of " & Row.Cells(0).Value & ": " & Row.Cells(1).Value)
+                               Next
+                           End Sub)
+        Assert.Contains("Flag of first floor: 1" & Environment.NewLine, Output)
+        Assert.Contains("Flag of Roof: ROOF" & Environment.NewLine, Output)
+    End Sub
 End Class
