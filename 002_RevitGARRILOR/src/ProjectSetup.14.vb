@@ -170,6 +170,11 @@ Partial Public Class ProjectSetup
         If Not e.ColumnIndex < 0 Then selected = ViewsToCreateDataGrid.SelectedCells
     End Sub
 
+    Private Sub ViewsToCreateDataGrid_SelectionChanged(sender As Object, e As EventArgs) Handles ViewsToCreateDataGrid.SelectionChanged
+        ' Keeps the snapshot current when the selection moves by keyboard as well as by mouse.
+        selected = ViewsToCreateDataGrid.SelectedCells
+    End Sub
+
     ''' <summary>
     ''' Copies the value being edited in the current cell to every cell captured in selected,
     ''' turning one edit into a batch edit. It runs only when more than one cell was captured. For
@@ -181,7 +186,7 @@ Partial Public Class ProjectSetup
         Dim currentGridCell As DataGridViewCell
         Dim newValue As String = Nothing
         Try
-            ' If selected is still Nothing because no mouse press has happened yet, the outer Try
+            ' If selected is still Nothing because no selection has been made yet, the outer Try
             ' swallows the exception and nothing is copied.
             If selected.Count > 1 Then
                 grid = CType(sender, DataGridView)

@@ -174,7 +174,7 @@ Partial Public Class ProjectSetup
     ''' </summary>
     Private Sub ManageViewsDataGridView_CurrentCellDirtyStateChanged(sender As Object, e As EventArgs) Handles ManageViewsDataGridView.CurrentCellDirtyStateChanged
         Try
-            ' If no mouse click has stored a selection yet, reading Count fails and the outer Try
+            ' If no selection has been stored yet, reading Count fails and the outer Try
             ' ends the handler without copying anything.
             If selected.Count > 1 Then
                 Dim dgv As DataGridView = CType(sender, DataGridView)

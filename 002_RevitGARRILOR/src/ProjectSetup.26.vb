@@ -67,6 +67,8 @@ Partial Public Class ProjectSetup
     ''' rows 2, 2 and 5 gives "2 Selected Views".
     ''' </summary>
     Private Sub ManageViewsDataGridView_SelectionChanged(sender As Object, e As EventArgs) Handles ManageViewsDataGridView.SelectionChanged
+        ' Also keeps the snapshot for multi-cell edits current when the selection moves by keyboard.
+        selected = ManageViewsDataGridView.SelectedCells
 
         Dim SelectedViews As New List(Of String)
         For Each itm As DataGridViewCell In ManageViewsDataGridView.SelectedCells

@@ -616,6 +616,10 @@ Partial Public Class ProjectSetup
         End If
 
     End Sub
+    Private Sub ViewsPerLevelDataGrid_SelectionChanged(sender As Object, e As EventArgs) Handles ViewsPerLevelDataGrid.SelectionChanged
+        ' Keeps the snapshot current when the selection moves by keyboard as well as by mouse.
+        selected = ViewsPerLevelDataGrid.SelectedCells
+    End Sub
     ''' <summary>
     ''' Single-cell edits rebuild the view list at once; multi-cell edits only set
     ''' NeedsViewsRefreshed, because each copied value raises this event again, and the one rebuild
@@ -626,8 +630,7 @@ Partial Public Class ProjectSetup
             Exit Sub
         End If
 
-        ' With no captured selection, for example a keyboard edit before any click, the edit is
-        ' treated as a single-cell change.
+        ' With no captured selection yet, the edit is treated as a single-cell change.
         If selected Is Nothing Then
             RefreshViewListFromModifiedTemplate()
 

@@ -17,7 +17,7 @@ Partial Public Class ProjectSetup
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Snapshot of the grid's selected cells, taken on mouse down and mouse up.
+    ''' Snapshot of the grid's selected cells, taken on mouse down, mouse up and selection change.
     ''' CurrentCellDirtyStateChanged copies an edit into every cell in it, and CellValueChanged uses
     ''' its size to decide whether to refresh the view list now or later.
     ''' </summary>
@@ -101,6 +101,11 @@ Partial Public Class ProjectSetup
         If Not e.ColumnIndex >= 0 Then Exit Sub
         ' Taken again on release so that a drag selection is captured in full, not only the cell
         ' where the press began.
+        selected = ViewsPerProjectDataGrid.SelectedCells
+    End Sub
+
+    Private Sub ViewsPerProjectDataGrid_SelectionChanged(sender As Object, e As EventArgs) Handles ViewsPerProjectDataGrid.SelectionChanged
+        ' Keeps the snapshot current when the selection moves by keyboard as well as by mouse.
         selected = ViewsPerProjectDataGrid.SelectedCells
     End Sub
 
