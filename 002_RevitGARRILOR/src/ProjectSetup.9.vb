@@ -182,7 +182,7 @@ Partial Public Class ProjectSetup
                         ' the view. When it is 1 and writable, it is set to 0 on the type, the
                         ' view just made is deleted and recreated under that setting, and
                         ' IsMaxView records that the type must be set back to 1 further down.
-                        Dim MaximizedParameter As Parameter = MyDoc.GetElement(NewView.GetTypeId).Parameter(BuiltInParameter.DELAY_BEFORE_SHOWING_NOTE_EDIT_BOX)
+                        Dim MaximizedParameter As Parameter = MyDoc.GetElement(NewView.GetTypeId).Parameter(BuiltInParameter.ASSIGN_TEMPLATE_ON_VIEW_CREATION)
                         If MaximizedParameter IsNot Nothing Then
                             If MaximizedParameter.AsInteger = 1 Then
                                 If MaximizedParameter.IsReadOnly = False Then
@@ -194,6 +194,7 @@ Partial Public Class ProjectSetup
                                     MyDoc.Delete(NewView.Id)
                                     If NewViewsToCreate(i).ViewType = "Drafting" Then
                                         NewView = ViewDrafting.Create(MyDoc, FoundViewFamilyType.Id)
+                                        MaximizedParameter.Set(1)
                                         Try
                                             ' If creating a drafting view, throws error if name already exists
                                             NewView.Name = ViewName
@@ -207,6 +208,7 @@ Partial Public Class ProjectSetup
                                         End Try
                                     Else
                                         NewView = ViewPlan.Create(MyDoc, FoundViewFamilyType.Id, FoundLevel.Id)
+                                        MaximizedParameter.Set(1)
                                         Try
                                             ' If creating a plan view, throws error if name already exists
                                             NewView.Name = ViewName
@@ -280,9 +282,9 @@ Partial Public Class ProjectSetup
                             If CurrentParameter.Definition.Name = "Underlay" Then
                                 Dim ValueBase As New ElementId(-1)
                                 Try
-
-                                Catch ex As Exception
                                     CurrentParameter.Set(ValueBase)
+                                Catch ex As Exception
+
                                 End Try
                             End If
                         Loop
@@ -324,16 +326,16 @@ Partial Public Class ProjectSetup
                                 ' The comparison ignores case, and only the first sheet that
                                 ' matches is used. If no sheet matches, the view is created but
                                 ' never placed.
-                                If CurrentSheetNum.ToLower = PlaceOnSheetNum.ToLower Then
+                                If LCase(CurrentSheetNum) = LCase(PlaceOnSheetNum) Then
                                     'HERE: ACTUALLY PLACE THE VIEW ON THE SHEET
 
                                     'Add title to viewport
                                     If UseTitleOnSheetCheckBox.Checked Then
                                         Try
                                             ' Writes the sheet's name into the view's
-                                            ' detail-number parameter. A failure here only shows a
+                                            ' title-on-sheet parameter. A failure here only shows a
                                             ' message, and the view is still placed on the sheet.
-                                            NewView.Parameter(BuiltInParameter.VIEWPORT_DETAIL_NUMBER).Set(CurrentViewSheet.Name)
+                                            NewView.Parameter(BuiltInParameter.VIEW_DESCRIPTION).Set(CurrentViewSheet.Name)
                                         Catch ex As Exception
                                             MsgBox("Couldn't set title on sheet")
                                         End Try

@@ -419,4 +419,16 @@ Public Class ProjectSetupTests
         Assert.Contains("Flag of first floor: 1" & Environment.NewLine, Output)
         Assert.Contains("Flag of Roof: ROOF" & Environment.NewLine, Output)
     End Sub
+
+    <Fact>
+    Public Sub PlacedViewsTakeTheSheetNameAsTitleOnSheet()
+        Dim Output = Run(Sub(F)
+                             Find(F, "TabControl1").SelectedIndex = 1
+                             Click(F, "BuildSheetListRadioButton", "CreateViewsSheetsButton")
+                             Find(F, "TabControl1").SelectedIndex = 2
+                             Click(F, "LinkViewsListRadioButton", "PlaceViewOnSheetCheckBox", "UseTitleOnSheetCheckBox", "Button9")
+                         End Sub)
+        Assert.DoesNotContain("Couldn't set title on sheet", Output)
+        Assert.Contains("bip=""VIEW_DESCRIPTION"">LEVEL 1 - FLOOR PLAN</param>", Output)
+    End Sub
 End Class

@@ -81,5 +81,6 @@ namespace Autodesk.Revit.DB
         VOLUME_OF_INTEREST_NAME = -1000075,
         WALL_ATTR_ROOM_BOUNDING = -1000076,
         WINDOW_TYPE_ID = -1000077,
+        ASSIGN_TEMPLATE_ON_VIEW_CREATION = -1000078,
     }
 }

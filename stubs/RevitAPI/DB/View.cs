@@ -32,7 +32,7 @@ namespace Autodesk.Revit.DB
         public bool IsInTemporaryViewMode(TemporaryViewMode mode) => Get("tempTemplate") != null;
         public void EnableTemporaryViewPropertiesMode(ElementId viewTemplateId) => Set("tempTemplate", viewTemplateId);
         public bool DisableTemporaryViewMode(TemporaryViewMode mode) { Document?.CheckModifiable(); return Data.Remove("tempTemplate"); }
-        /// <summary>Makes a new view of the type on the level, named after the level (or the given name) made unique as the host does ("Level 1(1)").</summary>
+        /// <summary>Makes a new view of the type on the level, named after the level (or the given name) made unique as the host does ("Level 1(1)"), with the empty "Title on Sheet" every view but a sheet has.</summary>
         internal static T Make<T>(T view, Document doc, ElementId typeId, Level level, string name, ViewType viewType) where T : View
         {
             name = level?.Name ?? name;
@@ -42,6 +42,7 @@ namespace Autodesk.Revit.DB
             view.TypeIdValue = typeId ?? ElementId.InvalidElementId;
             view.LevelId = level?.Id ?? ElementId.InvalidElementId;
             view.Data["viewType"] = viewType.ToString(); view.Data["scale"] = "96";
+            if (!(view is ViewSheet)) view.AddParameter("Title on Sheet", StorageType.String, "", BuiltInParameter.VIEW_DESCRIPTION);
             return view;
         }
         /// <summary>A copy of the view (with its own detailing for WithDetailing); a dependent copy names this view as its primary view.</summary>
