@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' Both entry points open RaytraceElementCopy in the "RaytraceCopyWindows" mode and leave all model
-''' work to that dialog; exceptions it throws are swallowed, so Execute always returns Succeeded.
+''' work to that dialog; if it throws, Execute returns Failed with the error text in message.
 ''' </summary>
 <Transaction(Autodesk.Revit.Attributes.TransactionMode.Manual)>
 <Regeneration(Autodesk.Revit.Attributes.RegenerationOption.Manual)>
@@ -18,6 +18,8 @@ Public Class RaytraceCopyWindows
         Try
             MyCopyDoors.ShowDialog()
         Catch ex As Exception
+            message = ex.Message
+            Return Result.Failed
         End Try
         Return Result.Succeeded
     End Function
@@ -33,6 +35,7 @@ Public Class RaytraceCopyWindows
                 Try
                     MyCopyDoors.ShowDialog()
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "RaytraceCopyWindows")
                 End Try
             Else
                 MessageBox.Show("Revit Call Error", "Revit Call Error")
