@@ -372,6 +372,8 @@ Public Class RaytraceElementCopy
                     Dim MyUIDoc = MyApp.ActiveUIDocument
                     Dim MyDoc = MyUIDoc.Document
                     Dim MyView As View = MyDoc.ActiveView
+                    Dim RoomLink As RevitLinkInstance = Nothing
+                    If doc.IsLinked Then RoomLink = GetRoomLinkInstance(doc)
 
                     For Each MyElement As Autodesk.Revit.DB.Element In ListOfRooms
                         Dim ThisRoom As Autodesk.Revit.DB.Architecture.Room
@@ -386,10 +388,14 @@ Public Class RaytraceElementCopy
 
                         ' Only the room point's X and Y are used, because NewRoomTag takes a plan
                         ' UV position and the view supplies the level.
-                        Dim UVX As UV = New UV(roomlocation.Point.X, roomlocation.Point.Y)
-                        ' The LinkElementId is built from the room id alone, so Revit resolves it
-                        ' as an element of the document the tag is created in.
-                        NewRoomTag = MyDoc.Create.NewRoomTag(New LinkElementId(ThisRoom.Id), UVX, MyView.Id)
+                        Dim RoomPoint As XYZ = roomlocation.Point
+                        If RoomLink IsNot Nothing Then RoomPoint = RoomLink.GetTotalTransform().OfPoint(RoomPoint)
+                        Dim UVX As UV = New UV(RoomPoint.X, RoomPoint.Y)
+                        ' For a linked source the LinkElementId carries the link instance id with the
+                        ' room id; otherwise the room id alone resolves in the document the tag is created in.
+                        Dim RoomLinkId As LinkElementId = New LinkElementId(ThisRoom.Id)
+                        If RoomLink IsNot Nothing Then RoomLinkId = New LinkElementId(RoomLink.Id, ThisRoom.Id)
+                        NewRoomTag = MyDoc.Create.NewRoomTag(RoomLinkId, UVX, MyView.Id)
 
                     Next
 
@@ -487,9 +493,10 @@ Public Class RaytraceElementCopy
         Dim MySearchDirection As Autodesk.Revit.DB.XYZ = SearchDown
 
         ' Each selected element must have a LocationPoint. Line-based elements give Nothing here,
-        ' and the next line then cannot build a start point from it.
+        ' and are left where they are.
         For Each MyElement In SelectedElements
             Dim LocationPt As LocationPoint = TryCast(MyElement.Location, Autodesk.Revit.DB.LocationPoint)
+            If LocationPt Is Nothing Then Continue For
             Dim InsertXYZ As XYZ = New XYZ(LocationPt.Point.X, LocationPt.Point.Y, LocationPt.Point.Z)
             ' GetLinkTransformXYZ returns only the translation of the link instance's transform.
             ' Subtracting it moves the host point into the link's coordinates, and any rotation of
@@ -621,14 +628,16 @@ Public Class RaytraceElementCopy
         For Each MyElement In SelectedElements
             ' As in MoveDown, only elements with a LocationPoint have a start point for the rays.
             Dim LocationPt As LocationPoint = TryCast(MyElement.Location, Autodesk.Revit.DB.LocationPoint)
+            If LocationPt Is Nothing Then Continue For
 
             Dim InsertXYZ As XYZ = New XYZ(LocationPt.Point.X, LocationPt.Point.Y, LocationPt.Point.Z)
             Dim ElementDirection As New XYZ
 
             Dim MyFamInst As Autodesk.Revit.DB.FamilyInstance
             MyFamInst = TryCast(MyElement, Autodesk.Revit.DB.FamilyInstance)
-            ' HandOrientation needs a FamilyInstance, so every selected element has to be one for
-            ' its ray direction to be found.
+            ' HandOrientation needs a FamilyInstance, so selected elements that are not one are
+            ' left where they are.
+            If MyFamInst Is Nothing Then Continue For
             ElementDirection = MyFamInst.HandOrientation
 
             ' Turns the hand vector 90 degrees about Z, (x, y) to (-y, x). Example: hand (1, 0, 0)
@@ -706,6 +715,7 @@ Public Class RaytraceElementCopy
                         LowestDistance = CurrentDistance
                     End If
                 Next
+                If ClosestElement Is Nothing Then Continue For
                 Dim hitElement As Element = MyLinkDoc.GetElement(NearestReferenceDown)
                 ' The Z component is zero, so the element slides in plan onto the wall hit and
                 ' keeps its height.
@@ -846,6 +856,11 @@ Public Class RaytraceElementCopy
             ProcessStarted = False
             GZTransaction.RollBack()
             Exit Sub
+        End If
+
+        If Not ThisWindowType.IsActive Then
+            ThisWindowType.Activate()
+            MyDoc.Regenerate()
         End If
 
         ProgressBar1.Visible = True
@@ -1387,6 +1402,14 @@ Public Class RaytraceElementCopy
             End If
         Next
         Return GZTransform
+    End Function
+
+    Private Function GetRoomLinkInstance(MyLink As Document) As RevitLinkInstance
+        For Each LinkInst As RevitLinkInstance In New FilteredElementCollector(MyDoc).OfClass(GetType(RevitLinkInstance))
+            Dim LinkDoc As Document = LinkInst.GetLinkDocument()
+            If LinkDoc IsNot Nothing AndAlso LinkDoc.PathName = MyLink.PathName Then Return LinkInst
+        Next
+        Return Nothing
     End Function
 
     ''' <summary>
