@@ -6,8 +6,8 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' Both entry points open SelectOpenDocument with the mode string "MoveClosestWall", and that
-''' dialog carries out the work; exceptions from it are swallowed, so Execute reports success
-''' regardless.
+''' dialog carries out the work; Execute reports failure with the exception message if it throws,
+''' and ExecuteCustomToolbox shows that message.
 ''' </summary>
 <Transaction(Autodesk.Revit.Attributes.TransactionMode.Manual)>
 <Regeneration(Autodesk.Revit.Attributes.RegenerationOption.Manual)>
@@ -19,6 +19,8 @@ Public Class RaytraceMoveToClosestWall
         Try
             MyRaytrace.ShowDialog()
         Catch ex As Exception
+            message = ex.Message
+            Return Result.Failed
         End Try
         Return Result.Succeeded
     End Function
@@ -34,6 +36,7 @@ Public Class RaytraceMoveToClosestWall
                 Try
                     MyRaytrace.ShowDialog()
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "RaytraceMoveToClosestWall")
                 End Try
             Else
                 MessageBox.Show("Revit Call Error", "Revit Call Error")
