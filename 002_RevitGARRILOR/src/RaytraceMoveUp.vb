@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' Opens SelectOpenDocument with the mode string "Up", leaving all model work to the dialog;
-''' exceptions from it are swallowed, so Execute always returns Succeeded.
+''' an exception from it is reported through message and Execute returns Failed.
 ''' </summary>
 <Transaction(Autodesk.Revit.Attributes.TransactionMode.Manual)>
 <Regeneration(Autodesk.Revit.Attributes.RegenerationOption.Manual)>
@@ -18,6 +18,8 @@ Public Class RaytraceMoveUp
         Try
             MyRaytrace.ShowDialog()
         Catch ex As Exception
+            message = ex.Message
+            Return Result.Failed
         End Try
         Return Result.Succeeded
     End Function
@@ -32,6 +34,7 @@ Public Class RaytraceMoveUp
                 Try
                     MyRaytrace.ShowDialog()
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "RaytraceMoveUp")
                 End Try
             Else
                 MessageBox.Show("Revit Call Error", "Revit Call Error")

@@ -603,6 +603,7 @@ Public Class UpdateRaytraceMoveUp
             args2(2) = elements
             Dim result2 As Result = objInstance.GetType().InvokeMember("Execute", Reflection.BindingFlags.InvokeMethod,
                                                                 Nothing, objInstance, args2)
+            message = CStr(args2(1))
 
             Execute = result2
 
