@@ -96,6 +96,11 @@ Public Class RefreshKeynoteDB
             End If
         End If
         '
+        If Not File.Exists(FileH) Then
+            message = "Unable to find " & FileH
+            MsgBox(message, MsgBoxStyle.ApplicationModal, "Refresh Keynotes")
+            Return Result.Failed
+        End If
         Dim RetVal = Shell(FileH, AppWinStyle.MaximizedFocus)
         '
         Return Result.Succeeded
