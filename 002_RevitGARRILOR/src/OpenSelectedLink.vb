@@ -74,14 +74,14 @@ Public Class OpenSelectedLink : Implements IExternalCommand
                 ' Get some properties of the ExternalFileReference. All have the same properties
                 Dim myType As ExternalFileReferenceType = ref_.ExternalFileReferenceType
                 Dim modelPath As ModelPath = ref_.GetAbsolutePath()
-                ' Converts the stored path into the plain text form shown to users, so that a
-                ' substring test can work on it.
+                ' Converts the stored path into the plain text form shown to users, so that its
+                ' file name can be compared.
                 Dim userVisiblePath As String = ModelPathUtils.ConvertModelPathToUserVisiblePath(modelPath)
 
-                ' A reference matches when its path contains the selected element's category name.
+                ' A reference matches when its file name equals the selected element's category name.
                 ' For example, category "Site.dwg" matches the path "C:\Cad\Site.dwg". The first
                 ' match wins.
-                If InStr(userVisiblePath, IThing.Category.Name) Then
+                If String.Equals(System.IO.Path.GetFileName(userVisiblePath), IThing.Category.Name, StringComparison.OrdinalIgnoreCase) Then
                     vMatchedPath = userVisiblePath
                     Exit For
                 End If

@@ -74,10 +74,10 @@ Public Class ReloadCADLink : Implements IExternalCommand
                 Dim modelPath As ModelPath = ref_.GetAbsolutePath()
                 Dim userVisiblePath As String = ModelPathUtils.ConvertModelPathToUserVisiblePath(modelPath)
 
-                ' Matches when the selected element's category name appears in the reference's
-                ' user-visible path. For example, category "Site.dwg" matches "C:\Cad\Site.dwg".
+                ' Matches when the selected element's category name equals the file name of the
+                ' reference's user-visible path. For example, category "Site.dwg" matches "C:\Cad\Site.dwg".
                 ' The first match ends the search.
-                If InStr(userVisiblePath, IThing.Category.Name) Then
+                If String.Equals(System.IO.Path.GetFileName(userVisiblePath), IThing.Category.Name, StringComparison.OrdinalIgnoreCase) Then
                     ' we found the matching CAD link
                     Dim LinkedElement As Element = Currentdoc.GetElement(vElementId)
 
@@ -90,14 +90,19 @@ Public Class ReloadCADLink : Implements IExternalCommand
                         ' Link".
                         Dim vReloadTransaction As New Transaction(Currentdoc, "Reload Link")
                         vReloadTransaction.Start()
-                        LinkedCadType.Reload()
-                        vReloadTransaction.Commit()
+                        Dim vLoadResult As LinkLoadResult = LinkedCadType.Reload()
+                        If Not LinkLoadResult.IsCodeSuccess(vLoadResult.LoadResult) Then
+                            vReloadTransaction.RollBack()
+                            MsgBox("Could not reload link.", MsgBoxStyle.ApplicationModal, "Reload Link")
+                        Else
+                            vReloadTransaction.Commit()
 
-                        MsgBox("Done Reloading Link.", MsgBoxStyle.ApplicationModal, "Reload Link")
+                            MsgBox("Done Reloading Link.", MsgBoxStyle.ApplicationModal, "Reload Link")
+                        End If
                     End If
 
                     ' A path is recorded on any match, so the "Could not find link" message
-                    ' appears only when no reference path contains the category name.
+                    ' appears only when no reference file name equals the category name.
                     vMatchedPath = userVisiblePath
                     Exit For
                 End If

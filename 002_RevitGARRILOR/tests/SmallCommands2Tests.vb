@@ -164,8 +164,27 @@ Public Class SmallCommands2Tests
 
     <Fact>
     Public Sub ReloadCADLinkReloadsTheLinkOfTheSelectedImport()
+        IO.File.WriteAllText(Path.Combine(Path.GetTempPath(), "Site.dwg"), "")
         Dim file = Model("Links.xml")
         Assert.Contains("[Reload Link] Done Reloading Link.", RunHost(file, "Reload CAD Link"))
         Assert.Contains("reloaded=", IO.File.ReadAllText(file))
+    End Sub
+
+    ''' <summary>A link whose file name only ends in the import's name is left alone; a link whose file is gone is not
+    ''' reported reloaded.</summary>
+    <Fact>
+    Public Sub ReloadCADLinkReloadsOnlyTheLinkOfThatFileAndSaysWhenItCannot()
+        Dim dwg = Path.Combine(Path.GetTempPath(), "Site.dwg")
+        IO.File.WriteAllText(Path.Combine(Path.GetTempPath(), "OldSite.dwg"), "")
+        IO.File.WriteAllText(dwg, "")
+        Dim twoLinks = {"<element id=""80""", "<element id=""79"" class=""CADLinkType"" name=""OldSite.dwg"" file=""OldSite.dwg"" /><element id=""80"""}
+        Dim file = Model("Links.xml", twoLinks)
+        RunHost(file, "Reload CAD Link")
+        Assert.Matches("id=""80""[^>]*reloaded=", IO.File.ReadAllText(file))
+        Assert.DoesNotMatch("id=""79""[^>]*reloaded=", IO.File.ReadAllText(file))
+        IO.File.Delete(dwg)
+        file = Model("Links.xml", twoLinks)
+        Assert.Contains("[Reload Link] Could not reload link.", RunHost(file, "Reload CAD Link"))
+        Assert.DoesNotContain("reloaded=", IO.File.ReadAllText(file))
     End Sub
 End Class
