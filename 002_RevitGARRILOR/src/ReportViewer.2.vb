@@ -929,8 +929,8 @@ Partial Public Class ReportViewer
         CountCheck = False
 
         ' For each piece of equipment, reads its feeding circuit's LoadName and lists the
-        ' equipment when that text does not contain the element's Name, compared in lower case.
-        ' For example, Name "LP-1A" with load name "PANEL lp-1a" matches, while load name "LP-1"
+        ' equipment when that text does not contain its panel name, compared in lower case.
+        ' For example, panel name "LP-1A" with load name "PANEL lp-1a" matches, while load name "LP-1"
         ' does not contain "lp-1a" and is listed. Equipment with no feeding circuit produces no
         ' row.
         For Each ELED As Element In TermXReturnList
@@ -946,13 +946,12 @@ Partial Public Class ReportViewer
                             If Sys.BaseEquipment IsNot Nothing Then
                                 If Sys.BaseEquipment.Id <> FI.Id Then
                                     Dim LoadNameStr As String = Sys.LoadName
+                                    Dim EquipmentMark As String = GenTools.GetParameterOrPropertyValue(ELED, PanelNameLabel, MyDoc, "Either", MyDoc)
                                     ' If LoadName is Nothing, ToLower throws. The Catch then
                                     ' swallows the error and the loop moves on to the next system.
-                                    If LoadNameStr.ToLower.Contains(FI.Name.ToLower) <> True Then
-                                        ' The Name column uses the panel-name parameter, while the
-                                        ' Contains test above uses the element's Name. The two can
-                                        ' differ in the report.
-                                        Dim EquipmentMark As String = GenTools.GetParameterOrPropertyValue(ELED, PanelNameLabel, MyDoc, "Either", MyDoc)
+                                    If LoadNameStr.ToLower.Contains(("" & EquipmentMark).ToLower) <> True Then
+                                        ' The Name column shows the same panel name that the
+                                        ' Contains test above uses.
                                         Dim CircuitLoadName As String = LoadNameStr
                                         Dim PanelName As String = Sys.PanelName
                                         Dim CircuitNumber As String = Sys.CircuitNumber
