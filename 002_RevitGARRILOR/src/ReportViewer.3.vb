@@ -38,7 +38,7 @@ Partial Public Class ReportViewer
     ''' </summary>
     Private Sub CheckBoxHideNonIssues_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxHideNonIssues.CheckedChanged
 
-        If DoneInitializing = True Then
+        If DoneInitializing = True AndAlso ListOFIssueStrings.Count > 0 Then
             StringToWrite = ""
             For Each IssueStringPair As IssueStringPair In ListOFIssueStrings
                 If IssueStringPair.HasIssues = True Or CheckBoxHideNonIssues.Checked = False Then
