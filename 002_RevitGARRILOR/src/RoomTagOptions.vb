@@ -8,13 +8,13 @@ Imports System.ComponentModel
 Public Class RoomTagOptions
 
     ''' <summary>
-    ''' Starts False, so the dialog reports not cancelled unless the Cancel button handler has run.
+    ''' Starts True, so the dialog reports cancelled unless the OK button handler has run.
     ''' </summary>
-    Dim StatusCancelVariable As Boolean = False
+    Dim StatusCancelVariable As Boolean = True
     Dim UseHostRoomsVariable As Boolean = False
     Dim PurgeExistingTagsVariable As Boolean = False
     ''' <summary>
-    ''' Holds the room tag combo text captured on OK and stays empty until then.
+    ''' Holds the visible tag combo text captured on OK and stays empty until then.
     ''' </summary>
     Dim RoomTagFamilyAndTypeVariable As String = ""
 
@@ -33,7 +33,7 @@ Public Class RoomTagOptions
     End Property
 
     ''' <summary>
-    ''' Only the Cancel button sets this True, and OK resets it to False.
+    ''' Starts True and stays True unless OK resets it to False.
     ''' </summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Property StatusCancel() As Boolean
@@ -77,7 +77,11 @@ Public Class RoomTagOptions
         UseHostRoomsVariable = TagHostRoomsRadioButton.Checked
         ' Takes the combo's Text, so an entry typed into the box that is not in the list is passed
         ' on as well.
-        RoomTagFamilyAndTypeVariable = RoomTagTypeComboBox.Text
+        If TagHostSpacesRadioButton.Checked Then
+            RoomTagFamilyAndTypeVariable = SpaceTagTypeComboBox.Text
+        Else
+            RoomTagFamilyAndTypeVariable = RoomTagTypeComboBox.Text
+        End If
         Me.Close()
     End Sub
 

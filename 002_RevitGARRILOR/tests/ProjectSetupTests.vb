@@ -431,4 +431,24 @@ Public Class ProjectSetupTests
         Assert.DoesNotContain("Couldn't set title on sheet", Output)
         Assert.Contains("bip=""VIEW_DESCRIPTION"">LEVEL 1 - FLOOR PLAN</param>", Output)
     End Sub
+
+    <Fact>
+    Public Sub TagRoomsClosedWithoutOKTagsNothing()
+        GetType(Revit.GARRILOR.ProjectSetup).Assembly.GetName()
+        Dim Model = CopyModels("ProjectSetup.xml", "PSArch.xml")
+        File.WriteAllText(Model, File.ReadAllText(Model).Replace("</model>", "<element id=""90"" class=""Family"" category=""OST_RoomTags"" name=""Room Tag"" /><element id=""91"" class=""FamilySymbol"" category=""OST_RoomTags"" name=""Standard"" familyName=""Room Tag"" /></model>"))
+        Dim Output = Drive(Model, "Project Setup",
+                           Sub(F)
+                               Find(F, "TabControl1").SelectedIndex = 4
+                               Dim Grid As DataGridView = Find(F, "ManageViewsDataGridView")
+                               Grid.CurrentCell = Grid.Rows(0).Cells(0)
+                               Click(F, "ManageViewsTagRoomsButton")
+                           End Sub,
+                           Sub(D)
+                               Console.WriteLine("Closing " & D.Text)
+                               D.Close()
+                           End Sub)
+        Assert.Contains("Closing Room/Space Tag Options", Output)
+        Assert.DoesNotContain("RoomTag", Output)
+    End Sub
 End Class
