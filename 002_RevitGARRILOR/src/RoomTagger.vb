@@ -15,11 +15,12 @@ Public Class RoomTagger : Implements IExternalCommand
         ' actual work.
         Dim SelectOpenDocForm As New SelectOpenDocument(revit, "RoomTag")
         Try
-            ' The dialog is modal. Any exception it raises is discarded, and the command reports
-            ' Succeeded either way.
+            ' The dialog is modal. Any exception it raises is passed back to Revit through the
+            ' message, and the command reports Failed.
             SelectOpenDocForm.ShowDialog()
         Catch ex As Exception
-
+            message = ex.Message
+            Return Result.Failed
         End Try
 
         Return Result.Succeeded
