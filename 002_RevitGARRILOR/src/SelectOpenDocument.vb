@@ -212,6 +212,7 @@ Public Class SelectOpenDocument
                     ' Tags go into the view open in the active document, not into a view of the
                     ' picked document.
                     Dim ActView As Autodesk.Revit.DB.View = uidoc.Document.ActiveView
+                    Dim LinkInst As Autodesk.Revit.DB.RevitLinkInstance = GetLinkInstanceForDocument(item)
                     ' Iterate through the rooms and tag each one in the active view
                     For Each room As Autodesk.Revit.DB.Element In Elements
                         Dim loadedRoom As Autodesk.Revit.DB.Architecture.Room = TryCast(room, Autodesk.Revit.DB.Architecture.Room)
@@ -221,11 +222,17 @@ Public Class SelectOpenDocument
                             Continue For
                         End If
 
+                        Dim RoomPoint As Autodesk.Revit.DB.XYZ = roomLoc.Point
+                        Dim RoomLinkId As New Autodesk.Revit.DB.LinkElementId(loadedRoom.Id)
+                        If LinkInst IsNot Nothing Then
+                            RoomPoint = LinkInst.GetTransform().OfPoint(RoomPoint)
+                            RoomLinkId = New Autodesk.Revit.DB.LinkElementId(LinkInst.Id, loadedRoom.Id)
+                        End If
                         ' Only X and Y of the room point are used for the tag position.
-                        Dim uv As New Autodesk.Revit.DB.UV(roomLoc.Point.X, roomLoc.Point.Y)
-                        ' The room's id is wrapped in a LinkElementId built from that id alone,
-                        ' and the tag is placed in the active view by its id.
-                        Dim roomTag1 As Autodesk.Revit.DB.Architecture.RoomTag = uidoc.Document.Create.NewRoomTag(New Autodesk.Revit.DB.LinkElementId(loadedRoom.Id), uv, ActView.Id)
+                        Dim uv As New Autodesk.Revit.DB.UV(RoomPoint.X, RoomPoint.Y)
+                        ' The room's id is wrapped in a LinkElementId, with the link instance id
+                        ' when the room is in a link, and the tag is placed in the active view by its id.
+                        Dim roomTag1 As Autodesk.Revit.DB.Architecture.RoomTag = uidoc.Document.Create.NewRoomTag(RoomLinkId, uv, ActView.Id)
                     Next
                     ' Stops after the first document whose file name matches.
                     Exit For
@@ -783,6 +790,9 @@ Public Class SelectOpenDocument
                             End If
                         End If
                     Next
+                    If myBestElement Is Nothing Then
+                        GoTo NextElement
+                    End If
                     Dim HostElement As Autodesk.Revit.DB.Element = MyDoc.GetElement(firstReference)
                     Dim NewSlopeVector As New Autodesk.Revit.DB.XYZ(TargetPoint.X - MyLocationPoint.X, TargetPoint.Y - MyLocationPoint.Y, 0)
                     Dim HostFace As Autodesk.Revit.DB.PlanarFace = Nothing
@@ -1151,6 +1161,16 @@ NextElement:
             End If
         Next
         Return PointTransformNew
+    End Function
+    Private Function GetLinkInstanceForDocument(ByVal MyLink As Autodesk.Revit.DB.Document) As Autodesk.Revit.DB.RevitLinkInstance
+        Dim LinkCollector As New Autodesk.Revit.DB.FilteredElementCollector(MyDoc)
+        For Each LinkItem As Autodesk.Revit.DB.Element In LinkCollector.OfClass(GetType(Autodesk.Revit.DB.RevitLinkInstance)).ToElements()
+            Dim LinkInst As Autodesk.Revit.DB.RevitLinkInstance = TryCast(LinkItem, Autodesk.Revit.DB.RevitLinkInstance)
+            If LinkInst IsNot Nothing AndAlso LinkInst.GetLinkDocument() IsNot Nothing AndAlso LinkInst.GetLinkDocument().Equals(MyLink) Then
+                Return LinkInst
+            End If
+        Next
+        Return Nothing
     End Function
 #End Region
 

@@ -187,4 +187,15 @@ Public Class SmallCommands2Tests
         Assert.Contains("[Reload Link] Could not reload link.", RunHost(file, "Reload CAD Link"))
         Assert.DoesNotContain("reloaded=", IO.File.ReadAllText(file))
     End Sub
+
+    ''' <summary>Room Tagger on the rooms of a linked model: each tag names the room through the link instance.</summary>
+    <Fact>
+    Public Sub RoomTaggerTagsTheLinkedRoomsThroughTheirLink()
+        Dim file = CopyModels("Tower.rvt", "Arch.rvt")
+        Drive(file, "Room Tagger", Sub(F)
+                                       CType(F.Controls.Find("DocumentListBox", True)(0), ListBox).SelectedItem = "Arch.rvt"
+                                       Click(F, "SelectDocButton")
+                                   End Sub)
+        Assert.Matches("class=""Architecture.RoomTag""[^>]* room=""40"" link=""91""", IO.File.ReadAllText(file))
+    End Sub
 End Class
