@@ -404,9 +404,23 @@ Public Class SelectOpenDocumentForSpaces
                             newSpace.LimitOffset = targetSpace.LimitOffset
                             newSpace.ReturnAirflow = targetSpace.ReturnAirflow
                             newSpace.SpaceType = targetSpace.SpaceType
-                            ' Unlike in the room path, the upper limit is assigned straight from
-                            ' the source space and is not matched by elevation.
-                            newSpace.UpperLimit = targetSpace.UpperLimit
+                            ' As in the room path, the upper limit is matched by elevation to a
+                            ' level in the active model.
+                            firstLevelElevation = -1
+                            Dim upperLevel As Autodesk.Revit.DB.Level = Nothing
+                            If targetSpace.UpperLimit IsNot Nothing Then
+                                For Each thisLevel As Element In SpaceElementSet
+                                    Dim levelToCheck As Level = TryCast(thisLevel, Level)
+                                    Dim checkElevation = Math.Abs(levelToCheck.Elevation - (targetSpace.UpperLimit.ProjectElevation + MyLinkedTransform.Z))
+                                    If firstLevelElevation = -1 Or checkElevation < firstLevelElevation Then
+                                        upperLevel = levelToCheck
+                                        firstLevelElevation = checkElevation
+                                    End If
+                                Next
+                            End If
+                            If upperLevel IsNot Nothing Then
+                                newSpace.UpperLimit = upperLevel
+                            End If
                             newSpace.WallReflectance = targetSpace.WallReflectance
                             ' The unit settings are copied before the values that follow them.
                             newSpace.LightingLoadUnit = targetSpace.LightingLoadUnit

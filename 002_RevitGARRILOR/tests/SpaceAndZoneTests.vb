@@ -116,4 +116,14 @@ Public Class SpaceAndZoneTests
         Assert.Matches("<param name=""Energy Level ID"" storage=""String"" guid=""[^""]+"">L01</param>", Output)
         Assert.Contains("number=""L01A03""", Output)
     End Sub
+
+    <Fact>
+    Public Sub SpacesFromTheLinkedSpacesTakeTheUpperLevelOfThisModel()
+        Dim Model = CopyModels("Spaces.xml", "SpacesArch.xml")
+        ' The linked model's upper level has an id of its own.
+        File.WriteAllText(Path.Combine(Path.GetDirectoryName(Model), "SpacesArch.xml"), "<model title=""SpacesArch""><element id=""10"" class=""Level"" category=""OST_Levels"" name=""Level 1"" elevation=""0"" /><element id=""15"" class=""Level"" category=""OST_Levels"" name=""Level 2"" elevation=""12"" />" &
+                          "<element id=""40"" class=""Mechanical.Space"" category=""OST_MEPSpaces"" name=""Office 101"" level=""10"" number=""101"" upperLimit=""15""><point xyz=""30,10,0"" /></element></model>")
+        Dim Output = Drive(Model, "Space and Zone Tools", Sub(F) Click(F, "CopyArchitectRoomsRadio", "CreateSpacesButton"), Sub(D) Click(D, "SpaceRadioButton", "SelectDocButton")) & File.ReadAllText(Model)
+        Assert.Matches("name=""Office"" level=""10"" number=""101""[^>]* upperLimit=""11""", Output)
+    End Sub
 End Class
