@@ -35,13 +35,20 @@ Public Class SetRevitIniValues
             ' The local settings file is under the user's roaming application data folder. Both
             ' writes below go to this same file, one after the other.
             vRevitProgramDataFolderPath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) _
-                & "\Autodesk\Revit\Autodesk Revit 2027\Revit.ini"
+                & "\Autodesk\Revit\Autodesk Revit " & revit.Application.Application.VersionNumber & "\Revit.ini"
 
-            WriteValueToRevitIni(vRevitProgramDataFolderPath, "ImportLineweightsNameDWG", ImportLineweightsNameDWG)
+            Dim iniWritten As Boolean = True
+            If ImportLineweightsNameDWG <> "" Then
+                iniWritten = WriteValueToRevitIni(vRevitProgramDataFolderPath, "ImportLineweightsNameDWG", ImportLineweightsNameDWG)
+            End If
             ' Writes a fixed value rather than one read from the shared file.
-            WriteValueToRevitIni(vRevitProgramDataFolderPath, "WorksharingDisplayFrequency", "61")
+            iniWritten = WriteValueToRevitIni(vRevitProgramDataFolderPath, "WorksharingDisplayFrequency", "61") AndAlso iniWritten
 
-            MsgBox("Done modifying the Revit.ini files.  Please close Revit and re-open to have the changes take affect in the interface.")
+            If iniWritten Then
+                MsgBox("Done modifying the Revit.ini files.  Please close Revit and re-open to have the changes take affect in the interface.")
+            Else
+                MsgBox("The Revit.ini file was not found at " & vRevitProgramDataFolderPath & ".  No changes were made.")
+            End If
 
 
         End If

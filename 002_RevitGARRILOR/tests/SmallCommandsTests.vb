@@ -105,6 +105,20 @@ Public Class SmallCommandsTests
         Assert.Equal({"[Directories]", "ImportLineweightsNameDWG=\\server\dwg.txt", "WorksharingDisplayFrequency=61"}, File.ReadAllLines(ini))
     End Sub
 
+    ''' <summary>A network file that names no lineweights file leaves the user's own setting as it is.</summary>
+    <Fact>
+    Public Sub RevitIniValuesKeepsTheLocalLineweightsFileTheNetworkDoesNotName()
+        Dim network = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(network)
+        File.WriteAllLines(Settings(), {"[2027AddinsNetworkPath]=" & network})
+        File.WriteAllLines(network & "Revit ini Values.ini", {"LookupTableLocation=\\server\lookup"})
+        Dim ini = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Autodesk/Revit/Autodesk Revit 2027/Revit.ini")
+        Directory.CreateDirectory(Path.GetDirectoryName(ini))
+        File.WriteAllLines(ini, {"[Directories]", "ImportLineweightsNameDWG=old.txt"})
+        RunAnswering(Electrical(), "Revit Ini Values", "OK")
+        Assert.Equal({"[Directories]", "ImportLineweightsNameDWG=old.txt", "WorksharingDisplayFrequency=61"}, File.ReadAllLines(ini))
+    End Sub
+
     <Fact>
     Public Sub FamilyLoadOpensTheNetworkFamilyFolder()
         File.WriteAllLines(Settings(), {"[FamiliesNetworkPath1]=" & Path.GetTempPath()})
