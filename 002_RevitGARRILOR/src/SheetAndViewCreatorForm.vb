@@ -51,7 +51,7 @@ Public Class SheetAndViewCreatorForm
     Dim mExcelWorksheet As Excel.Worksheet
     ''' <summary>
     ''' Filled by the reader from columns K and L and grown one slot per row with ReDim Preserve;
-    ''' the arrays are fields, so they keep their contents between runs.
+    ''' each read starts them empty, so no rows of an earlier run are kept.
     ''' </summary>
     Dim NewSheetsToCreate() As SheetInfoToCreate
     Dim NewViewsToCreate() As ViewInfoToCreate
@@ -202,12 +202,14 @@ Public Class SheetAndViewCreatorForm
                 End If
 
                 'Read the sheates and assign them to sheet array values
+                ReDim NewSheetsToCreate(-1)
+                ReDim NewViewsToCreate(-1)
                 Try
                     ' Cells are read through the worksheet's late-bound default member. An empty
                     ' cell compares equal to "" in VB, so the loop stops at the first blank K
                     ' cell. Example: K5 and K6 filled and K7 blank give two entries at indexes 0
                     ' and 1.
-                    Do Until mExcelWorksheet("K" & SheetCount + StartRowNumber).Value = ""
+                    Do Until CStr(mExcelWorksheet("K" & SheetCount + StartRowNumber).Value) = ""
                         ReDim Preserve NewSheetsToCreate(SheetCount)
                         NewSheetsToCreate(SheetCount).Number = mExcelWorksheet("K" & SheetCount + StartRowNumber).Value
                         NewSheetsToCreate(SheetCount).Name = mExcelWorksheet("L" & SheetCount + StartRowNumber).Value
@@ -255,8 +257,7 @@ Public Class SheetAndViewCreatorForm
                 If CreateSheetsCheckBox.Checked And CreateOnlyViews = False Then
                     ' Show progress bars for the process
                     ViewSheetProgressLabel.Text = "Creating Sheets ..."
-                    ' One progress step per sheet row. If no list was ever read the array is
-                    ' Nothing, Length throws, and the outer Catch shows the message.
+                    ' One progress step per sheet row.
                     ViewSheetProgressBar.Maximum = NewSheetsToCreate.Length
 
                     For SheetCount = 0 To NewSheetsToCreate.Length - 1
@@ -930,9 +931,10 @@ Public Class SheetAndViewCreatorForm
             Dim excelrange As Excel.Range = Nothing
 
             ' Loop through worksheets
+            mExcelWorksheet = Nothing
             For Each Worksheet As Excel.Worksheet In mExcelWorkbook.Worksheets
-                ' The list tab is the worksheet named "Sheet1"; the following Nothing check only
-                ' applies when nothing has set the field yet.
+                ' The list tab is the worksheet named "Sheet1"; the following Nothing check takes
+                ' the first worksheet when no tab has that name.
                 If Worksheet.Name = "Sheet1" Then mExcelWorksheet = Worksheet
             Next Worksheet
 
@@ -1010,7 +1012,7 @@ Public Class SheetAndViewCreatorForm
                 ' Fixed sheets are copied first, S to K and T to L, until the first blank S cell.
                 ' SheetCountNumber keeps running, so the per-level rows below follow straight
                 ' after them.
-                Do Until DataSheet.Range("S" & LevelCount + SheetCount).Value = ""
+                Do Until CStr(DataSheet.Range("S" & LevelCount + SheetCount).Value) = ""
                     mExcelWorksheet.Range("K" & SheetCountNumber + StartRowNumber).Value = DataSheet.Range("S" & LevelCount + SheetCount).Value
                     mExcelWorksheet.Range("L" & SheetCountNumber + StartRowNumber).Value = DataSheet.Range("T" & LevelCount + SheetCount).Value
                     SheetCountNumber = SheetCountNumber + 1
