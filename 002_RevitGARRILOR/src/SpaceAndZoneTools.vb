@@ -25,6 +25,8 @@ Public Class SpaceAndZoneTools
 			SZForm.ShowDialog()
 		Catch ex As Exception
 			MsgBox("Load Cancelled. " & ex.Message)
+		Finally
+			SZForm.Dispose()
 		End Try
 		Return Result.Succeeded
 
@@ -41,6 +43,8 @@ Public Class SpaceAndZoneTools
 					SZForm.ShowDialog()
 				Catch ex As Exception
 					MsgBox("Load Cancelled. " & ex.Message)
+				Finally
+					SZForm.Dispose()
 				End Try
 			Else
 				MessageBox.Show("Revit Call Error", "Revit Call Error")
