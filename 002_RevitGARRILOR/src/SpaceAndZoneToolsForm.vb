@@ -399,7 +399,7 @@ Partial Public Class SpaceAndZoneToolsForm
                                     End Try
                                 Case StorageType.ElementId
                                     Try
-                                        currentParameter.Set(CInt(ParamValueToSet))
+                                        currentParameter.Set(New ElementId(CLng(ParamValueToSet)))
                                     Catch ex As Exception
                                         MsgBox("Could not set selected parameter.  It may be protected (grayed out) or of a different input type.  '" & currentParameter.Definition.Name & "' expected input type is an ElementId.", MsgBoxStyle.ApplicationModal, "Parameter Setting Error")
                                         MyTransaction.RollBack()
@@ -448,7 +448,7 @@ Partial Public Class SpaceAndZoneToolsForm
                                     End Try
                                 Case StorageType.ElementId
                                     Try
-                                        currentParameter.Set(CInt(ParamValueToSet))
+                                        currentParameter.Set(New ElementId(CLng(ParamValueToSet)))
                                     Catch ex As Exception
                                         MsgBox("Could not set selected parameter.  It may be protected (grayed out) or of a different input type.  '" & currentParameter.Definition.Name & "' expected input type is ElementId.", MsgBoxStyle.ApplicationModal, "Parameter Setting Error")
                                         MyTransaction.RollBack()
@@ -508,7 +508,7 @@ Partial Public Class SpaceAndZoneToolsForm
                                 End Try
                             Case StorageType.ElementId
                                 Try
-                                    currentParameter.Set(CInt(ParamValueToSet))
+                                    currentParameter.Set(New ElementId(CLng(ParamValueToSet)))
                                 Catch ex As Exception
                                     MsgBox("Could not set selected parameter.  It may be protected (grayed out) or of a different input type.  '" & currentParameter.Definition.Name & "' expected input type is ElementId.", MsgBoxStyle.ApplicationModal, "Parameter Setting Error")
                                     MyTransaction.RollBack()
@@ -554,7 +554,7 @@ Partial Public Class SpaceAndZoneToolsForm
                                 End Try
                             Case StorageType.ElementId
                                 Try
-                                    currentParameter.Set(CInt(ParamValueToSet))
+                                    currentParameter.Set(New ElementId(CLng(ParamValueToSet)))
                                 Catch ex As Exception
                                     MsgBox("Could not set selected parameter.  It may be protected (grayed out) or of a different input type.  '" & currentParameter.Definition.Name & "' expected input type is ElementId.", MsgBoxStyle.ApplicationModal, "Parameter Setting Error")
                                     MyTransaction.RollBack()
@@ -633,7 +633,12 @@ Partial Public Class SpaceAndZoneToolsForm
 
         MyPhaseParam = MyDoc.ActiveView.Parameter(BuiltInParameter.VIEW_PHASE)
         ' Unlike the zone handler, there is no fallback here. A view without a phase parameter
-        ' makes this line throw, and the open transaction is left uncommitted.
+        ' rolls back the open transaction, including any purge, and ends the handler.
+        If MyPhaseParam Is Nothing Then
+            MyTransaction.RollBack()
+            MsgBox("The active view has no phase. Open a plan view and try again.", MsgBoxStyle.ApplicationModal, "Space and Zone Tools")
+            Exit Sub
+        End If
         MyPhase = MyDoc.GetElement(MyPhaseParam.AsElementId())
 
         If SpacesAutoCreateRadioButton.Checked Then
@@ -803,7 +808,8 @@ Partial Public Class SpaceAndZoneToolsForm
         Dim CurrentFile As String = ActiveApp.SharedParametersFilename
         ' GetTempFileName makes a unique empty file. Appending ".txt" gives a different path,
         ' which File.Create then makes as an empty file for Revit to use.
-        Dim TempFileName As String = System.IO.Path.GetTempFileName() & ".txt"
+        Dim BaseTempFileName As String = System.IO.Path.GetTempFileName()
+        Dim TempFileName As String = BaseTempFileName & ".txt"
         Using File.Create(TempFileName)
         End Using
         ' While this path is set, GetOrCreateSharedParamsFile opens the temp file, and the group
@@ -815,9 +821,10 @@ Partial Public Class SpaceAndZoneToolsForm
 
         'Set the original shared parameter file back in the project
         ActiveApp.SharedParametersFilename = CurrentFile
-        ' The user's shared parameter path is restored before the temp file is deleted. The
-        ' binding already made in the document stays after the file is gone.
+        ' The user's shared parameter path is restored before the temp files are deleted. The
+        ' binding already made in the document stays after the files are gone.
         System.IO.File.Delete(TempFileName)
+        System.IO.File.Delete(BaseTempFileName)
 
     End Sub
 
@@ -1055,6 +1062,7 @@ Partial Public Class SpaceAndZoneToolsForm
             ' that method rolls back this handler's transaction, so no level ID from this run is
             ' kept.
             WriteElementParameters(MyDoc.GetElement(MyElement.Id), "Instance", True, LevelIDNewString, LevelIDValue, MyTransaction)
+            If MyTransaction.GetStatus() <> TransactionStatus.Started Then Exit Sub
         Next
 
         MyTransaction.Commit()
@@ -1095,6 +1103,7 @@ Partial Public Class SpaceAndZoneToolsForm
             ' The name is written through the zone's "Name" parameter with an exact match, so
             ' parameters that merely contain "Name" are not touched.
             WriteElementParameters(MyDoc.GetElement(ZoneSpace.Id), "Instance", True, ParamName, NewZoneName, MyTransaction)
+            If MyTransaction.GetStatus() <> TransactionStatus.Started Then Exit Sub
         Next
 
         MyTransaction.Commit()

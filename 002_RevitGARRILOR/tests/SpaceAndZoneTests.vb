@@ -118,6 +118,15 @@ Public Class SpaceAndZoneTests
     End Sub
 
     <Fact>
+    Public Sub SpacesPerLevelFromAViewWithoutPhaseKeepTheSpaces()
+        Dim Model = CopyModels("Spaces.xml", "SpacesArch.xml")
+        File.WriteAllText(Model, File.ReadAllText(Model).Replace("activeView=""20""", "activeView=""21""").Replace("</model>", "<element id=""21"" class=""ViewSheet"" category=""OST_Sheets"" name=""Cover"" /></model>"))
+        Dim Output = Drive(Model, "Space and Zone Tools", Sub(F) Click(F, "PurgeSpacesCheckBox", "SpacesAutoCreateRadioButton", "CreateSpacesButton"))
+        Assert.Contains("[Space and Zone Tools] The active view has no phase.", Output)
+        Assert.DoesNotContain("deleted 80", Output)
+    End Sub
+
+    <Fact>
     Public Sub SpacesFromTheLinkedSpacesTakeTheUpperLevelOfThisModel()
         Dim Model = CopyModels("Spaces.xml", "SpacesArch.xml")
         ' The linked model's upper level has an id of its own.
