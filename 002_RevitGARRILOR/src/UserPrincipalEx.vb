@@ -13,6 +13,7 @@ Public Class UserPrincipalEx
     End Sub
     Public Sub New(context As PrincipalContext, samAccountName As String)
         MyBase.New(context)
+        Me.SamAccountName = samAccountName
     End Sub
 
     ' Найдём нашего пoльзoвателя и вернём его как экземпляр UserPrincipalEx 
