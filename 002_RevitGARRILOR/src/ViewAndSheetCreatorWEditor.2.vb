@@ -54,6 +54,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
             ' screen updating off. It may block on a retry prompt, and it returns without opening
             ' anything when the file does not exist.
             InitializeExcel(strXlsFile)
+            If mExcelWorkbook Is Nothing Then Exit Sub
 
             Dim Sheet2 As Excel.Worksheet
 
@@ -96,7 +97,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
                 ' column, so a blank row ends the list even if filled rows follow it. Columns S
                 ' and T supply Number and Name for SheetsPerProject, starting at row 4 (i = 0
                 ' reads "S4").
-                While Sheet2(String.Concat("S", i + FirstRowSheetsPerLevel + 1), Missing.Value).Value(Missing.Value) <> ""
+                While CStr(Sheet2(String.Concat("S", i + FirstRowSheetsPerLevel + 1), Missing.Value).Value(Missing.Value)) <> ""
                     TempSheetInfo.Number = Sheet2(String.Concat("S", i + FirstRowSheetsPerLevel + 1), Missing.Value).Value(Missing.Value)
                     TempSheetInfo.Name = Sheet2(String.Concat("T", i + FirstRowSheetsPerLevel + 1), Missing.Value).Value(Missing.Value)
                     SheetsPerProject.Add(TempSheetInfo)
@@ -118,8 +119,9 @@ Partial Public Class ViewAndSheetCreatorWEditor
             Catch ex As Exception
                 'Couldn't open template files
                 MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Verify that Microsoft Excel is installed or contact support if you continue to receive this error." + vbCrLf + vbCrLf + "Error: " + ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, "Microsoft Excel Missing")
-                ' Leaving here skips the later blocks and the save-and-close steps, which run only
-                ' when all three read blocks succeed.
+                ' Leaving here skips the later blocks and the save step, which runs only when all
+                ' three read blocks succeed; the workbook is still closed before returning.
+                CloseTemplateWorkbook()
                 Exit Sub
             End Try
 
@@ -145,6 +147,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
             Catch ex As Exception
                 'Couldn't open template files
                 MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Verify that Microsoft Excel is installed or contact support if you continue to receive this error." + vbCrLf + vbCrLf + "Error: " + ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, "Microsoft Excel Missing")
+                CloseTemplateWorkbook()
                 Exit Sub
             End Try
 
@@ -171,6 +174,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
             Catch ex As Exception
                 'Couldn't open template files
                 MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Verify that Microsoft Excel is installed or contact support if you continue to receive this error." + vbCrLf + vbCrLf + "Error: " + ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, "Microsoft Excel Missing")
+                CloseTemplateWorkbook()
                 Exit Sub
             End Try
 
@@ -197,9 +201,32 @@ Partial Public Class ViewAndSheetCreatorWEditor
         Catch ex As Exception
             'Couldn't open template files
             MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Verify that Microsoft Excel is installed or contact support if you continue to receive this error." + vbCrLf + vbCrLf + "Error: " + ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, "Microsoft Excel Missing")
+            CloseTemplateWorkbook()
             Exit Sub
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Restores screen updating and window visibility, closes the template workbook without
+    ''' saving, and quits Excel when no other workbook remains open.
+    ''' </summary>
+    Private Sub CloseTemplateWorkbook()
+        Try
+            If mExcelWorkbook IsNot Nothing Then
+                If mExcelApplication IsNot Nothing Then mExcelApplication.ScreenUpdating = True
+                For Each mExcelWorkbook1 As Excel.Window In mExcelWorkbook.Windows
+                    mExcelWorkbook1.Visible = True
+                Next
+                mExcelWorkbook.Close(False)
+                mExcelWorkbook = Nothing
+            End If
+            If mExcelApplication IsNot Nothing AndAlso mExcelApplication.Workbooks.Count = 0 Then
+                mExcelApplication.Quit()
+                mExcelApplication = Nothing
+            End If
+        Catch
+        End Try
     End Sub
 
     ''' <summary>
@@ -230,6 +257,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
 
             Dim excelTest As New FileInfo(strXlsFile)
             Dim Locked As Boolean = IsFileLocked(excelTest)
+            Dim StartedExcel As Excel.Application = Nothing
 
             Try
                 'Open existing Excel file
@@ -241,13 +269,17 @@ Partial Public Class ViewAndSheetCreatorWEditor
                     mExcelApplication = mExcelWorkbook.Parent
                 Else
                     ' When the file is not locked, a new Excel instance is started and the file is
-                    ' opened in it.
-                    mExcelApplication = New Excel.Application
+                    ' opened in it. An instance held with no workbook open, such as the one the
+                    ' constructor starts, is quit first.
+                    If mExcelApplication IsNot Nothing AndAlso mExcelApplication.Workbooks.Count = 0 Then mExcelApplication.Quit()
+                    StartedExcel = New Excel.Application
+                    mExcelApplication = StartedExcel
                     mExcelWorkbook = mExcelApplication.Workbooks.Open(strXlsFile)
                 End If
             Catch ex As Exception
                 ' If binding or opening fails, a fresh instance is tried once more; an exception
                 ' here is not caught and reaches the caller.
+                If StartedExcel IsNot Nothing Then StartedExcel.Quit()
                 mExcelApplication = New Excel.Application
                 mExcelWorkbook = mExcelApplication.Workbooks.Open(strXlsFile)
             End Try
