@@ -165,7 +165,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
                         Dim TempString As String = CStr(SheetsPerLevelDataGrid.Rows(i).Cells(0).Value)
                         ' Worked case: template "A1#0" with level text "2" gives "A120"; with no
                         ' level text it gives "A1X0".
-                        Dim SheetNumber As String = TempString.Replace("#", SuffixOverrideString)
+                        Dim SheetNumber As String = If(TempString Is Nothing, Nothing, TempString.Replace("#", SuffixOverrideString))
                         ' Only the level part is upper-cased: level "Level 1" with name "Floor
                         ' Plan" gives "LEVEL 1 - Floor Plan".
                         Dim SheetName As String = UCase(Level.Name) & " - " & SheetsPerLevelDataGrid.Rows(i).Cells(1).Value
