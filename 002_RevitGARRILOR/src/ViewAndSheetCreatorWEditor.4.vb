@@ -196,7 +196,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
                     ' throws and the outer Catch records the view as failed.
                     Dim colViewTypes As ICollection(Of Element) = FTemp1.OfClass(GetType(ViewFamilyType)).ToElements
 
-                    Dim StructViewType As ViewFamilyType
+                    Dim StructViewType As ViewFamilyType = Nothing
                     For Each elViewFamilyType As Element In colViewTypes
                         Dim viewFamilyTypeView As ViewFamilyType = TryCast(elViewFamilyType, ViewFamilyType)
                         If Not viewFamilyTypeView Is Nothing Then
@@ -262,6 +262,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
                         ' created again, so the new view starts without that template.
                         ' DisUnlockFlag then restores the setting after templates and
                         ' parameters are applied.
+                        Try
                         If Not DefaultTempParameter Is Nothing Then
                             If DefaultTempParameter.AsInteger = 1 Then
                                 If DefaultTempParameter.IsReadOnly = False Then
@@ -333,9 +334,11 @@ Partial Public Class ViewAndSheetCreatorWEditor
 
                         ' This puts the type's template-dependency setting back to 1 for later
                         ' views and for the rest of the model.
-                        If DisUnlockFlag = True Then
-                            DefaultTempParameter.Set(1)
-                        End If
+                        Finally
+                            If DisUnlockFlag = True Then
+                                DefaultTempParameter.Set(1)
+                            End If
+                        End Try
 
                         'now take care of the sheet placemnt
                         If PlaceViewOnSheetCheckBox.Checked = True Then
