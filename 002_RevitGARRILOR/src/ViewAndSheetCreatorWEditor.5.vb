@@ -7,8 +7,8 @@ Partial Public Class ViewAndSheetCreatorWEditor
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Path of the workbook chosen through Browse, which is the only shown code that assigns it; it
-    ''' is also the file that OpenExcelSheet2 opens. Reset changes the text box but not this field.
+    ''' Path of the workbook chosen through Browse; OpenExcelSheet2 sets it from the text box and
+    ''' then opens it. Reset changes the text box but not this field.
     ''' </summary>
     Dim MyFilePath As String
     Dim mExcelApplication As Microsoft.Office.Interop.Excel.Application
@@ -132,6 +132,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
     ''' </summary>
     Private Sub OpenExcelSheet2_Click(sender As Object, e As EventArgs) Handles OpenExcelSheet2.Click
         Try
+            MyFilePath = SelectedTemplateTextBox.Text
             InitializeExcel(MyFilePath, True)
             ' Worksheet names are compared exactly, and the loop does not stop at the first match.
             For Each lWorksheet As Microsoft.Office.Interop.Excel.Worksheet In mExcelWorkbook.Worksheets
@@ -185,15 +186,21 @@ Partial Public Class ViewAndSheetCreatorWEditor
         'get a list of all the running processes
         Dim prcs() As Process = Process.GetProcesses()
 
-        'loop through the processes
-        For Each target_proc In prcs
+        Try
+            'loop through the processes
+            For Each target_proc In prcs
 
-            'this text change depending on the title you are looking for
-            If target_proc.MainWindowTitle.Contains(Title) Then
-                'if found then return the handle of the window
-                Return target_proc.MainWindowHandle
-            End If
-        Next target_proc
+                'this text change depending on the title you are looking for
+                If target_proc.MainWindowTitle.Contains(Title) Then
+                    'if found then return the handle of the window
+                    Return target_proc.MainWindowHandle
+                End If
+            Next target_proc
+        Finally
+            For Each lProc As Process In prcs
+                lProc.Dispose()
+            Next
+        End Try
 
         'otherwise return 0 to indicate nothing was found.
         Return Nothing
