@@ -17,6 +17,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
 
         'Here I am overwriting the existing template excel file (Used on Windows) with the one from the ribbon.
 
+        Dim excelOpened As Boolean = False
         Try
 
             ' The dialog's starting folder and file name come from the current text box path, so
@@ -32,8 +33,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
             sfd.Filter = "Excel files|*.xls;*.xlsx;*.xlsm|All files (*.*)|*.*" 'This filters this save dialog box to only show excel files.
             Dim result As DialogResult = sfd.ShowDialog() 'This shows the save file dialog box and sets the result as dialog result.
 
-            ' When the dialog is cancelled, this block is skipped and everything below still runs
-            ' against the path already in the text box.
+            ' When the dialog is cancelled, the handler exits without saving anything.
             If result = Windows.Forms.DialogResult.OK Then
                 Try
                     ' An existing file is kept as it is and later opened and rewritten cell by
@@ -64,6 +64,8 @@ Partial Public Class ViewAndSheetCreatorWEditor
                 Catch ex As Exception
                     MsgBox("Cannot load Excel File: " & MyFilePath & vbCrLf & "Error: " & ex.ToString,,)
                 End Try
+            Else
+                Exit Sub
             End If
 
 
@@ -71,12 +73,12 @@ Partial Public Class ViewAndSheetCreatorWEditor
             ' mExcelWorkbook must be set after this call, because the loops below read its
             ' Worksheets collection directly.
             InitializeExcel(ExcelFilePathName, True)
+            excelOpened = True
 
 
             Dim Write_To_Sheet As Excel.Worksheet
             ' Picks the worksheet named Sheet2. When no sheet has that name, Write_To_Sheet stays
-            ' Nothing, and the first Range call in each Try block below throws into that block's
-            ' Catch.
+            ' Nothing here, and the first worksheet is used below instead.
             For Each x As Excel.Worksheet In mExcelWorkbook.Worksheets
                 If x.Name = "Sheet2" Then
                     Write_To_Sheet = x
@@ -84,11 +86,11 @@ Partial Public Class ViewAndSheetCreatorWEditor
             Next
 
             'If the worksheet variable does not show, then it failed to register a worksheet in the workbook. If this is the case, then grad the first worksheet from the workbook and use that instead.
-            If mExcelWorksheet Is Nothing Then
+            If Write_To_Sheet Is Nothing Then
                 ' Takes the first worksheet in the collection and stops at once. This runs only
                 ' when no worksheet is held yet.
                 For Each x As Excel.Worksheet In mExcelWorkbook.Worksheets
-                    mExcelWorksheet = x
+                    Write_To_Sheet = x
                     Exit For
                 Next
             End If
@@ -180,7 +182,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
                     ExcelCells += 1
                 Loop
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
 
 
@@ -190,7 +192,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
                 ' columns each. Column S drives the stop test for S and T.
                 ExcelCells = 0
                 'Loop until end of data in worksheet column S
-                Do Until Write_To_Sheet.Range("S" & ExcelCells + Category_x).Value = "" 'Basically as soon as there is a blank cell in a row, stop the loop.
+                Do Until CStr(Write_To_Sheet.Range("S" & ExcelCells + Category_x).Value) = "" 'Basically as soon as there is a blank cell in a row, stop the loop.
                     'Clear the data enteries
                     Write_To_Sheet.Range("S" & ExcelCells + Category_x).Value = ""
                     Write_To_Sheet.Range("T" & ExcelCells + Category_x).Value = ""
@@ -232,7 +234,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
                     ExcelCells += 1
                 Loop
             Catch ex As Exception
-                ' Unlike the view block, an error here is shown. Rows already written before the
+                ' As in the view block, an error here is shown. Rows already written before the
                 ' error stay in the sheet and are saved.
                 MsgBox(ex.Message)
             End Try
@@ -271,6 +273,19 @@ Partial Public Class ViewAndSheetCreatorWEditor
             ' path parsing, the dialog, opening, saving and closing. When this happens, the
             ' completion message is not shown.
             MsgBox(ex.Message)
+            If excelOpened Then
+                Try
+                    If mExcelWorkbook IsNot Nothing Then
+                        mExcelWorkbook.Close(False)
+                        mExcelWorkbook = Nothing
+                    End If
+                    If mExcelApplication IsNot Nothing AndAlso mExcelApplication.Workbooks.Count = 0 Then
+                        mExcelApplication.Quit()
+                        mExcelApplication = Nothing
+                    End If
+                Catch
+                End Try
+            End If
             Exit Sub
         End Try
 
