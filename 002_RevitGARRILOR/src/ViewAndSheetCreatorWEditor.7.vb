@@ -66,7 +66,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
             Try
                 ' An empty cell returns Nothing, which VB's late-bound comparison treats as equal
                 ' to "". The first blank K cell therefore ends the sheet list.
-                While mExcelWorksheet.Range("K" & CInt(RowCount + StartRowOffset)).Value() <> ""
+                While CStr(mExcelWorksheet.Range("K" & CInt(RowCount + StartRowOffset)).Value()) <> ""
                     Dim ThisSheet As SheetInfoToCreate
                     ' CStr turns numeric cells such as 101 into the text "101", so sheet numbers
                     ' are always stored as strings.
@@ -156,6 +156,18 @@ Partial Public Class ViewAndSheetCreatorWEditor
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            Try
+                If mExcelWorkbook IsNot Nothing Then
+                    mExcelWorkbook.Close(False)
+                    mExcelWorkbook = Nothing
+                End If
+                If mExcelApplication IsNot Nothing AndAlso mExcelApplication.Workbooks.Count = 0 Then
+                    mExcelApplication.Quit()
+                    mExcelApplication = Nothing
+                End If
+            Catch ex2 As Exception
+                MsgBox(ex2.Message)
+            End Try
         End Try
     End Sub
 
@@ -200,7 +212,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
                 ' Clearing stops at the first row whose column A is blank, so only the unbroken
                 ' block that starts at row 5 is wiped. If the grid now has fewer rows than before,
                 ' no old rows are left behind below it.
-                While mExcelWorksheet.Range("A" & CInt(RowCount + StartRowOffset)).Value() <> ""
+                While CStr(mExcelWorksheet.Range("A" & CInt(RowCount + StartRowOffset)).Value()) <> ""
 
                     ' Writing "" makes these cells compare equal to "" on later loop tests, so a
                     ' reload stops at the same place.
@@ -239,13 +251,14 @@ Partial Public Class ViewAndSheetCreatorWEditor
                     RowCount = RowCount + 1
                 End While
             Catch ex As Exception
+                MsgBox(ex.Message)
             End Try
 
             'clear the values in the sheets table
             Try
                 RowCount = 0
                 ' Same clearing as for the views, keyed on column K over columns K and L.
-                While mExcelWorksheet.Range("K" & CInt(RowCount + StartRowOffset)).Value() <> ""
+                While CStr(mExcelWorksheet.Range("K" & CInt(RowCount + StartRowOffset)).Value()) <> ""
 
                     mExcelWorksheet.Range("K" & CInt(RowCount + StartRowOffset)).Value = ""
                     mExcelWorksheet.Range("L" & CInt(RowCount + StartRowOffset)).Value = ""
@@ -266,7 +279,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
                     RowCount = RowCount + 1
                 End While
             Catch ex As Exception
-                ' Unlike the views block, a failure in this block is shown to the user.
+                ' As in the views block, a failure in this block is shown to the user.
                 MsgBox(ex.Message)
             End Try
 
