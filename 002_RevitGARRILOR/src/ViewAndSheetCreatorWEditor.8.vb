@@ -74,8 +74,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
 
     ''' <summary>
     ''' Converts both offsets when the unit changes: choosing mm multiplies by 25.4, so 2 becomes
-    ''' 50.8; any other choice multiplies by 0.0393701, so 50.8 becomes 2.00000108, not exactly 2,
-    ''' and is skipped when X reads exactly "7".
+    ''' 50.8; any other choice multiplies by 0.0393701, so 50.8 becomes 2.00000108, not exactly 2.
     ''' </summary>
     Private Sub UnitsComboBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles UnitsComboBox.SelectedIndexChanged
 
@@ -90,7 +89,7 @@ Partial Public Class ViewAndSheetCreatorWEditor
 
             End Try
 
-        ElseIf Me.XOffsetTextBox.Text <> "7" Then
+        Else
 
             Try
                 Me.YOffsetTextBox.Text = CStr(CDbl(Me.YOffsetTextBox.Text) * 0.0393701)
