@@ -21,7 +21,7 @@ Public Class UpdateShowSelection
 
     ''' <summary>
     ''' Revit hands in message, and it is passed on as the tool's second argument; any value the
-    ''' tool writes back stays in parameters(1) and does not reach Revit through message.
+    ''' tool writes back to parameters(1) is copied into message for Revit.
     ''' </summary>
     Public Function Execute(ByVal revit As ExternalCommandData,
                       ByRef message As String,
@@ -54,6 +54,7 @@ Public Class UpdateShowSelection
 
             Dim GetResult As Result = workingClass.GetType().InvokeMember("Execute",
                 BindingFlags.InvokeMethod, Nothing, workingClass, parameters)
+            message = CStr(parameters(1))
             Return GetResult
 
         End If
@@ -97,6 +98,7 @@ Public Class UpdateCktNameAndRating
 
             Dim GetResult As Result = workingClass.GetType().InvokeMember("Execute",
                BindingFlags.InvokeMethod, Nothing, workingClass, parameters)
+            message = CStr(parameters(1))
             Return GetResult
 
         End If
