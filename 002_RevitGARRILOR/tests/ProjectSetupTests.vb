@@ -54,18 +54,23 @@ Public Class ProjectSetupTests
 
     <Fact>
     Public Sub UnplacedRoomsFromTheWorkbook()
+        Dim Output = UnplacedRoomsFrom(New XLWorkbook())
+        Assert.Contains("[Created Unplaced Rooms] Done Creating Unplaced Rooms.", Output)
+        Assert.Contains("class=""Architecture.Room"" category=""OST_Rooms"" name=""Storage""", Output)
+    End Sub
+
+    ''' <summary>Adds Sheet1 with room B01 "Storage" to the workbook, saves it as the rooms workbook, and has Project Setup create its unplaced rooms.</summary>
+    Private Shared Function UnplacedRoomsFrom(Book As XLWorkbook) As String
         Dim Folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files")
         Directory.CreateDirectory(Folder)
-        Using Book As New XLWorkbook()
+        Using Book
             Dim Sheet = Book.AddWorksheet("Sheet1")
             Sheet.Cell("A1").Value = "Room Number" : Sheet.Cell("B1").Value = "Room Name"
             Sheet.Cell("A2").Value = "B01" : Sheet.Cell("B2").Value = "Storage"
             Book.SaveAs(Path.Combine(Folder, "RoomsToCreate.xlsx"))
         End Using
-        Dim Output = Run(Sub(F) Click(F, "ReloadRoomsFromExcelButton", "CreateUnplacedRoomsButton"))
-        Assert.Contains("[Created Unplaced Rooms] Done Creating Unplaced Rooms.", Output)
-        Assert.Contains("class=""Architecture.Room"" category=""OST_Rooms"" name=""Storage""", Output)
-    End Sub
+        Return Run(Sub(F) Click(F, "ReloadRoomsFromExcelButton", "CreateUnplacedRoomsButton"))
+    End Function
 
     <Fact>
     Public Sub ScopeBoxesCopiedFromTheLinkAndRenamed()
@@ -331,16 +336,9 @@ Public Class ProjectSetupTests
 
     <Fact>
     Public Sub UnplacedRoomsFromSheet1OfTheWorkbook()
-        Dim Folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files")
-        Directory.CreateDirectory(Folder)
-        Using Book As New XLWorkbook()
-            Book.AddWorksheet("Notes").Cell("A2").Value = "Rooms go on Sheet1"
-            Dim Sheet = Book.AddWorksheet("Sheet1")
-            Sheet.Cell("A1").Value = "Room Number" : Sheet.Cell("B1").Value = "Room Name"
-            Sheet.Cell("A2").Value = "B01" : Sheet.Cell("B2").Value = "Storage"
-            Book.SaveAs(Path.Combine(Folder, "RoomsToCreate.xlsx"))
-        End Using
-        Dim Output = Run(Sub(F) Click(F, "ReloadRoomsFromExcelButton", "CreateUnplacedRoomsButton"))
+        Dim Book As New XLWorkbook()
+        Book.AddWorksheet("Notes").Cell("A2").Value = "Rooms go on Sheet1"
+        Dim Output = UnplacedRoomsFrom(Book)
         Assert.Contains("class=""Architecture.Room"" category=""OST_Rooms"" name=""Storage""", Output)
         Assert.DoesNotContain("Rooms go on Sheet1", Output)
     End Sub

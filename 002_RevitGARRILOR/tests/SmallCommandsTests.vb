@@ -94,30 +94,27 @@ Public Class SmallCommandsTests
 
     <Fact>
     Public Sub RevitIniValuesTakesTheNetworkLineweightsFile()
-        Dim network = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
-        Directory.CreateDirectory(network)
-        File.WriteAllLines(Settings(), {"[2027AddinsNetworkPath]=" & network})
-        File.WriteAllLines(network & "Revit ini Values.ini", {"ImportLineweightsNameDWG=\\server\dwg.txt"})
-        Dim ini = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Autodesk/Revit/Autodesk Revit 2027/Revit.ini")
-        Directory.CreateDirectory(Path.GetDirectoryName(ini))
-        File.WriteAllLines(ini, {"[Directories]", "ImportLineweightsNameDWG=old.txt"})
-        RunAnswering(Electrical(), "Revit Ini Values", "OK")
-        Assert.Equal({"[Directories]", "ImportLineweightsNameDWG=\\server\dwg.txt", "WorksharingDisplayFrequency=61"}, File.ReadAllLines(ini))
+        Assert.Equal({"[Directories]", "ImportLineweightsNameDWG=\\server\dwg.txt", "WorksharingDisplayFrequency=61"}, RevitIniAfterRunWith("ImportLineweightsNameDWG=\\server\dwg.txt"))
     End Sub
 
     ''' <summary>A network file that names no lineweights file leaves the user's own setting as it is.</summary>
     <Fact>
     Public Sub RevitIniValuesKeepsTheLocalLineweightsFileTheNetworkDoesNotName()
+        Assert.Equal({"[Directories]", "ImportLineweightsNameDWG=old.txt", "WorksharingDisplayFrequency=61"}, RevitIniAfterRunWith("LookupTableLocation=\\server\lookup"))
+    End Sub
+
+    ''' <summary>Runs Revit Ini Values with the network's values file holding the line, on a Revit.ini naming old.txt; gives the Revit.ini after.</summary>
+    Private Shared Function RevitIniAfterRunWith(NetworkLine As String) As String()
         Dim network = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
         Directory.CreateDirectory(network)
         File.WriteAllLines(Settings(), {"[2027AddinsNetworkPath]=" & network})
-        File.WriteAllLines(network & "Revit ini Values.ini", {"LookupTableLocation=\\server\lookup"})
+        File.WriteAllLines(network & "Revit ini Values.ini", {NetworkLine})
         Dim ini = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Autodesk/Revit/Autodesk Revit 2027/Revit.ini")
         Directory.CreateDirectory(Path.GetDirectoryName(ini))
         File.WriteAllLines(ini, {"[Directories]", "ImportLineweightsNameDWG=old.txt"})
         RunAnswering(Electrical(), "Revit Ini Values", "OK")
-        Assert.Equal({"[Directories]", "ImportLineweightsNameDWG=old.txt", "WorksharingDisplayFrequency=61"}, File.ReadAllLines(ini))
-    End Sub
+        Return File.ReadAllLines(ini)
+    End Function
 
     <Fact>
     Public Sub FamilyLoadOpensTheNetworkFamilyFolder()
