@@ -65,7 +65,10 @@ Public Class UpdateAshraeViewer
 
             ' The viewer's Execute is called with the caller's own message, not "RFProjects",
             ' and its result goes back to Revit.
-            Return usecaseobject.GetType().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, usecaseobject, New Object() {revit, message, elements})
+            Dim args As Object() = New Object() {revit, message, elements}
+            Dim res = usecaseobject.GetType().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, usecaseobject, args)
+            message = CStr(args(1))
+            Return res
         End If
 
     End Function

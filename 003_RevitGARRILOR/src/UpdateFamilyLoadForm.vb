@@ -64,7 +64,10 @@ Public Class UpdateFamilyLoadForm
 
             ' Revit gets back whatever the loaded Execute returns, after it is converted from
             ' Object to Result.
-            Return usecaseobject.GetType().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, usecaseobject, New Object() {revit, message, elements})
+            Dim args As Object() = New Object() {revit, message, elements}
+            Dim res = usecaseobject.GetType().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, usecaseobject, args)
+            message = CStr(args(1))
+            Return res
         End If
 
 

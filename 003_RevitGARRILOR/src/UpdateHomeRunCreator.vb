@@ -57,7 +57,10 @@ Public Class UpdateHomeRunCreator
 
         ' The result of the HomeRunCreator run is passed straight back to Revit, and arguments
         ' are matched to its Execute by position.
-        Return usecaseobject.GetType().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, usecaseobject, New Object() {revit, message, elements})
+        Dim args As Object() = New Object() {revit, message, elements}
+        Dim res = usecaseobject.GetType().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, usecaseobject, args)
+        message = CStr(args(1))
+        Return res
 
     End Function
 End Class

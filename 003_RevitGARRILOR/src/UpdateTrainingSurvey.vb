@@ -57,7 +57,10 @@ Public Class UpdateTrainingSurvey
 
         ' InvokeMember finds the public Execute by name; the three arguments must fit its
         ' parameters in order, or the call throws.
-        Return usecaseobject.GetType().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, usecaseobject, New Object() {revit, message, elements})
+        Dim args As Object() = New Object() {revit, message, elements}
+        Dim res = usecaseobject.GetType().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, usecaseobject, args)
+        message = CStr(args(1))
+        Return res
 
     End Function
 End Class
