@@ -111,10 +111,12 @@ Public Class ManagePresets
         ' overwritten is not listed twice; the sorted list box orders the names alphabetically.
         Dim ListOfPresets As New List(Of String)
         ListOfPresets = GetListOfPTPresetsFromFile(INIPathToWrite)
+        RemoveHandler PresetsListBox.SelectedIndexChanged, AddressOf PresetsListBox_SelectedIndexChanged
         PresetsListBox.Items.Clear()
         For Each apreset As String In ListOfPresets
             PresetsListBox.Items.Add(apreset)
         Next
+        AddHandler PresetsListBox.SelectedIndexChanged, AddressOf PresetsListBox_SelectedIndexChanged
 
         'Update UI
         TemplateNameTextBox.BackColor = Nothing
@@ -449,10 +451,12 @@ Public Class ManagePresets
 
         Dim ListOfPresets As New List(Of String)
         ListOfPresets = GetListOfPTPresetsFromFile(INIPathToWrite)
+        RemoveHandler PresetsListBox.SelectedIndexChanged, AddressOf PresetsListBox_SelectedIndexChanged
         PresetsListBox.Items.Clear()
         For Each apreset As String In ListOfPresets
             PresetsListBox.Items.Add(apreset)
         Next
+        AddHandler PresetsListBox.SelectedIndexChanged, AddressOf PresetsListBox_SelectedIndexChanged
 
         ' Selecting index 0 raises SelectedIndexChanged, which reloads the detail controls from
         ' that preset. If no presets remain, the controls keep the deleted preset's values.
