@@ -464,7 +464,7 @@ Public Class QuickClashOptions
         ' One transaction covers every view processed and is committed once after the loops. All
         ' analysis results, display styles and temporary templates from a run therefore land in
         ' the document together.
-        Dim t As Transaction = New Transaction(MyDoc, "Show Clashes In View")
+        Using t As Transaction = New Transaction(MyDoc, "Show Clashes In View")
         t.Start()
 
         ' When a sheet is active, every view placed on it is clashed and the sheet always joins
@@ -667,6 +667,7 @@ Public Class QuickClashOptions
         End If
 
         t.Commit()
+        End Using
 
         ProgressBar1.Visible = False
         ExcelCancelButton.Visible = False
@@ -750,14 +751,14 @@ Public Class QuickClashOptions
 
                     For Each tempdoc As Document In ListOfDocsToClash
                         ' Each document's pass starts from the host-coordinate solid. For a linked
-                        ' document, the solid is moved by the link transform with its origin
-                        ' negated before testing. Example: a link whose origin is (10, 0, 0) moves
+                        ' document, the solid is moved by the inverse of the link transform
+                        ' before testing. Example: a link whose origin is (10, 0, 0) moves
                         ' the solid by (-10, 0, 0).
                         Dim CurrentOrigSolid As Solid = tempsolid
                         Dim NewTransformToUse As Transform = Transform.Identity
                         If tempdoc.PathName <> MyDoc.PathName Then
                             NewTransformToUse = ParamXfmrFunctions.GetLinkTransformFromExternalForm(tempdoc, MyDoc)
-                            NewTransformToUse.Origin = New XYZ(-NewTransformToUse.Origin.X, -NewTransformToUse.Origin.Y, -NewTransformToUse.Origin.Z)
+                            NewTransformToUse = NewTransformToUse.Inverse
                             CurrentOrigSolid = SolidUtils.CreateTransformed(CurrentOrigSolid, NewTransformToUse)
                         End If
                         Dim CurrentOrigSolidBBox As BoundingBoxXYZ = CurrentOrigSolid.GetBoundingBox
@@ -775,7 +776,7 @@ Public Class QuickClashOptions
                         For Each InterferingDocElement As Element In DocumentElementsBeingClashed
                             ' An element always intersects its own solid, so it is skipped by
                             ' matching Id.
-                            If InterferingDocElement.Id = CurrentElement.Id Then
+                            If InterferingDocElement.Document.PathName = CurrentElement.Document.PathName AndAlso InterferingDocElement.Id = CurrentElement.Id Then
                                 Continue For
                             End If
                             Try
@@ -1040,13 +1041,13 @@ Public Class QuickClashOptions
                                 ' Linked elements are colored but never added to the selection,
                                 ' since their ids belong to the linked document.
                                 If Not tempSolid2 Is Nothing Then
-                                    ' The origin negated at the start of this document's pass is
-                                    ' negated again and the offset is added, which takes the solid
-                                    ' from link coordinates into host coordinates. Example: origin
-                                    ' (10, 0, 0), stored as (-10, 0, 0), becomes (10, 0, 0.01)
+                                    ' The inverse stored at the start of this document's pass is
+                                    ' inverted back and the offset is applied after it, which takes
+                                    ' the solid from link coordinates into host coordinates. Example:
+                                    ' origin (10, 0, 0) becomes (10, 0, 0.01)
                                     ' under the default Z offset.
-                                    NewTransformToUse.Origin = New XYZ(-NewTransformToUse.Origin.X + TempTransform.Origin.X, -NewTransformToUse.Origin.Y + TempTransform.Origin.Y, -NewTransformToUse.Origin.Z + TempTransform.Origin.Z)
-                                    tempSolid2 = SolidUtils.CreateTransformed(tempSolid2, NewTransformToUse)
+                                    Dim LinkedSolidTransform As Transform = TempTransform.Multiply(NewTransformToUse.Inverse)
+                                    tempSolid2 = SolidUtils.CreateTransformed(tempSolid2, LinkedSolidTransform)
                                     LinkedDocumentSolidList.Add(tempSolid2)
                                 End If
                             End If
@@ -1236,11 +1237,11 @@ Public Class QuickClashOptions
                 Dim checkSolid = TryCast(tempGeometryObject, Solid)
                 If Not checkSolid Is Nothing Then
                     tempGeometrySolid = checkSolid
-                    ' Solids without edges never stop the search. The style is looked up in MyDoc,
-                    ' and a solid whose style category has the id tested below does not stop it
-                    ' either.
+                    ' Solids without edges never stop the search. The style is looked up in the
+                    ' element's document, and a solid whose style category has the id tested below
+                    ' does not stop it either.
                     If Not tempGeometrySolid.Edges.IsEmpty Then
-                        Dim GS As GraphicsStyle = CType(MyDoc.GetElement(tempGeometrySolid.GraphicsStyleId), GraphicsStyle)
+                        Dim GS As GraphicsStyle = CType(CurrentElement.Document.GetElement(tempGeometrySolid.GraphicsStyleId), GraphicsStyle)
                         If Not GS Is Nothing Then
                             If GS.GraphicsStyleCategory.Id.Value = -2001121 Then
                                 Continue For
@@ -1261,7 +1262,7 @@ Public Class QuickClashOptions
                             If (checkSolid2 Is Nothing) = False Then
                                 tempGeometrySolid = checkSolid2
                                 If tempGeometrySolid.Edges.IsEmpty = False Then
-                                    Dim GS As GraphicsStyle = CType(MyDoc.GetElement(tempGeometrySolid.GraphicsStyleId), GraphicsStyle)
+                                    Dim GS As GraphicsStyle = CType(CurrentElement.Document.GetElement(tempGeometrySolid.GraphicsStyleId), GraphicsStyle)
                                     If Not GS Is Nothing Then
                                         If GS.GraphicsStyleCategory.Id.Value = -2001121 Then
                                             Continue For
@@ -1885,9 +1886,9 @@ Public Class QuickClashOptions
             End If
 
             For Each ElementID As ElementId In tempclash.InvolvedElementIDs
-                ' De-duplication checks whether the id text already appears in the joined string,
-                ' so an id repeated within a group is written once.
-                If Not OverallElementIDs.Contains(ElementID.ToString) Then
+                ' De-duplication checks whether the id text already appears as an entry in the
+                ' joined string, so an id repeated within a group is written once.
+                If Array.IndexOf(OverallElementIDs.Split(New String() {"; "}, StringSplitOptions.None), ElementID.ToString) < 0 Then
                     If OverallElementIDs = "" Then
                         OverallElementIDs = ElementID.ToString
                     Else
@@ -1897,7 +1898,7 @@ Public Class QuickClashOptions
             Next
 
             For Each ElementID As ElementId In tempclash.InvolvedLinkedElementIDs
-                If Not OverallLinkedElementIDs.Contains(ElementID.ToString) Then
+                If Array.IndexOf(OverallLinkedElementIDs.Split(New String() {"; "}, StringSplitOptions.None), ElementID.ToString) < 0 Then
                     If OverallLinkedElementIDs = "" Then
                         OverallLinkedElementIDs = ElementID.ToString
                     Else
@@ -1907,7 +1908,7 @@ Public Class QuickClashOptions
             Next
 
             For Each CreatorString As String In tempclash.InvolvedUserIDs
-                If Not OverallUserIDs.Contains(CreatorString) Then
+                If Array.IndexOf(OverallUserIDs.Split(New String() {"; "}, StringSplitOptions.None), CreatorString) < 0 Then
                     If OverallUserIDs = "" Then
                         OverallUserIDs = CreatorString
                     Else
@@ -1917,7 +1918,7 @@ Public Class QuickClashOptions
             Next
 
             For Each CreatorString As String In tempclash.InvolvedLinkedUserIDs
-                If Not OverallLinkedUserIDs.Contains(CreatorString) Then
+                If Array.IndexOf(OverallLinkedUserIDs.Split(New String() {"; "}, StringSplitOptions.None), CreatorString) < 0 Then
                     If OverallLinkedUserIDs = "" Then
                         OverallLinkedUserIDs = CreatorString
                     Else

@@ -40,6 +40,36 @@ Public Class ClashTests
     End Sub
 
     <Fact>
+    Public Sub DisplayClashesClashesALinkedElementThatHasTheIdOfTheHostElement()
+        SetClashDefaults(Nothing)
+        Dim Model = Copy(ClashModel)
+        Dim Link = Path.GetRandomFileName() & ".xml"
+        File.WriteAllText(Path.Combine(Path.GetDirectoryName(Model), Link), "<model title=""Arch""><element id=""51"" class=""Wall"" category=""OST_Walls"" name=""Wall""><box min=""7.67,-5,0"" max=""8.33,5,12"" /></element></model>")
+        File.WriteAllText(Model, File.ReadAllText(Model).Replace("</model>", "<element id=""90"" class=""RevitLinkInstance"" category=""OST_RvtLinks"" name=""Arch"" file=""" & Link & """ /></model>"))
+        Using Answer(Of QuickClashOptions)(Sub(F) F.GetType().GetMethod("RunQuickClashButton_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {Nothing, EventArgs.Empty}), New List(Of String))
+            RunHost(Model, "Display Clashes")
+        End Using
+        Dim Manager = XElement.Load(Model).Elements("element").Single(Function(E) E.@<class> = "Analysis.SpatialFieldManager")
+        Assert.Contains("51:24", Manager.@shown.Split(","c))
+    End Sub
+
+    <Fact>
+    Public Sub DisplayClashesReportListsAnIdWhoseDigitsLieInsideAListedId()
+        SetClashDefaults(Nothing)
+        Dim Model = Copy(ClashModel)
+        File.WriteAllText(Model, File.ReadAllText(Model).Replace("</model>", "<element id=""54"" class=""Mechanical.Duct"" category=""OST_DuctCurves"" name=""Return Duct"" level=""10""><box min=""0,0,4.5"" max=""10,1,5.5"" /></element>" &
+            "<element id=""154"" class=""Wall"" category=""OST_Walls"" name=""Wall"" level=""10""><box min=""7.67,-5,0"" max=""8.33,5,12"" /></element></model>"))
+        Dim Html As String = Nothing
+        Using Answer(Of QuickClashOptions)(Sub(F)
+                                               F.GetType().GetMethod("RunQuickClashButton_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {Nothing, EventArgs.Empty})
+                                               Html = F.GenerateHTMLFromCurrentClashes()
+                                           End Sub, New List(Of String))
+            RunHost(Model, "Display Clashes")
+        End Using
+        Assert.Contains("In Current Model: 51; 52; 154; 54<br>", Html)
+    End Sub
+
+    <Fact>
     Public Sub SetAsDefaultsStoresTheCheckedCategoriesOnAFreshProfile()
         Dim Settings = Ini()
         Directory.Delete(Path.GetDirectoryName(Settings), True)
