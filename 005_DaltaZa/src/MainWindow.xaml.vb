@@ -209,32 +209,32 @@ Public Class MainWindow
         Do
             ReDim Preserve FilesToUpdate(0)
             FilesToUpdateCount = 0
-            If (WebVersion_ParameterXfmr > CurrentVersion_ParameterXfmr) Or PerformForceUpdate Or UpdateToPerUser Then
+            If IsNewerVersion(WebVersion_ParameterXfmr, CurrentVersion_ParameterXfmr) Or PerformForceUpdate Or UpdateToPerUser Then
                 ReDim Preserve FilesToUpdate(FilesToUpdateCount)
                 FilesToUpdate(FilesToUpdateCount) = VersionYear & "ParameterXfmr.dll"
                 FilesToUpdateCount += 1
             End If
-            If (WebVersion_AddIns > CurrentVersion_AddIns) Or PerformForceUpdate Or UpdateToPerUser Then
+            If IsNewerVersion(WebVersion_AddIns, CurrentVersion_AddIns) Or PerformForceUpdate Or UpdateToPerUser Then
                 ReDim Preserve FilesToUpdate(FilesToUpdateCount)
                 FilesToUpdate(FilesToUpdateCount) = VersionYear & "AddIns.dll"
                 FilesToUpdateCount += 1
             End If
-            If (WebVersion_Bridge > CurrentVersion_Bridge) Or PerformForceUpdate Or UpdateToPerUser Then
+            If IsNewerVersion(WebVersion_Bridge, CurrentVersion_Bridge) Or PerformForceUpdate Or UpdateToPerUser Then
                 ReDim Preserve FilesToUpdate(FilesToUpdateCount)
                 FilesToUpdate(FilesToUpdateCount) = VersionYear & "Bridge.dll"
                 FilesToUpdateCount += 1
             End If
-            If WebVersion_Ribbon > CurrentVersion_Ribbon Or PerformForceUpdate Then
+            If IsNewerVersion(WebVersion_Ribbon, CurrentVersion_Ribbon) Or PerformForceUpdate Then
                 ReDim Preserve FilesToUpdate(FilesToUpdateCount)
                 FilesToUpdate(FilesToUpdateCount) = VersionYear & "Ribbon.dll"
                 FilesToUpdateCount += 1
             End If
-            If WebVersion_CodeAnalysis_CSharp > CurrentVersion_CodeAnalysis_CSharp Or PerformForceUpdate Then
+            If IsNewerVersion(WebVersion_CodeAnalysis_CSharp, CurrentVersion_CodeAnalysis_CSharp) Or PerformForceUpdate Then
                 ReDim Preserve FilesToUpdate(FilesToUpdateCount)
                 FilesToUpdate(FilesToUpdateCount) = "Microsoft.CodeAnalysis.CSharp.dll"
                 FilesToUpdateCount += 1
             End If
-            If WebVersion_CodeAnalysis > CurrentVersion_CodeAnalysis Or PerformForceUpdate Then
+            If IsNewerVersion(WebVersion_CodeAnalysis, CurrentVersion_CodeAnalysis) Or PerformForceUpdate Then
                 ReDim Preserve FilesToUpdate(FilesToUpdateCount)
                 FilesToUpdate(FilesToUpdateCount) = "Microsoft.CodeAnalysis.dll"
                 FilesToUpdateCount += 1
@@ -280,11 +280,9 @@ Public Class MainWindow
                         Else
                             'else make sure we can open the files
                             Try
-                                Dim FileNum As Short = FreeFile()
-                                FileOpen(FileNum, UpdateTempFolder & VersionYear & "ParameterXfmr.dll", OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockReadWrite)
-                                FileClose(FileNum)
+                                File.Open(FolderToInstall & VersionYear & "ParameterXfmr.dll", FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
                             Catch ex As Exception
-                                If ex.Message.ToLower.Contains("is denied.") Then
+                                If TypeOf ex Is UnauthorizedAccessException OrElse ex.Message.ToLower.Contains("is denied.") Then
                                     UpdateToPerUser = True
                                     Continue Do
                                 Else
@@ -293,11 +291,9 @@ Public Class MainWindow
 
                             End Try
                             Try
-                                Dim FileNum As Short = FreeFile()
-                                FileOpen(FileNum, UpdateTempFolder & VersionYear & "AddIns.dll", OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockReadWrite)
-                                FileClose(FileNum)
+                                File.Open(FolderToInstall & VersionYear & "AddIns.dll", FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
                             Catch ex As Exception
-                                If ex.Message.ToLower.Contains("is denied.") Then
+                                If TypeOf ex Is UnauthorizedAccessException OrElse ex.Message.ToLower.Contains("is denied.") Then
                                     UpdateToPerUser = True
                                     Continue Do
                                 Else
@@ -306,11 +302,9 @@ Public Class MainWindow
 
                             End Try
                             Try
-                                Dim FileNum As Short = FreeFile()
-                                FileOpen(FileNum, UpdateTempFolder & VersionYear & "Bridge.dll", OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockReadWrite)
-                                FileClose(FileNum)
+                                File.Open(FolderToInstall & VersionYear & "Bridge.dll", FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
                             Catch ex As Exception
-                                If ex.Message.ToLower.Contains("is denied.") Then
+                                If TypeOf ex Is UnauthorizedAccessException OrElse ex.Message.ToLower.Contains("is denied.") Then
                                     UpdateToPerUser = True
                                     Continue Do
                                 Else
@@ -319,11 +313,9 @@ Public Class MainWindow
 
                             End Try
                             Try
-                                Dim FileNum As Short = FreeFile()
-                                FileOpen(FileNum, UpdateTempFolder & "Microsoft.CodeAnalysis.CSharp.dll", OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockReadWrite)
-                                FileClose(FileNum)
+                                File.Open(FolderToInstall & "Microsoft.CodeAnalysis.CSharp.dll", FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
                             Catch ex As Exception
-                                If ex.Message.ToLower.Contains("is denied.") Then
+                                If TypeOf ex Is UnauthorizedAccessException OrElse ex.Message.ToLower.Contains("is denied.") Then
                                     UpdateToPerUser = True
                                     Continue Do
                                 Else
@@ -331,11 +323,9 @@ Public Class MainWindow
                                 End If
                             End Try
                             Try
-                                Dim FileNum As Short = FreeFile()
-                                FileOpen(FileNum, UpdateTempFolder & "Microsoft.CodeAnalysis.dll", OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockReadWrite)
-                                FileClose(FileNum)
+                                File.Open(FolderToInstall & "Microsoft.CodeAnalysis.dll", FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
                             Catch ex As Exception
-                                If ex.Message.ToLower.Contains("is denied.") Then
+                                If TypeOf ex Is UnauthorizedAccessException OrElse ex.Message.ToLower.Contains("is denied.") Then
                                     UpdateToPerUser = True
                                     Continue Do
                                 Else
@@ -393,7 +383,7 @@ Public Class MainWindow
                                 FileOpen(FileNum, DestinationFile, OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockReadWrite)
                                 FileClose(FileNum)
                             Catch ex As Exception
-                                If ex.Message.ToLower.Contains("is denied.") Then
+                                If TypeOf ex Is UnauthorizedAccessException OrElse ex.Message.ToLower.Contains("is denied.") Then
                                     If UpdateToPerUser Or itm.Contains("2027Ribbon") Then
                                         'we will attempt to replace the 2027Ribbon.dll even if it is protected
                                         'skip this error
@@ -402,7 +392,7 @@ Public Class MainWindow
                                         UpdateToPerUser = True
                                         Continue Do
                                     End If
-                                Else
+                                ElseIf TypeOf ex Is IOException Then
                                     SkipDueToLockedFile = True
                                 End If
                             End Try
@@ -569,3 +559,17 @@ Public Class MainWindow
         f.ShowDialog()
     End Sub
 End Class
+''' <summary>
+''' The updater's version check, kept out of the window so that it runs where WPF does not: number by number
+''' (1.10.0.00 is newer than 1.9.0.00), or as text where either is no version (a key an ini lacks).
+''' </summary>
+Public Module UpdateVersions
+    Public Function IsNewerVersion(webVersion As String, currentVersion As String) As Boolean
+        Dim webParsed As System.Version = Nothing
+        Dim currentParsed As System.Version = Nothing
+        If System.Version.TryParse(webVersion, webParsed) AndAlso System.Version.TryParse(currentVersion, currentParsed) Then
+            Return webParsed > currentParsed
+        End If
+        Return String.CompareOrdinal(If(webVersion, ""), If(currentVersion, "")) > 0
+    End Function
+End Module

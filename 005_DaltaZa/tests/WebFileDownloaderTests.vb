@@ -88,6 +88,15 @@ Public Class WebFileDownloaderTests
         Assert.Equal(6, File.ReadAllLines(Ini).Length)
     End Sub
 
+    ''' <summary>The updater's check of a web version against the installed one: 1.10 is newer than 1.9.</summary>
+    <Fact>
+    Public Sub WebVersionIsNewerNumberByNumber()
+        Assert.True(DaltaZa.UpdateVersions.IsNewerVersion("1.10.0.00", "1.9.0.00"))
+        Assert.False(DaltaZa.UpdateVersions.IsNewerVersion("1.9.0.00", "1.10.0.00"))
+        Assert.True(DaltaZa.UpdateVersions.IsNewerVersion("1.0.0.05", "1.0.0.00"))
+        Assert.False(DaltaZa.UpdateVersions.IsNewerVersion("1.0.0.00", "1.0.0.00"))
+    End Sub
+
     ''' <summary>The updater as Get Updates writes it, alone in a folder: a process of its own (Mono's C# shell, based
     ''' elsewhere) runs its start-up, then the 2027Bridge member its progress shows.</summary>
     <Fact>
