@@ -12,8 +12,8 @@ Partial Public Class SaveCollectionWindow
     End Sub
 
     Private Sub OKButton_Click(sender As Object, e As RoutedEventArgs) Handles OKButton.Click
-        ' A name made only of spaces passes this check.
-        If SelectedNameComboBox.Text = "" Then
+        ' A name made only of spaces is treated as missing.
+        If String.IsNullOrWhiteSpace(SelectedNameComboBox.Text) Then
             MsgBox("Please enter a Collection name.", MsgBoxStyle.OkOnly, "Missing Name")
             Exit Sub
         Else

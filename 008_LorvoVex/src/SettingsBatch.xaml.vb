@@ -43,7 +43,7 @@ Partial Public Class SettingsBatch
 
     Private Sub ConfirmButton_Click(sender As Object, e As RoutedEventArgs) Handles ConfirmButton.Click
         ' Only the task name is required; the save location is not checked here.
-        If TaskNameTextBox.Text = "" Then
+        If String.IsNullOrWhiteSpace(TaskNameTextBox.Text) Then
             MsgBox("Task Name should not be empty.  Please enter a name for the task.", MsgBoxStyle.OkOnly, "Enter Task Name")
             Exit Sub
         End If
