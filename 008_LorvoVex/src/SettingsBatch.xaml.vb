@@ -29,8 +29,9 @@ Partial Public Class SettingsBatch
             lv_XReferenceDirectory = fileInfo.Directory.FullName
         End If
 
-        ' This runs on cancel too, passing the empty string and replacing the text box with the
+        ' This runs only when a folder was chosen, replacing the text box with the
         ' result.
+        If lv_XReferenceDirectory = "" Then Exit Sub
         Dim lv_Path As String = FileRoutines.GetUNCPath(lv_XReferenceDirectory)
         SaveLocationTextBox.Text = lv_Path
     End Sub
