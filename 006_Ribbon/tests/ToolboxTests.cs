@@ -52,7 +52,7 @@ namespace Ribbon.Tests
             var model = Host.Model(Systems);
             var output = Host.Click(model, System(category, family, type));
             Assert.Contains($"added 37 {cls} '{type.Replace("radius", "Radius").Replace("elbows", "Elbows")}'", output);
-            Assert.Contains("Posted command: ID_ActivateDuctLock", output);
+            Assert.Contains("Posted command: ID_CreateSimilar", output);
             var saved = File.ReadAllText(model);
             Assert.Contains("hidden=\"37\"", saved);
             Assert.Contains(size, saved);

@@ -236,7 +236,7 @@ namespace Revit.GARRILOR
 
                     // PostCommand only queues the command. It runs after this method and the
                     // calling command return, so no code here sees its effect.
-                    UiApp.PostCommand(RevitCommandId.LookupPostableCommandId(PostableCommand.ActivateDuctLock));
+                    UiApp.PostCommand(RevitCommandId.LookupPostableCommandId(PostableCommand.CreateSimilar));
 
 
 
@@ -378,9 +378,9 @@ namespace Revit.GARRILOR
                     UpdaterRegistry.AddTrigger(yarut.GetUpdaterId(), classFilter,
                     Element.GetChangeTypeAny());
 
-                    // Posts the same ActivateDuctLock command the duct branch uses. It runs after
+                    // Posts the same CreateSimilar command the duct branch uses. It runs after
                     // this method returns.
-                    UiApp.PostCommand(RevitCommandId.LookupPostableCommandId(PostableCommand.ActivateDuctLock));
+                    UiApp.PostCommand(RevitCommandId.LookupPostableCommandId(PostableCommand.CreateSimilar));
 
 
                 }
@@ -487,7 +487,7 @@ namespace Revit.GARRILOR
                     UpdaterRegistry.AddTrigger(yarut.GetUpdaterId(), classFilter,
                     Element.GetChangeTypeAny());
 
-                    UiApp.PostCommand(RevitCommandId.LookupPostableCommandId(PostableCommand.ActivateDuctLock));
+                    UiApp.PostCommand(RevitCommandId.LookupPostableCommandId(PostableCommand.CreateSimilar));
 
 
                 }
@@ -598,7 +598,7 @@ namespace Revit.GARRILOR
                     Element.GetChangeTypeAny());
 
                     // Queues the same postable command as the other branches.
-                    UiApp.PostCommand(RevitCommandId.LookupPostableCommandId(PostableCommand.ActivateDuctLock));
+                    UiApp.PostCommand(RevitCommandId.LookupPostableCommandId(PostableCommand.CreateSimilar));
 
 
                 }
