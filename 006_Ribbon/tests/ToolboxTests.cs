@@ -102,6 +102,24 @@ namespace Ribbon.Tests
         }
 
         [Fact]
+        public void InsertGroupClosesTheSourceModelItOpenedAndTakesEscapeAtThePickAsACancel()
+        {
+            var source = Host.Temp("Cores.rvt", "<model><element id=\"5\" class=\"GroupType\" name=\"Toilet Core\" /></model>");
+            // No pick answer: the user presses Escape.
+            var output = Host.Click(Host.Model(""), new ButtonDefinition { EventType = "InsertGroup", Path = source, FamilyTypeName = "Toilet Core" }, new OpenModels());
+            Assert.Contains("Open models: 1", output);
+            Assert.Contains("[User Cancelled] User cancelled.", output);
+            Assert.DoesNotContain("Could not place group", output);
+        }
+
+        /// <summary>Tells how many models are open.</summary>
+        class OpenModels : IExternalEventHandler
+        {
+            public void Execute(UIApplication app) => Console.WriteLine("Open models: " + app.Application.Documents.Size);
+            public string GetName() => "Models";
+        }
+
+        [Fact]
         public void ApplyTempViewTemplateTogglesTheTemplateOnTheActiveView()
         {
             var model = Host.Model("<element id=\"21\" class=\"ViewPlan\" category=\"OST_Views\" name=\"Electrical Plan\" template=\"true\" />");

@@ -378,6 +378,8 @@ namespace Revit.GARRILOR
                 // group type name.
                 string GroupPath = ReceivedRFCustomToolboxEventData.Path;
                 string GroupTypeName = ReceivedRFCustomToolboxEventData.FamilyTypeName;
+                // A model opened only for copying, closed again once the copy is committed.
+                Document openedSourceDoc = null;
 
 
                 using (var t = new Transaction(thedoc, "Load Group"))
@@ -437,7 +439,10 @@ namespace Revit.GARRILOR
                                     try
                                     {
                                         // open a particular document
+                                        int openCount = theApp.Documents.Size;
                                         sourceDoc = theApp.OpenDocumentFile(GroupPath);
+                                        // A model already open under another spelling of its path comes back as it is and stays open.
+                                        if (theApp.Documents.Size > openCount) { openedSourceDoc = sourceDoc; }
                                     }
                                     catch (System.Exception ex)
                                     {
@@ -530,6 +535,12 @@ namespace Revit.GARRILOR
                     t.Commit();
                 }
 
+                // Closed without saving, whether or not the copy succeeded.
+                if (openedSourceDoc != null)
+                {
+                    openedSourceDoc.Close(false);
+                }
+
 
                 // Looks the group up again by name, ignoring case, so the step works both for a
                 // type copied just now and for one that was already loaded.
@@ -566,7 +577,7 @@ namespace Revit.GARRILOR
                                 }
                                 catch { }
                             }
-                            catch (System.OperationCanceledException)
+                            catch (Autodesk.Revit.Exceptions.OperationCanceledException)
                             {
                                 TaskDialog.Show("User Cancelled", "User cancelled.");
                             }
