@@ -1053,6 +1053,8 @@ namespace Ribbon
                 if (view.SortDescriptions.Count > 0)
                 {
                     var sortedItems = view.Cast<SheetData>().ToList();
+                    // Rows hidden by the filter are kept, after the visible ones, in their list order.
+                    sortedItems.AddRange(MyListOfSheetsAndViews.Where(x => !sortedItems.Contains(x)).ToList());
 
                     MyListOfSheetsAndViews.Clear();
                     foreach (var i in sortedItems)
@@ -1362,9 +1364,8 @@ namespace Ribbon
         }
         /// <summary>
         /// Clearing the text also raises TextChanged, which restarts the debounce timer.
-        /// ResetGridFilter removes the whole filter at once, so the Sheets/Views boxes stop
-        /// applying until that timer fires 500 ms later and UpdateDataGridFilter sets FilterRow
-        /// again with no terms.
+        /// The search terms are emptied and FilterRow is applied again at once, so the
+        /// Sheets/Views boxes keep applying.
         /// </summary>
         private void ClearSearch_Click(object sender, RoutedEventArgs e)
         {
@@ -1372,7 +1373,8 @@ namespace Ribbon
             SearchTextBox.Focus();
 
             // refresh your collection view filter so results update
-            ResetGridFilter();
+            _activeTerms = Array.Empty<string>();
+            UpdateDataGridFilter();
         }
 
         /// <summary>
@@ -1774,7 +1776,7 @@ namespace Ribbon
 
             string currentName = "";
             if ((bool)PrintSetNamedRadioButton.IsChecked)
-                currentName = PrinSetNameComboBox.SelectedValue.ToString();
+                currentName = PrinSetNameComboBox.SelectedValue?.ToString() ?? "";
 
             string Name = Microsoft.VisualBasic.Interaction.InputBox("New print set name: ", "Print Set Name", currentName);
             if (Name == "")
