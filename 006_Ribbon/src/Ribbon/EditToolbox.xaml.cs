@@ -897,6 +897,8 @@ namespace Ribbon
         {
             if (DoneInitializing)
             {
+                Radio_ImageCopyToToolbox.Visibility = System.Windows.Visibility.Hidden;
+                Radio_ImageLinkToOrig.Visibility = System.Windows.Visibility.Hidden;
                 if (!string.IsNullOrEmpty(Textbox_ImagePath.Text))
                 {
                     string ConvertedImagePath = Revit.GARRILOR.FileRoutines.ConvertPathToSystemVariables(Textbox_ImagePath.Text);
