@@ -12,6 +12,7 @@ namespace Ribbon
     public partial class ListPreview : Window
     {
         private readonly IReadOnlyList<string> _names;
+        private string _titleBeforeCopy;
 
         public ListPreview(IEnumerable<string> names)
         {
@@ -36,7 +37,11 @@ namespace Ribbon
             {
                 // For the names "A" and "B" this sets "A" and "B" on separate lines.
                 Clipboard.SetText(_names.Count == 0 ? string.Empty : string.Join(System.Environment.NewLine, _names));
-                var originalTitle = Title;
+                if (_titleBeforeCopy == null)
+                {
+                    _titleBeforeCopy = Title;
+                }
+                var originalTitle = _titleBeforeCopy;
                 Title = "Copied!";
                 var timer = new System.Windows.Threading.DispatcherTimer
                 {
@@ -47,6 +52,7 @@ namespace Ribbon
                 timer.Tick += (s, _) =>
                 {
                     Title = originalTitle;
+                    _titleBeforeCopy = null;
                     timer.Stop();
                 };
                 timer.Start();
