@@ -512,9 +512,11 @@ namespace Ribbon
                                     // other format goes straight to the WPF decoder.
                                     if (ButtonPath.EndsWith(".ico", StringComparison.OrdinalIgnoreCase))
                                     {
-                                        System.Drawing.Icon MyIcon = new System.Drawing.Icon(ButtonPath);
-                                        System.Drawing.Bitmap bitmap = MyIcon.ToBitmap();
-                                        MyBitmapImage = ConvertBitmapToBitmapImage(bitmap);
+                                        using (System.Drawing.Icon MyIcon = new System.Drawing.Icon(ButtonPath))
+                                        using (System.Drawing.Bitmap bitmap = MyIcon.ToBitmap())
+                                        {
+                                            MyBitmapImage = ConvertBitmapToBitmapImage(bitmap);
+                                        }
                                     }
                                     else
                                     {
@@ -687,9 +689,11 @@ namespace Ribbon
                                             {
                                                 if (ButtonPath2.EndsWith(".ico", StringComparison.OrdinalIgnoreCase))
                                                 {
-                                                    System.Drawing.Icon MyIcon = new System.Drawing.Icon(ButtonPath2);
-                                                    System.Drawing.Bitmap bitmap = MyIcon.ToBitmap();
-                                                    MyBitmapImage2 = ConvertBitmapToBitmapImage(bitmap);
+                                                    using (System.Drawing.Icon MyIcon = new System.Drawing.Icon(ButtonPath2))
+                                                    using (System.Drawing.Bitmap bitmap = MyIcon.ToBitmap())
+                                                    {
+                                                        MyBitmapImage2 = ConvertBitmapToBitmapImage(bitmap);
+                                                    }
                                                 }
                                                 else
                                                 {
@@ -724,9 +728,11 @@ namespace Ribbon
                                             {
                                                 if (ButtonPath2.EndsWith(".ico", StringComparison.OrdinalIgnoreCase))
                                                 {
-                                                    System.Drawing.Icon MyIcon = new System.Drawing.Icon(ButtonPath2);
-                                                    System.Drawing.Bitmap bitmap = MyIcon.ToBitmap();
-                                                    MyBitmapImage2 = ConvertBitmapToBitmapImage(bitmap);
+                                                    using (System.Drawing.Icon MyIcon = new System.Drawing.Icon(ButtonPath2))
+                                                    using (System.Drawing.Bitmap bitmap = MyIcon.ToBitmap())
+                                                    {
+                                                        MyBitmapImage2 = ConvertBitmapToBitmapImage(bitmap);
+                                                    }
                                                 }
                                                 else
                                                 {
@@ -1383,9 +1389,11 @@ namespace Ribbon
                             {
                                 if (ButtonPath.EndsWith(".ico", StringComparison.OrdinalIgnoreCase))
                                 {
-                                    System.Drawing.Icon MyIcon = new System.Drawing.Icon(ButtonPath);
-                                    System.Drawing.Bitmap bitmap = MyIcon.ToBitmap();
-                                    MyBitmapImage = ConvertBitmapToBitmapImage(bitmap);
+                                    using (System.Drawing.Icon MyIcon = new System.Drawing.Icon(ButtonPath))
+                                    using (System.Drawing.Bitmap bitmap = MyIcon.ToBitmap())
+                                    {
+                                        MyBitmapImage = ConvertBitmapToBitmapImage(bitmap);
+                                    }
                                 }
                                 else
                                 {
@@ -1844,9 +1852,11 @@ namespace Ribbon
                     // empty-image fallback.
                     if (ToolboxDefinition.ImagePath.EndsWith(".ico", StringComparison.OrdinalIgnoreCase))
                     {
-                        System.Drawing.Icon MyIcon = new System.Drawing.Icon(ToolboxDefinition.ImagePath);
-                        System.Drawing.Bitmap bitmap = MyIcon.ToBitmap();
-                        MyBitmapImage2 = ConvertBitmapToBitmapImage(bitmap);
+                        using (System.Drawing.Icon MyIcon = new System.Drawing.Icon(ToolboxDefinition.ImagePath))
+                        using (System.Drawing.Bitmap bitmap = MyIcon.ToBitmap())
+                        {
+                            MyBitmapImage2 = ConvertBitmapToBitmapImage(bitmap);
+                        }
                     }
                     else
                     {
@@ -2969,9 +2979,11 @@ namespace Ribbon
                 {
                     if (ButtonPath.EndsWith(".ico", StringComparison.OrdinalIgnoreCase))
                     {
-                        System.Drawing.Icon MyIcon = new System.Drawing.Icon(ButtonPath);
-                        System.Drawing.Bitmap bitmap = MyIcon.ToBitmap();
-                        MyBitmapImage = ConvertBitmapToBitmapImage(bitmap);
+                        using (System.Drawing.Icon MyIcon = new System.Drawing.Icon(ButtonPath))
+                        using (System.Drawing.Bitmap bitmap = MyIcon.ToBitmap())
+                        {
+                            MyBitmapImage = ConvertBitmapToBitmapImage(bitmap);
+                        }
                     }
                     else
                     {
@@ -3092,7 +3104,7 @@ namespace Ribbon
             {
                 // A new Bitmap given only width and height uses 32-bit ARGB, so transparency from
                 // the icon survives the redraw.
-                var bmpCopy = new System.Drawing.Bitmap(bmp.Width, bmp.Height);
+                using var bmpCopy = new System.Drawing.Bitmap(bmp.Width, bmp.Height);
                 // Fixing the resolution keeps the decoded image's DPI independent of the source
                 // bitmap's.
                 bmpCopy.SetResolution(72, 72);
