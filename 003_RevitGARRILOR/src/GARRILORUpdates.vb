@@ -118,6 +118,7 @@ Public Class UpdateFreeMove
             args2(2) = elements
             Dim result2 As Result = objInstance.GetType().InvokeMember("Execute", Reflection.BindingFlags.InvokeMethod,
                                                                 Nothing, objInstance, args2)
+            message = CStr(args2(1))
 
             Execute = result2
 
@@ -158,6 +159,7 @@ Public Class UpdateCircuitTagForSchedule
             args2(2) = elements
             Dim result2 As Result = objInstance.GetType().InvokeMember("Execute", Reflection.BindingFlags.InvokeMethod,
                                                                 Nothing, objInstance, args2)
+            message = CStr(args2(1))
 
             Execute = result2
 
@@ -239,6 +241,7 @@ Public Class UpdateRaytraceElementCreatorSub
             args2(2) = elements
             Dim result2 As Result = objInstance.GetType().InvokeMember("Execute", Reflection.BindingFlags.InvokeMethod,
                                                                 Nothing, objInstance, args2)
+            message = CStr(args2(1))
 
             Execute = result2
 
@@ -280,6 +283,7 @@ Public Class UpdateOpenSelectedLink
             args2(2) = elements
             Dim result2 As Result = objInstance.GetType().InvokeMember("Execute", Reflection.BindingFlags.InvokeMethod,
                                                                 Nothing, objInstance, args2)
+            message = CStr(args2(1))
 
             Execute = result2
 
@@ -321,6 +325,7 @@ Public Class UpdateReloadCADLink
             args2(2) = elements
             Dim result2 As Result = objInstance.GetType().InvokeMember("Execute", Reflection.BindingFlags.InvokeMethod,
                                                                 Nothing, objInstance, args2)
+            message = CStr(args2(1))
 
             Execute = result2
 
@@ -361,6 +366,7 @@ Public Class UpdateOtherTool2
             args2(2) = elements
             Dim result2 As Result = objInstance.GetType().InvokeMember("Execute", Reflection.BindingFlags.InvokeMethod,
                                                                 Nothing, objInstance, args2)
+            message = CStr(args2(1))
 
             Execute = result2
 
@@ -401,6 +407,7 @@ Public Class UpdateSetRevitIniValues
             args2(2) = elements
             Dim result2 As Result = objInstance.GetType().InvokeMember("Execute", Reflection.BindingFlags.InvokeMethod,
                                                                 Nothing, objInstance, args2)
+            message = CStr(args2(1))
 
             Execute = result2
 
@@ -646,6 +653,7 @@ Public Class UpdateCADLineWeightFile
             args2(2) = elements
             Dim result2 As Result = objInstance.GetType().InvokeMember("Execute", Reflection.BindingFlags.InvokeMethod,
                                                                 Nothing, objInstance, args2)
+            message = CStr(args2(1))
 
             Execute = result2
 
