@@ -200,7 +200,7 @@ Public Class PSchedTests
 
     <Fact>
     Public Sub WritesTheListOfDataTypes()
-        ' Nothing in the tool calls it (the first commit has no caller); run it as the tool's code, on the open window.
+        ' Nothing in the tool calls it; run it as the tool's code, on the open window.
         Dim Output = Run("Project.xml", Sub(F, D) F.GetType().GetMethod("ExportDataTypesToCSV", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, Nothing))
         Dim Csv = File.ReadAllLines(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\RFTools Files\ParameterDataTypesList2023_AllForge.csv")
         Assert.Contains("autodesk.spec.aec:length-2.0.0", Csv)
