@@ -474,29 +474,29 @@ Partial Public Class PSched2
             Next
             ' Insert new binding for this parameter and these categories
             If instanceBinding Then
-                Dim instTest As InstanceBinding = Nothing
-                instTest = app.Create.NewInstanceBinding(cats)
+                Dim instanceBind As InstanceBinding = Nothing
+                instanceBind = app.Create.NewInstanceBinding(cats)
 
                 ' Insert returns False when the definition is already bound, which sends the call
                 ' on to ReInsert to replace the existing binding with one over the merged category
                 ' set. False comes back only when both calls refuse.
-                If doc.ParameterBindings.Insert(param, instTest, GroupUnderGroup) Then
+                If doc.ParameterBindings.Insert(param, instanceBind, GroupUnderGroup) Then
                     Return True
 
-                ElseIf doc.ParameterBindings.ReInsert(param, instTest, GroupUnderGroup) Then
+                ElseIf doc.ParameterBindings.ReInsert(param, instanceBind, GroupUnderGroup) Then
                     Return True
                 Else
                     Return False
                 End If
             Else
-                Dim kitsect As TypeBinding = Nothing
-                kitsect = app.Create.NewTypeBinding(cats)
+                Dim typeBind As TypeBinding = Nothing
+                typeBind = app.Create.NewTypeBinding(cats)
 
                 ' Follows the same Insert-then-ReInsert order as the instance branch, using a type
                 ' binding over the same category set.
-                If doc.ParameterBindings.Insert(param, kitsect, GroupUnderGroup) Then
+                If doc.ParameterBindings.Insert(param, typeBind, GroupUnderGroup) Then
                     Return True
-                ElseIf doc.ParameterBindings.ReInsert(param, kitsect, GroupUnderGroup) Then
+                ElseIf doc.ParameterBindings.ReInsert(param, typeBind, GroupUnderGroup) Then
                     Return True
                 Else
                     Return False

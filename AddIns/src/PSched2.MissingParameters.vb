@@ -495,10 +495,10 @@ Partial Public Class PSched2
             End If
         End If
         ' SelectedName is read after the dialog closes. An empty name is treated as a cancel.
-        Dim MSTS = New SPTemplateSave(CurrentTemplateList)
-        MSTS.ShowDialog()
+        Dim SaveTemplateNameForm = New SPTemplateSave(CurrentTemplateList)
+        SaveTemplateNameForm.ShowDialog()
 
-        TemplateName = MSTS.SelectedName
+        TemplateName = SaveTemplateNameForm.SelectedName
         If TemplateName <> "" Then
             Dim ToRenameParameters As IList(Of ParameterInfo) = New List(Of ParameterInfo)
             ' Rows already stored under the chosen name are queued for removal so that they are

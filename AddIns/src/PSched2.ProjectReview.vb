@@ -513,7 +513,7 @@ Partial Public Class PSched2
                     ' Reset for every parameter, so each family is checked once per parameter.
                     Dim AlreadyDoneFamilies As New System.Collections.Generic.List(Of String)
                     For Each el As Autodesk.Revit.DB.Element In PreFilteredElemList
-                        Dim pm_t As Autodesk.Revit.DB.Parameter = Nothing
+                        Dim FoundParameter As Autodesk.Revit.DB.Parameter = Nothing
                         Dim FamName As String = GetFamilyStringFromElement(el)
 
                         ' Elements of families that aren't picked are ignored, and the key must
@@ -531,7 +531,7 @@ Partial Public Class PSched2
                                             'shared parameter
                                             'this can contain a True or Yes/no or numeric value
                                             If pInfos.GUID.ToString = pInfo_Missing.GUID Then
-                                                pm_t = pInfos
+                                                FoundParameter = pInfos
                                                 Exit For
                                             End If
 
@@ -543,7 +543,7 @@ Partial Public Class PSched2
                                 Next
 
                                 'now check for the parameter in the type parameters too
-                                If pm_t Is Nothing Then
+                                If FoundParameter Is Nothing Then
                                     'check type for value (only one thing selected, meaning one type)
                                     Dim TypeParameters As Autodesk.Revit.DB.ParameterSetIterator = GetTypeParameterSetIterator(el)
                                     ' When GetTypeParameterSetIterator gives Nothing, only the
@@ -556,7 +556,7 @@ Partial Public Class PSched2
                                                     'shared parameter
                                                     'this can contain a True or Yes/no or numeric value
                                                     If pInfos.GUID.ToString = pInfo_Missing.GUID Then
-                                                        pm_t = pInfos
+                                                        FoundParameter = pInfos
                                                         Exit While
                                                     End If
 
@@ -570,7 +570,7 @@ Partial Public Class PSched2
                                 End If
                                 ' The parameter was found on neither the instance nor its type, so
                                 ' the entry is tagged with the family key and recorded as missing.
-                                If pm_t Is Nothing Then
+                                If FoundParameter Is Nothing Then
                                     pInfo_Missing.TemplateName = FamName
                                     pInfo_NotAssigned.Add(pInfo_Missing)
                                 End If

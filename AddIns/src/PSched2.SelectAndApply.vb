@@ -229,7 +229,7 @@ NextRow:
             Dim def As Autodesk.Revit.DB.Definition = Nothing
 
             'Now do the actual record transfer
-            Dim ThisParam804File As DefinitionFile = CreateOrAppendSharedParamsFile(app, fileName)
+            Dim SharedParamDefFile As DefinitionFile = CreateOrAppendSharedParamsFile(app, fileName)
 
             Dim TempName As String = TempParamInfo.Name
             Dim TempIsVisible As Boolean
@@ -249,7 +249,7 @@ NextRow:
                 TempGroupName = "Exported Parameters"
             End If
 
-            Dim group As DefinitionGroup = GetOrCreateSharedParamsGroup(ThisParam804File, TempGroupName)
+            Dim group As DefinitionGroup = GetOrCreateSharedParamsGroup(SharedParamDefFile, TempGroupName)
             def = GetOrCreateSharedParamDefinition(group, TempForgeTypeId, TempName, TempIsVisible, TempParamInfo.Tooltip, CBool(TempParamInfo.UserModifiable))
 
             Dim externalDef As ExternalDefinition = TryCast(def, ExternalDefinition)
