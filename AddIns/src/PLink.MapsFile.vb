@@ -375,8 +375,8 @@ Partial Public Class PLink
             Next
             ' Recording the new timestamp keeps this form's own write from counting as another
             ' user's change next time.
-            Dim fiaunderscorereportMapFile As New System.IO.FileInfo(TextFileName)
-            DateMapsFileLastModified = fiaunderscorereportMapFile.LastWriteTime
+            Dim TextFileInfo As New System.IO.FileInfo(TextFileName)
+            DateMapsFileLastModified = TextFileInfo.LastWriteTime
         Catch ex As Exception
             ' Any failure in the write or the refresh lands here; the caller's lists still hold
             ' the merged content.

@@ -748,10 +748,10 @@ Partial Public Class PLink
         ' The current sort text is kept across Items.Clear and set back, so the chosen sort
         ' survives the refill even though the items now come only from the remaining maps' source
         ' elements.
-        Dim checkthis As String = SortParametersComboBox.Text
+        Dim SortText As String = SortParametersComboBox.Text
         SortParametersComboBox.Items.Clear()
         SortParametersComboBox.Items.AddRange(GetListOfPropertiesAndParametersFromElementMap(AllElementMaps, "Source", False, New List(Of Element)))
-        SortParametersComboBox.Text = checkthis
+        SortParametersComboBox.Text = SortText
 
         DoneInitializing = True
     End Sub

@@ -145,10 +145,10 @@ NewRuleName:
     ''' <summary>
     ''' Runs every saved rule against the open documents and adds a pair for each source and
     ''' destination element whose composite parameter values are equal. LinkCount counts only pairs
-    ''' that are really new. The grid is refreshed only when ShouldRefreshMaos is True, while saving
+    ''' that are really new. The grid is refreshed only when ShouldRefreshMaps is True, while saving
     ''' and rebuilding the sort list happen whenever at least one pair was added.
     ''' </summary>
-    Private Sub AddLinksFromSavedRules(ShouldRefreshMaos As Boolean)
+    Private Sub AddLinksFromSavedRules(ShouldRefreshMaps As Boolean)
 
         Dim gt As New GeneralTools
         Dim LinkCount As Integer = 0
@@ -372,7 +372,7 @@ NewRuleName:
 
         If LinkCount > 0 Then
 
-            If ShouldRefreshMaos Then
+            If ShouldRefreshMaps Then
                 If ElementMapsDataGrid.CurrentCell IsNot Nothing Then
                     ' The map behind the row of the current cell is passed when a cell is current;
                     ' otherwise Nothing is passed.

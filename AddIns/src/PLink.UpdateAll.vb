@@ -157,9 +157,9 @@ Partial Public Class PLink
                 ' TreeView2 gets clones of TreeView1's top-level nodes. Both trees therefore start
                 ' from the same document and can be changed on their own afterwards.
                 For Each MyNode As TreeNode In TreeView1.Nodes
-                    Dim MyTelerikNode As New TreeNode
-                    MyTelerikNode = CType(MyNode.Clone, TreeNode)
-                    TreeView2.Nodes.Add(MyTelerikNode)
+                    Dim SecondNode As New TreeNode
+                    SecondNode = CType(MyNode.Clone, TreeNode)
+                    TreeView2.Nodes.Add(SecondNode)
                 Next
             End If
 
@@ -630,10 +630,10 @@ Partial Public Class PLink
 
             'required because of restricted write-access
             schemaBuilder.SetVendorId("RUSH")
-            Dim monProjectPath As FieldBuilder
+            Dim PathFieldBuilder As FieldBuilder
 
             'create a simple field
-            monProjectPath = schemaBuilder.AddSimpleField("RFSharedFilesPath", GetType(String))
+            PathFieldBuilder = schemaBuilder.AddSimpleField("RFSharedFilesPath", GetType(String))
 
             schemaBuilder.SetSchemaName("RFProjects")
 
@@ -642,7 +642,7 @@ Partial Public Class PLink
 
             Dim MyProjectPathObject As New Entity(revitProjectFilesPathSchema)
 
-            Dim monProjectField As Field = revitProjectFilesPathSchema.GetField("RFSharedFilesPath")
+            Dim PathField As Field = revitProjectFilesPathSchema.GetField("RFSharedFilesPath")
             ' This deletion is the only document change the transaction makes. The transaction is
             ' committed even if building the schema failed.
             MyDoc.ProjectInformation.DeleteEntity(revitProjectFilesPathSchema)
