@@ -134,7 +134,7 @@ Partial Public Class PLink
     Private Sub LanguageOptionsButton_Click(sender As Object, e As EventArgs) Handles LanguageOptionsButton.Click
         Dim LangXferForm As New RFTranslate("Parameter Linker")
         LangXferForm.ShowDialog()
-        MsgBox("You will need to close and reopen the tool to see all translation changes.", 0, "Translation Changes")
+        MsgBox("You will need to close and reopen the tool to see all translation changes.", MsgBoxStyle.OkOnly, "Translation Changes")
         FileRoutines.TranslateThisForm(Me, False)
     End Sub
 

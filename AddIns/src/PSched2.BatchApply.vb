@@ -106,7 +106,7 @@ Partial Public Class PSched2
                 System.IO.File.Copy(MyTemplatesFilePath, SFD.FileName, True)
                 MsgBox("Finished saving file to '" & SFD.FileName & "'")
             Catch ex As Exception
-                MsgBox("Unable to create backup.  Check the file names.", 0, "File Not Saved")
+                MsgBox("Unable to create backup.  Check the file names.", MsgBoxStyle.OkOnly, "File Not Saved")
             End Try
         End If
     End Sub
@@ -232,7 +232,7 @@ Partial Public Class PSched2
         Try
             System.Diagnostics.Process.Start("explorer.exe", "https://www.paramtools.example/Revit_To_Excel_and_Shared_Parameters_Tools_Documentation.html")
         Catch ex As Exception
-            MsgBox("Unable to open documentation.  Please go to www.paramtools.example and click on the documentation tab.", 0, "Web error")
+            MsgBox("Unable to open documentation.  Please go to www.paramtools.example and click on the documentation tab.", MsgBoxStyle.OkOnly, "Web error")
         End Try
     End Sub
 

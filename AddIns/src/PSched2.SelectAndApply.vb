@@ -456,8 +456,8 @@ NextRow:
 
         Response = System.Windows.Forms.MessageBox.Show("Are you sure you want to clear the list of selected parameters?", "Confirm Clear", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question)
 
-        ' The value 6 is DialogResult.Yes; any other answer leaves the list unchanged.
-        If Response = 6 Then
+        ' Any answer other than Yes leaves the list unchanged.
+        If Response = DialogResult.Yes Then
             SelectedParameterList.Clear()
             TransferSelectedListToSelectedGrid(False)
         Else
