@@ -450,8 +450,8 @@ Partial Public Class DraftXL
     ''' LineStyle is assigned, unlike the lines from DrawLineOnView.
     ''' </summary>
     Private Sub DrawArcOnView(StartPoint As XYZ, EndPoint As XYZ, MidPoint As XYZ, CurrentView As View, MyDoc As Document)
-        Dim Radar As Arc = Arc.Create(StartPoint, EndPoint, MidPoint)
-        Dim newCurve As DetailCurve = MyDoc.Create.NewDetailCurve(CurrentView, Radar)
+        Dim ArcCurve As Arc = Arc.Create(StartPoint, EndPoint, MidPoint)
+        Dim newCurve As DetailCurve = MyDoc.Create.NewDetailCurve(CurrentView, ArcCurve)
     End Sub
 
     Private Sub DrawCircleOnView(Center As XYZ, Radius As Double, CurrentView As View, MyDoc As Document)

@@ -480,14 +480,14 @@ Partial Public Class DraftXL
                     ' parts, or parts that do not form a valid date, throw and leave the status as
                     ' Unknown.
                     Dim FilePart1 As String() = iFile.DateUpdated.Split("_")
-                    Dim JanPart As String = FilePart1(0)
-                    Dim DayPart As String = FilePart1(1)
-                    Dim YearPart As String = FilePart1(2)
+                    Dim YearPart As String = FilePart1(0)
+                    Dim MonthPart As String = FilePart1(1)
+                    Dim DayPart As String = FilePart1(2)
 
                     Dim HourPart As String = FilePart1(3)
                     Dim MinutePart As String = FilePart1(4)
                     Dim SecondPart As String = FilePart1(5)
-                    Dim filedate As Date = New Date(JanPart, DayPart, YearPart, HourPart, MinutePart, SecondPart)
+                    Dim filedate As Date = New Date(YearPart, MonthPart, DayPart, HourPart, MinutePart, SecondPart)
 
                     ' DateDiff returns filedate minus systemdate in seconds. It is negative when
                     ' the source was written after the stamp, so the row reads Not Current; an

@@ -230,7 +230,7 @@ Partial Public Class DraftXL
 
         Dim ViewFound As Autodesk.Revit.DB.View
         Dim ViewFamilyTypeFound As ViewFamilyType
-        Dim TransactionGroup1 As Transaction
+        Dim ViewTransaction As Transaction
 
         Dim ErrorCode As String
 
@@ -253,7 +253,7 @@ Partial Public Class DraftXL
         End If
 
         ' All deleting, creating and renaming below happens inside this single transaction.
-        TransactionGroup1 = New Transaction(MyDoc, "Create drafting view")
+        ViewTransaction = New Transaction(MyDoc, "Create drafting view")
         ' The error code is updated as the method progresses, so the message in the outer handler
         ' shows the last step reached.
         ErrorCode = "0"
@@ -261,7 +261,7 @@ Partial Public Class DraftXL
             Try
                 ' If the transaction fails to start, the method still goes on; later changes to
                 ' the document then depend on Revit accepting them outside a transaction.
-                TransactionGroup1.Start()
+                ViewTransaction.Start()
             Catch ex As Exception
                 MsgBox("Unable to start Revit transaction: Create drafting view.  Attempting to continue anyway.",
                        MsgBoxStyle.ApplicationModal, Title:="Transation Start Failed")
@@ -293,7 +293,7 @@ Partial Public Class DraftXL
 
                                     ' The commit happens before the return, so the cleared content
                                     ' is saved even though the outer Try is left early.
-                                    TransactionGroup1.Commit()
+                                    ViewTransaction.Commit()
 
                                     ErrorCode = "A4"
                                     Return tv
@@ -302,7 +302,7 @@ Partial Public Class DraftXL
                                     DeleteAllLineworkInView(tv)
                                     ErrorCode = "A6"
 
-                                    TransactionGroup1.Commit()
+                                    ViewTransaction.Commit()
 
                                     Return tv
                                 End If
@@ -311,7 +311,7 @@ Partial Public Class DraftXL
                                 DeleteAllLineworkInView(tv)
                                 ErrorCode = "A8"
 
-                                TransactionGroup1.Commit()
+                                ViewTransaction.Commit()
 
                                 Return tv
                             End If
@@ -348,7 +348,7 @@ Partial Public Class DraftXL
             ' transaction.
             If ViewFamilyTypeFound Is Nothing Then
                 MsgBox("Unable to create drafting view in this project.  Try creating a default drafting view manually to initialize default settings.", MsgBoxStyle.ApplicationModal, Title:="Unable to Create Drafting View")
-                TransactionGroup1.RollBack()
+                ViewTransaction.RollBack()
                 Return Nothing
             End If
 
@@ -374,7 +374,7 @@ Partial Public Class DraftXL
             Try
                 ' The commit runs even after a failed rename, and in that case it saves only the
                 ' deletion.
-                TransactionGroup1.Commit()
+                ViewTransaction.Commit()
             Catch ex As Exception
                 MsgBox("Unable to end Revit transaction.  Attempting to continue anyway.",
                        MsgBoxStyle.ApplicationModal, Title:="Transation End Failed")
@@ -390,8 +390,8 @@ Partial Public Class DraftXL
         Catch ex As Exception
             ' A transaction that is still open is rolled back here, so partial changes are not
             ' kept in the document.
-            If TransactionGroup1.GetStatus() = TransactionStatus.Started Then TransactionGroup1.RollBack()
-            TransactionGroup1.Dispose()
+            If ViewTransaction.GetStatus() = TransactionStatus.Started Then ViewTransaction.RollBack()
+            ViewTransaction.Dispose()
             MsgBox("Error creating drafting view.  Please send this message to support for more information. Error code: " & ErrorCode & vbCrLf & ex.Message, MsgBoxStyle.ApplicationModal, Title:="Error Creating View")
         End Try
     End Function
@@ -542,14 +542,14 @@ Partial Public Class DraftXL
             ' no workbook was opened, the outer catch skips the process cleanup entirely.
             mExcelWorkbook.Close(False)
             ReleaseExcel(False)
-            Dim ABC() As System.Diagnostics.Process
+            Dim ExcelProcesses() As System.Diagnostics.Process
             ' Every process named Excel is listed, including ones not started by this form.
-            ABC = System.Diagnostics.Process.GetProcessesByName("Excel")
-            Dim XYZ As System.Diagnostics.Process
-            For Each XYZ In ABC
+            ExcelProcesses = System.Diagnostics.Process.GetProcessesByName("Excel")
+            Dim ExcelProcess As System.Diagnostics.Process
+            For Each ExcelProcess In ExcelProcesses
                 ' Only IDs recorded in ExcelProcessIDsOnStartup are kept, so an Excel instance
                 ' started by anything after that snapshot is also ended.
-                If ExcelProcessIDsOnStartup.Contains(XYZ.Id) = True Then
+                If ExcelProcessIDsOnStartup.Contains(ExcelProcess.Id) = True Then
                     'Leave this one alone.
                 Else
                     Try
@@ -562,7 +562,7 @@ Partial Public Class DraftXL
                     End Try
                     ' Kill ends the process at once without a save prompt. An exception here ends
                     ' the loop through the outer catch, leaving the remaining processes running.
-                    XYZ.Kill()
+                    ExcelProcess.Kill()
                 End If
             Next
         Catch ex As Exception
