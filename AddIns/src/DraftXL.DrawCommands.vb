@@ -390,7 +390,7 @@ Partial Public Class DraftXL
                         ' shorter line throws on the array index and is reported with its 1-based
                         ' line number, blank lines included, then skipped; a 17th field, when
                         ' present, is read as Input16, and further fields are ignored.
-                        Dim MyArray As String() = MyStringList(i).Split({CType("" & ControlChars.Tab, [String])}, StringSplitOptions.None)
+                        Dim MyArray As String() = MyStringList(i).Split({"" & ControlChars.Tab}, StringSplitOptions.None)
                         Dim MyD As DrawingCommand
                         MyD.TypeName = MyArray(0)
                         MyD.Input1 = MyArray(1)
@@ -443,7 +443,7 @@ Partial Public Class DraftXL
                         ' Fields 1 to 4 are required: a line with fewer throws outside the
                         ' per-field handlers and is reported and skipped. Fields 5 to 18 are
                         ' optional, and each missing one becomes an empty string.
-                        Dim MyArray As String() = MyStringList(i).Split({CType("" & ControlChars.Tab, [String])}, StringSplitOptions.None)
+                        Dim MyArray As String() = MyStringList(i).Split({"" & ControlChars.Tab}, StringSplitOptions.None)
                         Dim MyFile As DraftXLProjectFile
 
                         'Field 1

@@ -469,10 +469,9 @@ searchLoop:
         Next
         myStrList.AddRange(DXF2KFunctions.EndDXF2KFile())
         Dim outputLines As String() = myStrList.ToArray()
-        Dim myStringList As IEnumerable(Of String) = TryCast(outputLines, IEnumerable(Of String))
         ' The file is written with Encoding.Unicode, so the output is UTF-16 rather than ANSI
         ' text.
-        File.WriteAllLines(fName, myStringList, System.Text.Encoding.Unicode)
+        File.WriteAllLines(fName, outputLines, System.Text.Encoding.Unicode)
     End Sub
 
     ' Makes all the rows in the DataGridView selected.
