@@ -308,9 +308,7 @@ Partial Public Class DraftXL
         ' Create the line. 
         Try
             Dim Line As Line = Line.CreateBound(StartPoint, EndPoint)
-            Dim NewDoc As Document
-            NewDoc = MyDoc
-            Dim newCurve As DetailCurve = NewDoc.Create.NewDetailCurve(CurrentView, Line)
+            Dim newCurve As DetailCurve = MyDoc.Create.NewDetailCurve(CurrentView, Line)
             ' Give the line the LineStyle. 
             Dim myCurve As CurveElement = TryCast(newCurve, CurveElement)
             Dim lp As GraphicsStyle

@@ -93,8 +93,6 @@ Partial Public Class DraftXL
                 ' Caches a good ballpark ActiveSheet
                 mExcelWorksheet = FileRoutines.ExcelHelper.InvokePropGet(worksheets, "Item", New Object() {1})
             Catch
-                Dim wtf As String
-                wtf = ""
             Finally
                 FileRoutines.ExcelHelper.FinalReleaseCom(worksheets)
             End Try

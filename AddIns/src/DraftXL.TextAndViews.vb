@@ -557,8 +557,6 @@ Partial Public Class DraftXL
                         ' any failure is ignored.
                         System.GC.Collect()
                     Catch ex As Exception
-                        Dim q As String = ex.Message
-                        Dim quote As String = q
                     End Try
                     ' Kill ends the process at once without a save prompt. An exception here ends
                     ' the loop through the outer catch, leaving the remaining processes running.
@@ -566,8 +564,6 @@ Partial Public Class DraftXL
                 End If
             Next
         Catch ex As Exception
-            Dim z As String = ex.Message
-            Dim y As String = z
         End Try
     End Sub
 
