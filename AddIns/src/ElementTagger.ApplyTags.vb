@@ -669,7 +669,7 @@ Partial Public Class ElementTagger
             ' Places the notice flush with the bottom-right corner of the working area. For
             ' example, an area with Right 1920 and Bottom 1040 and a 300x120 form gives a location
             ' of (1620, 920).
-            Dim screen1 As Rectangle = Screen.GetWorkingArea(CType(MyModelessForm, Control))
+            Dim screen1 As Rectangle = Screen.GetWorkingArea(MyModelessForm)
             MyModelessForm.Location = New System.Drawing.Point(screen1.Right - (MyModelessForm.Size.Width), screen1.Bottom - MyModelessForm.Size.Height)
         Catch ex As Exception
             Dim ex1 As String = ex.Message

@@ -656,7 +656,7 @@ Partial Public Class ElementTagger
             End If
         Else
             'by default now assume that the operator is "equals"
-            If CStr(ValueToCheck2.ToLower).Trim = CStr(CompareValue2.ToLower).Trim Then
+            If ValueToCheck2.ToLower.Trim = CompareValue2.ToLower.Trim Then
                 AllParams2aAreMet = True
             End If
         End If
