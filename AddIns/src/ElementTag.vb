@@ -19,11 +19,6 @@ Imports System.Runtime.InteropServices
 	End function
 
 	Public Function Execute(ByVal revit As Autodesk.Revit.UI.ExternalCommandData, ByRef message As String, ByVal elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result Implements Autodesk.Revit.UI.IExternalCommand.Execute
-		' Get the Revit UIApplication and UIDocument 
-		Dim revitUIApp As Autodesk.Revit.UI.UIApplication = revit.Application
-		Dim revitUIDoc As Autodesk.Revit.UI.UIDocument = revitUIApp.ActiveUIDocument
-		' Get the Revit Application and Document 
-		Dim revitApp As Autodesk.Revit.DB.Document = revitUIApp.ActiveUIDocument.Document
 		Dim etf As New ElementTagger(revit, message)
 		etf.ShowDialog()
 		etf.Dispose()

@@ -71,7 +71,6 @@ Partial Public Class ElementTagger
                         End If
                     Next
                 Catch ex As Exception
-                    Dim asdf As String = ""
                 End Try
             Next
 
