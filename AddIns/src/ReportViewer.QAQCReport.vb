@@ -116,19 +116,19 @@ Partial Public Class ReportViewer
         End If
 
         'ELEMENTS
-        Dim TermXFilteredElementCollector As New FilteredElementCollector(MyDoc)
+        Dim ElecEquipFilteredElementCollector As New FilteredElementCollector(MyDoc)
         ' Collects electrical equipment instances from MyDoc. WhereElementIsNotElementType drops
         ' family types, so only placed equipment is examined.
-        Dim TermXCollector As IList(Of Element) = TermXFilteredElementCollector.OfCategory(BuiltInCategory.OST_ElectricalEquipment) _
+        Dim ElecEquipCollector As IList(Of Element) = ElecEquipFilteredElementCollector.OfCategory(BuiltInCategory.OST_ElectricalEquipment) _
             .WhereElementIsNotElementType() _
             .ToElements()
-        Dim TermXReturnList As New List(Of Element)
+        Dim ElecEquipReturnList As New List(Of Element)
         ' Keeps only family instances whose MEP model has at least one electrical-domain connector
         ' of a power system type. Equipment whose only connectors are of other electrical system
-        ' types never reaches TermXReturnList, so no electrical check considers it. Every element
+        ' types never reaches ElecEquipReturnList, so no electrical check considers it. Every element
         ' kept is a FamilyInstance with a non-null MEPModel. Later loops read MEPModel from these
         ' elements without a null test.
-        For Each Element As Element In TermXCollector
+        For Each Element As Element In ElecEquipCollector
             Dim FI As FamilyInstance = TryCast(Element, FamilyInstance)
             If FI IsNot Nothing Then
                 Dim MEP As MEPModel = FI.MEPModel
@@ -169,7 +169,7 @@ Partial Public Class ReportViewer
                         Next
                     End If
                     If CheckToAdd = True Then
-                        TermXReturnList.Add(Element)
+                        ElecEquipReturnList.Add(Element)
                     End If
                 End If
             End If
@@ -226,7 +226,7 @@ Partial Public Class ReportViewer
         Next
 
 
-        ' Applies the same power-connector filter as TermXReturnList to mechanical equipment from
+        ' Applies the same power-connector filter as ElecEquipReturnList to mechanical equipment from
         ' CurrDoc. Only the items kept here are required to have a matching equipment connection.
         Dim MechEquipElecReturnList As New List(Of Element)
         For Each Element As Element In MechEquipmentList
@@ -394,7 +394,7 @@ Partial Public Class ReportViewer
         ' other than itself, that is, a circuit feeding it from elsewhere. Systems whose base
         ' equipment is the element itself are circuits it supplies. A panel feeding ten circuits
         ' but fed by none therefore still lands in ElecEquipNoSystemList.
-        For Each ee As Element In TermXReturnList
+        For Each ee As Element In ElecEquipReturnList
             Dim FI As FamilyInstance = TryCast(ee, FamilyInstance)
             Dim HaveConnChecked As Boolean = False
             If FI IsNot Nothing Then
@@ -544,7 +544,7 @@ Partial Public Class ReportViewer
         ' circuit (value vs -1) is therefore always listed. For example, Main Amps 225 on a 225 A
         ' feeder is equal and skipped, while 225 on a 200 A feeder is listed with 200 as the
         ' rating.
-        For Each ELED As Element In TermXReturnList
+        For Each ELED As Element In ElecEquipReturnList
 
             Dim Flag As Boolean = False
             Dim FI As FamilyInstance = TryCast(ELED, FamilyInstance)
@@ -821,7 +821,7 @@ Partial Public Class ReportViewer
         ' Lists only equipment whose family part type is the panelboard code, that is absent from
         ' PanelsInSchedules, and whose total-load parameter is non-zero. An unloaded panelboard
         ' without a schedule is therefore not reported.
-        For Each EESC As Element In TermXReturnList
+        For Each EESC As Element In ElecEquipReturnList
             Dim FI As FamilyInstance = TryCast(EESC, FamilyInstance)
             If FI IsNot Nothing Then
                 ' The part type is read from the family (FI.Symbol.Family), not the instance, so
@@ -933,7 +933,7 @@ Partial Public Class ReportViewer
         ' For example, panel name "LP-1A" with load name "PANEL lp-1a" matches, while load name "LP-1"
         ' does not contain "lp-1a" and is listed. Equipment with no feeding circuit produces no
         ' row.
-        For Each ELED As Element In TermXReturnList
+        For Each ELED As Element In ElecEquipReturnList
             Dim Flag As Boolean = False
             Dim FI As FamilyInstance = TryCast(ELED, FamilyInstance)
             If FI IsNot Nothing Then
@@ -1059,7 +1059,7 @@ Partial Public Class ReportViewer
         ' transformer-fed panel with "MLO" is listed with MCB as the default, while a panel fed
         ' from another panel with "MLO 400A" passes. Unfed panelboards expect MLO and show an
         ' empty Fed From.
-        For Each EESC As Element In TermXReturnList
+        For Each EESC As Element In ElecEquipReturnList
             Dim FI As FamilyInstance = TryCast(EESC, FamilyInstance)
             If FI IsNot Nothing Then
                 Dim FamilyCheck As Parameter = FI.Symbol.Family.Parameter(BuiltInParameter.FAMILY_CONTENT_PART_TYPE)
