@@ -22,10 +22,10 @@ Partial Public Class ViewAndSheetCreatorWEditor
     Private Sub ResetButton_Click(sender As Object, e As EventArgs) Handles ResetButton.Click
 
         'Here's the file location of where we are putting the file. 
-        Dim DesktopPath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-        ' DesktopPath holds the My Documents folder, so templates live in a subfolder there; the
+        Dim MyDocumentsPath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+        ' Templates live in a subfolder of My Documents; the
         ' trailing backslash lets file names be appended directly.
-        Dim TemplateMainFolder As String = DesktopPath & "\RFTools Files\"
+        Dim TemplateMainFolder As String = MyDocumentsPath & "\RFTools Files\"
 
         ' CreateDirectory succeeds when the folder already exists, so no existence check is needed
         ' first.
@@ -66,8 +66,8 @@ Partial Public Class ViewAndSheetCreatorWEditor
     End Sub
     Private Sub BrowseButton_Click(sender As Object, e As EventArgs) Handles BrowseButton.Click
         'Here's the file location of where we are putting the file. 
-        Dim DesktopPath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-        Dim TemplateMainFolder As String = DesktopPath & "\RFTools Files\"
+        Dim MyDocumentsPath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+        Dim TemplateMainFolder As String = MyDocumentsPath & "\RFTools Files\"
 
         FileIO.FileSystem.CreateDirectory(TemplateMainFolder)
 
