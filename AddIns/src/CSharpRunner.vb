@@ -100,11 +100,10 @@ Public Class CSRunner : Implements Autodesk.Revit.UI.IExternalCommand
                 ' The returned string is always empty on success. Every failure, whether a
                 ' compile error, a missing class or method, or an exception raised while
                 ' invoking, ends in the message box below.
-                Dim MyString = CompilerRunner.CompileAndRunCSharpCode(MyCSRunnerForm.CodeRichTextBox.Text, MyUIApp)
+                CompilerRunner.CompileAndRunCSharpCode(MyCSRunnerForm.CodeRichTextBox.Text, MyUIApp)
 
 
             Catch ex As Exception
-                Dim Result As String = ""
                 MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Error")
 
             End Try
