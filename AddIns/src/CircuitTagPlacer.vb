@@ -47,12 +47,12 @@ Public Class CircuitTagPlacer
     ''' placed so far.
     ''' </summary>
     Private Sub PlaceTagsButton_Click(sender As Object, e As EventArgs) Handles PlaceTagsButton.Click
-        Dim HatchDoubleVal As Double, HatchSingleVal As Double
+        Dim HorizontalOffsetValue As Double, VerticalOffsetValue As Double
 
         ' Val reads leading numeric text and stops at the first character that is not part of a
         ' number. Text like "abc" gives 0, so no offset is applied in that direction.
-        HatchDoubleVal = Val(HorizontalOffset.Text)
-        HatchSingleVal = Val(VerticalOffset.Text)
+        HorizontalOffsetValue = Val(HorizontalOffset.Text)
+        VerticalOffsetValue = Val(VerticalOffset.Text)
         Close()
 
         Dim t As New Transaction(MyDoc, "Circuit Tag Placement")
@@ -92,16 +92,16 @@ Public Class CircuitTagPlacer
 
             ' Stays False when a selection already existed, so the loop at Again runs once. It is
             ' set True on the first interactive pick, which makes the handler repeat.
-            Dim counter As Boolean = False
+            Dim PickingInteractively As Boolean = False
 Again:
-            If counter = True Then
+            If PickingInteractively = True Then
                 ' Clears the previous pick so the next pass sees an empty selection and prompts
                 ' again.
                 MyUIDoc.Selection.SetElementIds(New List(Of ElementId))
             End If
             Dim MyPickedObject As Reference = Nothing
             If MyUIDoc.Selection.GetElementIds.Count = 0 Then
-                counter = True
+                PickingInteractively = True
                 Try
                     ' PickObject throws when the user cancels. The Catch treats that as the end of
                     ' the session.
@@ -202,13 +202,13 @@ Again:
                             InitialPoint = OriginalPoint
 
                             Dim ZChange As Double = 0
-                            Dim SingleTranslation As Double = ScaleFactor * HatchDoubleVal
-                            Dim DoubleTranslation As Double = ScaleFactor * HatchSingleVal
+                            Dim HorizontalTranslation As Double = ScaleFactor * HorizontalOffsetValue
+                            Dim VerticalTranslation As Double = ScaleFactor * VerticalOffsetValue
                             ' Rotates the (horizontal, vertical) offset by the angle. With angle
                             ' π, scale factor 1, vertical 2.1 and horizontal 0: cos π = -1 and sin
                             ' π ≈ 0, so X is unchanged and Y drops by 2.1. A flipped work plane
                             ' gives angle 0, and Y rises by 2.1 instead.
-                            OriginalPoint = New XYZ(OriginalPoint.X + (SingleTranslation * Math.Cos(RadAnglePlane) - DoubleTranslation * Math.Sin(RadAnglePlane)), OriginalPoint.Y - ScaleFactor * ZChange + (DoubleTranslation * Math.Cos(RadAnglePlane) + SingleTranslation * Math.Sin(RadAnglePlane)), OriginalPoint.Z)
+                            OriginalPoint = New XYZ(OriginalPoint.X + (HorizontalTranslation * Math.Cos(RadAnglePlane) - VerticalTranslation * Math.Sin(RadAnglePlane)), OriginalPoint.Y - ScaleFactor * ZChange + (VerticalTranslation * Math.Cos(RadAnglePlane) + HorizontalTranslation * Math.Sin(RadAnglePlane)), OriginalPoint.Z)
                             Dim ThisRef As Reference = New Reference(SelectedElement)
                             ' Creates a horizontal tag with no leader in the active view, by
                             ' category, at the shifted point. ChangeTypeId then swaps in the
@@ -267,7 +267,7 @@ Again:
 
             Next
             ' Repeats only in interactive mode; a preselected set is tagged in one pass.
-            If counter = True Then GoTo Again
+            If PickingInteractively = True Then GoTo Again
 
 
         Catch ex As Exception
@@ -323,7 +323,7 @@ FinishUp:
         Try
             Dim filter As ElementClassFilter = New ElementClassFilter(GetType(FamilySymbol))
 
-            Dim NeedsTagLoading As Boolean = False
+            Dim DefaultTagFound As Boolean = False
 
             'Pre-collect the family symbols for quick lookup later. 
             Dim fec As FilteredElementCollector = New FilteredElementCollector(MyDoc).OfCategory(BuiltInCategory.OST_ElectricalFixtureTags)
@@ -340,16 +340,16 @@ FinishUp:
                     Dim v As FamilySymbol = TryCast(TagElement, FamilySymbol)
                     Dim MyFamily As Family = v.Family
                     Dim FamilyName As String = MyFamily.Name
-                    ' NeedsTagLoading becomes True when the default family is found. The load
+                    ' DefaultTagFound becomes True when the default family is found. The load
                     ' below runs only when it stays False.
                     If FamilyName = DefaultTagName Then
-                        NeedsTagLoading = True
+                        DefaultTagFound = True
                     End If
                 Catch ex As Exception
                     MsgBox("Error 2:  " & ex.Message.ToString)
                 End Try
             Next
-            If NeedsTagLoading = False Then
+            If DefaultTagFound = False Then
                 t = New Transaction(MyDoc, "Load Tag")
                 t.Start()
 
@@ -381,10 +381,10 @@ FinishUp:
             MyUseableList = GetFamilyTypeListFromCategory(Mycat, MyDoc)
             FamilyTypeComboBox.Items.Clear()
             FamilyTypeComboBox.Items.AddRange(MyUseableList.ToArray)
-            Dim employeeCount As Integer = FamilyTypeComboBox.Items.Count - 1
+            Dim LastIndex As Integer = FamilyTypeComboBox.Items.Count - 1
             ' Selects the first circuit entry of either default family. If none matches, the combo
             ' keeps empty text and PlaceTagsButton refuses to run.
-            For i = 0 To employeeCount
+            For i = 0 To LastIndex
 
                 If FamilyTypeComboBox.Items.Item(i).ToString.StartsWith("Electrical Fixture Tag (G): Circuit") _
                 Or FamilyTypeComboBox.Items.Item(i).ToString.StartsWith("Electrical Fixture Tag: Circuit") Then
