@@ -372,12 +372,11 @@ FinishUp:
                 End If
                 t.Commit()
             End If
-            Dim FamilyInt As Integer = -2005004
-            Dim Mycat As BuiltInCategory = CType(FamilyInt, BuiltInCategory)
+            Dim Mycat As BuiltInCategory = BuiltInCategory.OST_ElectricalFixtureTags
             Dim MyUseableList As List(Of String)
             MyUseableList = New List(Of String)
-            ' The list holds one "Family: Type" string for each element type of the category made
-            ' from FamilyInt.
+            ' The list holds one "Family: Type" string for each element type of the category
+            ' Mycat.
             MyUseableList = GetFamilyTypeListFromCategory(Mycat, MyDoc)
             FamilyTypeComboBox.Items.Clear()
             FamilyTypeComboBox.Items.AddRange(MyUseableList.ToArray)
