@@ -161,8 +161,7 @@ Again:
                     ' still gets a tag from the right family.
                     For Each tagSymbol As Element In eList
                         Try
-                            Dim SymbolElement As Element = TryCast(tagSymbol, FamilySymbol)
-                            Dim MyFamilySymbol As FamilySymbol = SymbolElement
+                            Dim MyFamilySymbol As FamilySymbol = TryCast(tagSymbol, FamilySymbol)
                             Dim MyFamily As Family = MyFamilySymbol.Family
                             Dim FamilyName As String = MyFamily.Name
                             Dim SymbolName As String = tagSymbol.Name
@@ -409,10 +408,9 @@ FinishUp:
 
         'Get all the elements with the category
         Dim categoryFilter As ElementFilter = New ElementCategoryFilter(MyBIC)
-        Dim MyMyDoc As Document = CurrentDocument
         Dim classFilter As ElementFilter = New ElementClassFilter(GetType(ElementType))
         Dim logicalAndFilter As LogicalAndFilter = New LogicalAndFilter(categoryFilter, classFilter)
-        Dim fec As FilteredElementCollector = New FilteredElementCollector(MyMyDoc)
+        Dim fec As FilteredElementCollector = New FilteredElementCollector(CurrentDocument)
         Dim eList As ICollection(Of Element) = fec.WherePasses(logicalAndFilter).ToElements()
 
 
