@@ -79,7 +79,7 @@ Public Class HomeRunCreator
 
         Dim MultiplierString As String = "1"
         Dim OffsetDlg As New HomerunOptions
-        Dim OnlyWiresMade As Boolean = True
+        Dim HomerunsOnly As Boolean = True
         ' The dialog opens while the transaction is running; cancelling it does not stop the
         ' command, it only keeps the default multiplier "1" and homeruns-only mode.
         OffsetDlg.ShowDialog()
@@ -94,7 +94,7 @@ Public Class HomeRunCreator
         End If
         If Not OffsetDlg.SelectedCancel Then
             MultiplierString = OffsetDlg.SelectedMultiplier
-            OnlyWiresMade = OffsetDlg.SelectedHomerunsOnly
+            HomerunsOnly = OffsetDlg.SelectedHomerunsOnly
         End If
         ' A blank multiplier falls back to 1, and text that CDbl cannot parse also ends up as 1
         ' below.
@@ -158,7 +158,7 @@ Public Class HomeRunCreator
                                 Dim EleX As Double = CDbl(GTools.GetParameterOrPropertyValue(AttachedElement, "Location.X", doc, "Either", doc))
                                 Dim EleY As Double = CDbl(GTools.GetParameterOrPropertyValue(AttachedElement, "Location.Y", doc, "Either", doc))
                                 Dim EleZ As Double = CDbl(GTools.GetParameterOrPropertyValue(AttachedElement, "Location.Z", doc, "Either", doc))
-                                Dim CptrePoint As XYZ = New XYZ(EleX, EleY, EleZ)
+                                Dim CentrePoint As XYZ = New XYZ(EleX, EleY, EleZ)
                                 Dim ptlocation As LocationPoint = TryCast(AttachedElement.Location, LocationPoint)
                                 If Not ptlocation Is Nothing Then
                                     ''Must be a point
@@ -225,7 +225,7 @@ Public Class HomeRunCreator
                                 ' rotated about that centre by dAngle; e.g. OffX 1, OffY 0, Scale
                                 ' 1 and dAngle π/2 put the point 1 foot along +Y from the centre.
                                 ElementLocation = New XYZ(EleX + OffX * Scale, EleY + OffY * Scale, EleZ)
-                                MyTransform = Transform.CreateRotationAtPoint(XYZ.BasisZ, dAngle, CptrePoint)
+                                MyTransform = Transform.CreateRotationAtPoint(XYZ.BasisZ, dAngle, CentrePoint)
                                 ElementLocation = MyTransform.OfPoint(ElementLocation)
 
                             End If
@@ -292,7 +292,7 @@ Public Class HomeRunCreator
                     ' In homeruns-only mode each wire with no free connector is deleted, leaving
                     ' only homeruns; wiresMulti was filled by ToElements before the loop, so
                     ' deleting here does not change the list being walked.
-                    If OnlyWiresMade = True Then
+                    If HomerunsOnly = True Then
                         If WireUnattached = False Then doc.Delete(wire.Id)
                     End If
                 End If
