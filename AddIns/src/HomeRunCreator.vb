@@ -199,7 +199,6 @@ Public Class HomeRunCreator
                                         If Math.Abs(OrientDir.X) < 0.0001 And Math.Abs(OrientDir.Y) < 0.0001 Then
                                             HandDir = New XYZ(HandDir.Y, -HandDir.X, HandDir.Z)
                                             OrientDir = New XYZ(HandDir.Y, -HandDir.X, HandDir.Z)
-                                            Dim hmmWHy As Boolean = True
                                             If fam.CanFlipWorkPlane Then
                                                 If fam.IsWorkPlaneFlipped Then
                                                     HandDir = New XYZ(-HandDir.X, -HandDir.Y, HandDir.Z)
@@ -219,7 +218,6 @@ Public Class HomeRunCreator
                                     Else
                                     End If
                                 Catch Exc As Exception
-                                    Dim OKbknsjh As String = ""
                                 End Try
                                 ' The dialog offset is scaled, added to the element centre, then
                                 ' rotated about that centre by dAngle; e.g. OffX 1, OffY 0, Scale
