@@ -36,11 +36,11 @@ Public Class IncludeCircuitsInSelection
     End Sub
     Private Sub RunNextTasks(ByVal MyApp As UIApplication)
         '
-        Dim myDoc As UIDocument = MyApp.ActiveUIDocument
-        Dim doc As Document = myDoc.Document
-        Dim currElementIDs As ICollection(Of ElementId) = myDoc.Selection.GetElementIds()
+        Dim uiDoc As UIDocument = MyApp.ActiveUIDocument
+        Dim doc As Document = uiDoc.Document
+        Dim currElementIDs As ICollection(Of ElementId) = uiDoc.Selection.GetElementIds()
         ' Revit element IDs
-        Dim bipID As New List(Of ElementId)
+        Dim CircuitIds As New List(Of ElementId)
         Dim currElementId As ElementId
         For Each currElementId In currElementIDs
             '
@@ -60,8 +60,8 @@ Public Class IncludeCircuitsInSelection
                                 Exit Try
                             End If
                             For Each electricalSystem As ElectricalSystem In electricalSystemSet
-                                If Not bipID.Contains(electricalSystem.Id) Then
-                                    bipID.Add(electricalSystem.Id)
+                                If Not CircuitIds.Contains(electricalSystem.Id) Then
+                                    CircuitIds.Add(electricalSystem.Id)
                                 End If
                             Next electricalSystem
                         End If
@@ -72,16 +72,16 @@ Public Class IncludeCircuitsInSelection
             End Try
         Next
         ' add the new filtered IDs to selection
-        For Each id As ElementId In bipID
+        For Each id As ElementId In CircuitIds
             currElementIDs.Add(id)
         Next
         '
         Dim trans As New Transaction(doc, "Include Circuits in Selection")
         trans.Start()
-        myDoc.Selection.SetElementIds(currElementIDs)
+        uiDoc.Selection.SetElementIds(currElementIDs)
         trans.Commit()
         '
-        Dim msg As String = "Added " & bipID.Count & " circuits to selection."
+        Dim msg As String = "Added " & CircuitIds.Count & " circuits to selection."
         Dim msgForm As New ModelessMessage(msg, "Include Circuits in Selection", 0.8, 4)
         '
         msgForm.StartPosition = FormStartPosition.Manual
