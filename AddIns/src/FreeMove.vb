@@ -49,7 +49,7 @@ Public Class FreeMove
 	''
 
 	Private Sub RunNextTasks(ByVal MyApp As UIApplication)
-		Dim Revzilla As UIDocument = MyApp.ActiveUIDocument
+		Dim RevUIDoc As UIDocument = MyApp.ActiveUIDocument
 		Dim RevDoc As Document = MyApp.ActiveUIDocument.Document
 
 		Dim RevElem As Element
@@ -68,7 +68,7 @@ Public Class FreeMove
 				Exit Sub
 			End If
 		End If
-		RevSelSet = Revzilla.Selection.GetElementIds
+		RevSelSet = RevUIDoc.Selection.GetElementIds
 		RevElemSet = New ElementSet
 		For Each RevElemId In RevSelSet
 			RevElemSet.Insert(RevDoc.GetElement(RevElemId))
@@ -123,7 +123,7 @@ Public Class FreeMove
 			iCounter += 1
 		Next
 
-		Dim XYZ As Autodesk.Revit.DB.XYZ
+		Dim MoveVector As Autodesk.Revit.DB.XYZ
 		iCounter = 0
 
 		' This loop walks RevElemSet in the same order as the loop above and advances iCounter for
@@ -132,14 +132,14 @@ Public Class FreeMove
 		Try
 		For Each RevElem In RevElemSet
 			Dim IndeTag As IndependentTag = TryCast(RevElem, IndependentTag)
-			Dim wai As Electrical.Wire = TryCast(RevElem, Electrical.Wire)
+			Dim RevWire As Electrical.Wire = TryCast(RevElem, Electrical.Wire)
 			Dim cndt As Electrical.Conduit = TryCast(RevElem, Electrical.Conduit)
 
 			If IndeTag Is Nothing And cndt Is Nothing Then
 
 				' Only the plan offset is used, e.g. picks at (1, 2, 5) and (4, 6, 0) give (3, 4,
 				' 0).
-				XYZ = New XYZ(pto.X - pfrom.X, pto.Y - pfrom.Y, 0)
+				MoveVector = New XYZ(pto.X - pfrom.X, pto.Y - pfrom.Y, 0)
 
 				Dim l0 As LocationPoint = TryCast(RevElem.Location, LocationPoint)
 				Dim xyzLocation As XYZ
@@ -154,21 +154,21 @@ Public Class FreeMove
 				' moved by (0, 4, 0). Elements without a point location read the origin both times
 				' and are never trimmed.
 				If Math.Abs(xyzLocation.X - xyzCollection(iCounter).X) > 0.01 Then
-					XYZ = New XYZ(0, XYZ.Y, XYZ.Z)
+					MoveVector = New XYZ(0, MoveVector.Y, MoveVector.Z)
 				End If
 
 				If Math.Abs(xyzLocation.Y - xyzCollection(iCounter).Y) > 0.01 Then
-					XYZ = New XYZ(XYZ.X, 0, XYZ.Z)
+					MoveVector = New XYZ(MoveVector.X, 0, MoveVector.Z)
 				End If
 
 
 				' Wires are moved through their location curve, and every other element goes
 				' through ElementTransformUtils.
-				If wai Is Nothing Then
-					ElementTransformUtils.MoveElement(RevDoc, RevElem.Id, XYZ)
+				If RevWire Is Nothing Then
+					ElementTransformUtils.MoveElement(RevDoc, RevElem.Id, MoveVector)
 				Else
 					Dim lc As LocationCurve = TryCast(RevElem.Location, LocationCurve)
-					lc.Move(XYZ)
+					lc.Move(MoveVector)
 				End If
 			Else
 
