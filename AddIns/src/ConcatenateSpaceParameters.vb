@@ -15,11 +15,11 @@ Public Class ConcatenateSpaceParameters
         Dim uiApp As Autodesk.Revit.UI.UIApplication = revit.Application
         Dim ActiveDoc As Autodesk.Revit.DB.Document = uiApp.ActiveUIDocument.Document
 
-        Dim ExerciseLighting As Autodesk.Revit.DB.Transaction
-        ExerciseLighting = New Transaction(ActiveDoc, "Concatenate Space Parameters")
+        Dim SpaceTransaction As Autodesk.Revit.DB.Transaction
+        SpaceTransaction = New Transaction(ActiveDoc, "Concatenate Space Parameters")
         ' The transaction has to be running before any parameter Set call below, and it stays open
         ' across the whole loop.
-        ExerciseLighting.Start()
+        SpaceTransaction.Start()
 
         'Get all the spaces
         Dim collector As New FilteredElementCollector(ActiveDoc)
@@ -86,12 +86,12 @@ Public Class ConcatenateSpaceParameters
             Next
         Catch ex As Exception
             MsgBox(ex.Message, vbOKOnly + vbApplicationModal, "Error")
-            ExerciseLighting.RollBack()
+            SpaceTransaction.RollBack()
             message = ex.Message
             Return Result.Failed
         End Try
 
-        ExerciseLighting.Commit()
+        SpaceTransaction.Commit()
 
         ' The completion message appears only when no error interrupted the loop.
         MsgBox("Completed concatenation of Number = 'HVAC System' + 'Energy Level ID' + 'HVAC Mechanical Zone' + 'Energy Zone Type' + 'Energy Order Number' + 'Comments' for all spaces in the model.", vbOKOnly + vbApplicationModal, "Completed.")
