@@ -123,7 +123,7 @@ Public Class ElementGenerator
         ' Try then throws, so the user sees the message box and the type list stays empty.
         Dim ActiveCategory As Category = GetCategoryFromString(CategoriesComboBox.Text)
         Dim res As ICollection(Of Element)
-        Dim focs() As String
+        Dim FamilyTypeNames() As String
         Dim n As Integer = 0
         Try
             Dim initialfilter = New FilteredElementCollector(MyDoc)
@@ -148,15 +148,15 @@ Public Class ElementGenerator
             End If
             ' The array grows by one slot for each match and keeps its earlier entries. With no
             ' matches it stays Nothing, which is what the check below tests.
-            ReDim Preserve focs(n)
+            ReDim Preserve FamilyTypeNames(n)
             ' A family named "Desk" with a type "1500x750" is listed as "[Desk]1500x750".
-            focs(n) = "[" & FamSymb.Family.Name & "]" & FamSymb.Name
+            FamilyTypeNames(n) = "[" & FamSymb.Family.Name & "]" & FamSymb.Name
             n += 1
         Next
-        If focs Is Nothing Then
+        If FamilyTypeNames Is Nothing Then
             FamilyTypeComboBox.Text = ""
         Else
-            FamilyTypeComboBox.Items.AddRange(focs)
+            FamilyTypeComboBox.Items.AddRange(FamilyTypeNames)
             ' The list is Sorted, so the first entry in alphabetical order is selected.
             FamilyTypeComboBox.SelectedIndex = 0
         End If
