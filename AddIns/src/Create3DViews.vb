@@ -260,13 +260,13 @@ Public Class Create3DViews
                         'now get that level's elevation
                         Dim myLevel As Level
                         myLevel = doc.GetElement(levelId)
-                        Dim levelElevation As Double = 0
+                        Dim fallbackFactor As Double = 0
                         ' When the bottom clip plane has no level, GetElement yields Nothing. The
-                        ' lowest level is then used, and levelElevation 1 moves the value 20
+                        ' lowest level is then used, and fallbackFactor 1 moves the value 20
                         ' further down. Example: a lowest level at 0 with offset 0 gives myRevTop
                         ' -20.
                         If myLevel Is Nothing Then
-                            levelElevation = 1
+                            fallbackFactor = 1
                             Dim topLevel As Double = -1
                             For Each lev In levelSet
 
@@ -281,19 +281,19 @@ Public Class Create3DViews
                                 End If
                             Next
                         End If
-                        myRevTop = myLevel.ProjectElevation + offset - (levelElevation * 20)
+                        myRevTop = myLevel.ProjectElevation + offset - (fallbackFactor * 20)
 
                         levelId = myViewRange.GetLevelId(PlanViewPlane.CutPlane) 'need to adjust for empty model
                         offset = myViewRange.GetOffset(PlanViewPlane.CutPlane)
 
                         'now get that level's elevation
                         myLevel = doc.GetElement(levelId)
-                        levelElevation = 0
+                        fallbackFactor = 0
                         ' The cut plane gets the same fallback, but it picks the highest level and
                         ' adds 20. Example: a highest level at 30 with offset 0 gives myRevBottom
                         ' 50.
                         If myLevel Is Nothing Then
-                            levelElevation = 1
+                            fallbackFactor = 1
                             Dim topLevel As Double = -1
                             For Each lev In levelSet
 
@@ -306,7 +306,7 @@ Public Class Create3DViews
                             Next
                         End If
 
-                        myRevBottom = myLevel.ProjectElevation + offset + (levelElevation * 20)
+                        myRevBottom = myLevel.ProjectElevation + offset + (fallbackFactor * 20)
 
                         'IMPORTANT For nice box have to add additional compensation of 20 to set the offset just far enough so that all elements below will be seen
 
