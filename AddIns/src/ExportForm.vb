@@ -596,10 +596,10 @@ Public Class ExportForm
             ' cache root is rebuilt under that folder. When the key is absent or names no existing
             ' folder, the default root is kept.
             If File.Exists(sRevitIni) Then
-                Dim x1 As StringBuilder = New StringBuilder(1024)
-                GetPrivateProfileString("CloudModelCache", "CacheLocation", "", x1, 1024, sRevitIni)
-                If Directory.Exists(x1.ToString) Then
-                    ModelsRoot = x1.ToString & "\Autodesk Revit " & MyApp.Application.VersionNumber & "\CollaborationCache\" & MyLoginUserId & "\"
+                Dim CacheFolder As StringBuilder = New StringBuilder(1024)
+                GetPrivateProfileString("CloudModelCache", "CacheLocation", "", CacheFolder, 1024, sRevitIni)
+                If Directory.Exists(CacheFolder.ToString) Then
+                    ModelsRoot = CacheFolder.ToString & "\Autodesk Revit " & MyApp.Application.VersionNumber & "\CollaborationCache\" & MyLoginUserId & "\"
                 End If
             End If
 
@@ -739,11 +739,11 @@ Public Class ExportForm
                         RevitTransaction.Start()
 
                         Dim IE = New FilteredElementCollector(LoadedDoc)
-                        Dim ICollection As ICollection(Of Element)
+                        Dim ImportInstances As ICollection(Of Element)
                         Dim eleclassfilter As New ElementClassFilter(GetType(ImportInstance))
-                        ICollection = IE.WherePasses(eleclassfilter).ToElements()
+                        ImportInstances = IE.WherePasses(eleclassfilter).ToElements()
 
-                        For Each collectedEle As Element In ICollection
+                        For Each collectedEle As Element In ImportInstances
                             ' The list check prevents queuing the same element twice.
                             If ImportList.Contains(collectedEle) = False Then ImportList.Add(collectedEle)
                         Next
@@ -1051,11 +1051,11 @@ Public Class ExportForm
                                 RevitTransaction.Start()
 
                                 Dim IE = New FilteredElementCollector(LoadedDoc)
-                                Dim ICollection As ICollection(Of Element)
+                                Dim ImportInstances As ICollection(Of Element)
                                 Dim eleclassfilter As New ElementClassFilter(GetType(ImportInstance))
-                                ICollection = IE.WherePasses(eleclassfilter).ToElements()
+                                ImportInstances = IE.WherePasses(eleclassfilter).ToElements()
 
-                                For Each collectedEle As Element In ICollection
+                                For Each collectedEle As Element In ImportInstances
                                     If ImportList.Contains(collectedEle) = False Then ImportList.Add(collectedEle)
                                 Next
 
