@@ -117,7 +117,7 @@ Public Class CircuitTagForSchedule : Implements Autodesk.Revit.UI.IExternalComma
                 Try
                     load_length = Circuit.Length
                     cableform = ""
-                    parentID = CType(CType(Circuit, MEPSystem).BaseEquipment, Element).Id.Value.ToString()
+                    parentID = CType(Circuit, MEPSystem).BaseEquipment.Id.Value.ToString()
                 Catch ex As Exception
                     load_length = ""
                     cableform = ""

@@ -38,7 +38,7 @@ Public Class InspectSelection : Implements IExternalCommand
                         ' The layers come from the wall's type, not the wall instance, so every
                         ' wall of the same type reports the same structure.
                         Dim comStruc As CompoundStructure = _
-                            CType(InitialWall.WallType, HostObjAttributes).GetCompoundStructure()
+                            InitialWall.WallType.GetCompoundStructure()
                         Dim allLayers As IList(Of CompoundStructureLayer) = comStruc.GetLayers()
                         Dim thickLayer As Double
                         Dim thickLayerID As ElementId
