@@ -281,7 +281,7 @@ Public Class PowerSuite
                 CircHots = CStr(circ.HotConductorsNumber)
                 CircNeutrals = CStr(circ.NeutralConductorsNumber)
                 CircGrounds = CStr(circ.GroundConductorsNumber)
-                CCID = CStr(circ.Id.Value.ToString())
+                CCID = circ.Id.Value.ToString()
 
 
                 ' Fields follow the header by position. Length gets CircLength, WireSize gets
@@ -996,7 +996,7 @@ Public Class PowerSuite
                         Try
                             ' Num starts from the instance Mark; the parameter loops below may
                             ' replace it.
-                            DevLevel = CType(CurrentDeviceFamilyInstance, Element).Parameter(BuiltInParameter.ALL_MODEL_MARK).AsString
+                            DevLevel = CurrentDeviceFamilyInstance.Parameter(BuiltInParameter.ALL_MODEL_MARK).AsString
                         Catch ex As Exception
 
                         End Try

@@ -218,7 +218,7 @@ Public Class SelectOpenDocument
                         Dim loadedRoom As Autodesk.Revit.DB.Architecture.Room = TryCast(room, Autodesk.Revit.DB.Architecture.Room)
                         ' Rooms without a LocationPoint are skipped and get no tag.
                         Dim roomLoc As Autodesk.Revit.DB.LocationPoint = TryCast(loadedRoom.Location, Autodesk.Revit.DB.LocationPoint)
-                        If DirectCast(roomLoc, Autodesk.Revit.DB.LocationPoint) Is Nothing Then
+                        If roomLoc Is Nothing Then
                             Continue For
                         End If
 

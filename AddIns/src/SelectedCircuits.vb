@@ -113,8 +113,7 @@ Public Class SelectedCircuits
                                     If (Not (tryWire Is Nothing)) Then
                                         'Yes, the item is a wire.
                                         'Get the connectors of the wire
-                                        Dim x As Autodesk.Revit.DB.Electrical.Wire = CType(tryWire, Autodesk.Revit.DB.Electrical.Wire)
-                                        Dim connectorManager As ConnectorManager = x.ConnectorManager
+                                        Dim connectorManager As ConnectorManager = tryWire.ConnectorManager
                                         Dim connectors As ConnectorSet = Nothing
                                         If (Not (connectorManager Is Nothing)) Then
                                             Try

@@ -98,10 +98,9 @@ Public Class SetRevitIniValues
 
 
             allLines = lines.ToArray
-            Dim finalList As IEnumerable(Of String) = TryCast(allLines, IEnumerable(Of String))
             ' The file is always written back as UTF-16, whatever encoding it had when it was
             ' read.
-            System.IO.File.WriteAllLines(IniFilePath, finalList, System.Text.Encoding.Unicode)
+            System.IO.File.WriteAllLines(IniFilePath, allLines, System.Text.Encoding.Unicode)
             Return True
         Else
             Return False
