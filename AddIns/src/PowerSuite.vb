@@ -1167,8 +1167,7 @@ Public Class PowerSuite
         Dim prs() As Process = Process.GetProcesses
         For Each proc In prs
             If proc.MainWindowTitle.StartsWith(Title) Then
-                Dim myID As IntPtr = proc.MainWindowHandle
-                Return myID
+                Return proc.MainWindowHandle
             End If
         Next
         Return Nothing

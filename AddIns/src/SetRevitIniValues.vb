@@ -67,9 +67,8 @@ Public Class SetRevitIniValues
             Dim allLines() As String
 
             allLines = System.IO.File.ReadAllLines(IniFilePath)
-            Dim MyLinesList As New List(Of String)(allLines)
 
-            lines.AddRange(MyLinesList)
+            lines.AddRange(allLines)
 
             ' Clearing the array does not affect the list, which already holds its own references
             ' to every line.
@@ -136,9 +135,8 @@ Public Class SetRevitIniValues
             Dim allLines() As String
 
             allLines = System.IO.File.ReadAllLines(vRevitProgramDataFolderPath)
-            Dim MyLinesList As New List(Of String)(allLines)
 
-            lines.AddRange(MyLinesList)
+            lines.AddRange(allLines)
 
             Array.Clear(allLines, 0, allLines.Length)
             Dim i As Integer

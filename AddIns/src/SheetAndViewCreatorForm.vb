@@ -924,8 +924,7 @@ Public Class SheetAndViewCreatorForm
     Private Sub SetUpExcelFile(ByVal ExcelPathToUse As String)
         Try
 
-            Dim mExcelFileNameToOpen As String = ExcelPathToUse
-            InitializeExcel(mExcelFileNameToOpen, True)
+            InitializeExcel(ExcelPathToUse, True)
             ' Find the right tabs to open
             Dim DataSheet As Excel.Worksheet
             Dim excelrange As Excel.Range = Nothing
@@ -1212,8 +1211,7 @@ Public Class SheetAndViewCreatorForm
         End Try
 
         'Create Views and Sheets based on the XlBook's user data
-        Dim ExcelPathToUse As String = MyFilePath
-        SetUpExcelFile(ExcelPathToUse)
+        SetUpExcelFile(MyFilePath)
         ' True selects views-only mode, which reads the default path the lists were just written
         ' to.
         CreateViewsAndSheetsFromExcel(True)

@@ -1056,12 +1056,10 @@ Partial Public Class SpaceAndZoneToolsForm
                     Exit For
                 End If
             Next
-            Dim LevelIDValue As String = LevelValue
-            Dim LevelIDNewString As String = LevelIDNew
             ' An exact, instance-only write goes through WriteElementParameters. If a write fails,
             ' that method rolls back this handler's transaction, so no level ID from this run is
             ' kept.
-            WriteElementParameters(MyDoc.GetElement(MyElement.Id), "Instance", True, LevelIDNewString, LevelIDValue, MyTransaction)
+            WriteElementParameters(MyDoc.GetElement(MyElement.Id), "Instance", True, LevelIDNew, LevelValue, MyTransaction)
             If MyTransaction.GetStatus() <> TransactionStatus.Started Then Exit Sub
         Next
 
