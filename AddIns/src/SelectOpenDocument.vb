@@ -307,13 +307,13 @@ Public Class SelectOpenDocument
         RayTransaction.Start()
         Dim n As Autodesk.Revit.DB.XYZ = Autodesk.Revit.DB.XYZ.BasisZ
         Dim x As Autodesk.Revit.DB.XYZ = -Autodesk.Revit.DB.XYZ.BasisZ
-        Dim MyLoc As Autodesk.Revit.DB.XYZ
+        Dim RayDirection As Autodesk.Revit.DB.XYZ
         ' n points up and x points down; DirectionName picks which of them becomes the ray
         ' direction.
         If DirectionName = "Up" Then
-            MyLoc = n
+            RayDirection = n
         Else
-            MyLoc = x
+            RayDirection = x
         End If
         For Each ItemElement As Autodesk.Revit.DB.Element In SelectedElements
             ' Elements located by a curve, or with no location at all, are skipped.
@@ -349,7 +349,7 @@ Public Class SelectOpenDocument
                                                        Autodesk.Revit.DB.FindReferenceTarget.All, view)
                 ' FindNearest returns the closest hit along the ray from the point, or Nothing
                 ' when the ray hits nothing; elements with no hit stay where they are.
-                Dim scope As Autodesk.Revit.DB.ReferenceWithContext = refIntersector.FindNearest(MyLocationPoint, MyLoc)
+                Dim scope As Autodesk.Revit.DB.ReferenceWithContext = refIntersector.FindNearest(MyLocationPoint, RayDirection)
                 If scope IsNot Nothing Then
                     Dim reference As Autodesk.Revit.DB.Reference = scope.GetReference()
                     Dim point As Autodesk.Revit.DB.XYZ = reference.GlobalPoint
@@ -422,7 +422,7 @@ Public Class SelectOpenDocument
         Dim n As Autodesk.Revit.DB.XYZ = Autodesk.Revit.DB.XYZ.BasisZ
         Dim x As Autodesk.Revit.DB.XYZ = -Autodesk.Revit.DB.XYZ.BasisZ
         ' Start value only; the ray direction is replaced for each element.
-        Dim MyLoc As Autodesk.Revit.DB.XYZ = x
+        Dim RayDirection As Autodesk.Revit.DB.XYZ = x
         For Each ItemElement As Autodesk.Revit.DB.Element In SelectedElements
             Dim MyLocation As Autodesk.Revit.DB.LocationPoint = TryCast(ItemElement.Location, Autodesk.Revit.DB.LocationPoint)
             If MyLocation Is Nothing Then
@@ -440,7 +440,7 @@ Public Class SelectOpenDocument
             ' Rotates the hand orientation 90 degrees counterclockwise about Z. Hand (1, 0, 0)
             ' gives a ray direction of (0, 1, 0), and hand (0, 1, 0) gives (-1, 0, 0).
             Dim MyNewDirection As Autodesk.Revit.DB.XYZ = New Autodesk.Revit.DB.XYZ(-MyDirection.Y, MyDirection.X, MyDirection.Z)
-            MyLoc = MyNewDirection
+            RayDirection = MyNewDirection
             Dim LinkTransform As Autodesk.Revit.DB.XYZ = GetLinkTransformXYZ(doc)
             ' Same link shift as in MoveDirection, putting the point in the picked document's
             ' coordinates.
@@ -448,13 +448,13 @@ Public Class SelectOpenDocument
             ' The start point is moved back 0.04 against the first ray, toward the side the second
             ' ray covers. For example, point (10, 5, 3) with direction (0, 1, 0) gives (10, 4.96,
             ' 3). Both rays start from this point.
-            Dim NewLocationPoint As Autodesk.Revit.DB.XYZ = New Autodesk.Revit.DB.XYZ(MyLocationPoint.X - (MyLoc.X * 0.04), MyLocationPoint.Y - (MyLoc.Y * 0.04), MyLocationPoint.Z)
+            Dim NewLocationPoint As Autodesk.Revit.DB.XYZ = New Autodesk.Revit.DB.XYZ(MyLocationPoint.X - (RayDirection.X * 0.04), MyLocationPoint.Y - (RayDirection.Y * 0.04), MyLocationPoint.Z)
             Dim mySearchResults As IList
             Try
                 Dim refIntersector As New Autodesk.Revit.DB.ReferenceIntersector(view)
                 ' Find returns every hit along the ray, not just the nearest, so hits on elements
                 ' that are not walls can be filtered out below.
-                mySearchResults = refIntersector.Find(NewLocationPoint, MyLoc)
+                mySearchResults = refIntersector.Find(NewLocationPoint, RayDirection)
             Catch ex As Exception
                 MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.ApplicationModal, "Raytrace Move")
                 RayTransaction.RollBack()
@@ -462,11 +462,11 @@ Public Class SelectOpenDocument
             End Try
             ' Reverses the horizontal direction so the second ray covers the other side; in the
             ' example above, (0, 1, 0) becomes (0, -1, 0).
-            Dim MyNewNewDirection As New Autodesk.Revit.DB.XYZ(-MyLoc.X, -MyLoc.Y, MyLoc.Z)
-            MyLoc = MyNewNewDirection
+            Dim MyNewNewDirection As New Autodesk.Revit.DB.XYZ(-RayDirection.X, -RayDirection.Y, RayDirection.Z)
+            RayDirection = MyNewNewDirection
             Try
                 Dim refIntersector2 As New Autodesk.Revit.DB.ReferenceIntersector(view)
-                Dim mySearchResults2 As IList = refIntersector2.Find(NewLocationPoint, MyLoc)
+                Dim mySearchResults2 As IList = refIntersector2.Find(NewLocationPoint, RayDirection)
                 For Each Item As Object In mySearchResults2
                     ' Hits from the second ray are appended to the first ray's list, so the scan
                     ' below sees both sides together.
@@ -631,14 +631,13 @@ Public Class SelectOpenDocument
         Dim n As Autodesk.Revit.DB.XYZ = Autodesk.Revit.DB.XYZ.BasisZ
         Dim x As Autodesk.Revit.DB.XYZ = -Autodesk.Revit.DB.XYZ.BasisZ
         ' Start value only; it is replaced by each element's ray direction.
-        Dim MyLoc As Autodesk.Revit.DB.XYZ = x
+        Dim RayDirection As Autodesk.Revit.DB.XYZ = x
 
         'Collect the window types loaded in the current project.
         Dim ResultsSet2 As ICollection(Of Autodesk.Revit.DB.Element)
-        ' Despite its name, this set holds the host's window types, which are matched against the
-        ' combo box text.
-        Dim MoveElements As New Autodesk.Revit.DB.ElementSet
-        MoveElements.Clear()
+        ' The host's window types, which are matched against the combo box text.
+        Dim HostWindowTypes As New Autodesk.Revit.DB.ElementSet
+        HostWindowTypes.Clear()
         Dim ElementCollector2 As New Autodesk.Revit.DB.FilteredElementCollector(MyDoc)
         Dim FamCatFilter2 As New Autodesk.Revit.DB.ElementCategoryFilter(Autodesk.Revit.DB.BuiltInCategory.OST_Windows)
         Dim FamTypeFilter2 As New Autodesk.Revit.DB.ElementClassFilter(GetType(Autodesk.Revit.DB.ElementType))
@@ -646,13 +645,13 @@ Public Class SelectOpenDocument
         ResultsSet2 = ElementCollector2.WherePasses(LogFilter2).ToElements()
         For Each SymbolItem As Autodesk.Revit.DB.Element In ResultsSet2
             If SymbolItem.Category.Id.Value = Autodesk.Revit.DB.BuiltInCategory.OST_Windows Then
-                MoveElements.Insert(SymbolItem)
+                HostWindowTypes.Insert(SymbolItem)
             End If
         Next
 
         Dim FamTypeTemp As Autodesk.Revit.DB.FamilySymbol = Nothing
         Try
-            For Each elem As Autodesk.Revit.DB.Element In MoveElements
+            For Each elem As Autodesk.Revit.DB.Element In HostWindowTypes
                 element = elem
                 Dim holdFamilyTemp As Autodesk.Revit.DB.FamilySymbol = TryCast(element, Autodesk.Revit.DB.FamilySymbol)
                 If holdFamilyTemp Is Nothing Then
@@ -735,24 +734,24 @@ Public Class SelectOpenDocument
                 ' Same 90-degree counterclockwise rotation as in MoveClosestWall, making the ray
                 ' square to the source element's hand orientation.
                 Dim MyNewDirection As Autodesk.Revit.DB.XYZ = New Autodesk.Revit.DB.XYZ(-MyDirection.Y, MyDirection.X, MyDirection.Z)
-                MyLoc = MyNewDirection
+                RayDirection = MyNewDirection
                 Dim mySearchResults As IList
                 Try
                     Dim refIntersector As New Autodesk.Revit.DB.ReferenceIntersector(view)
                     ' Here the ray starts at the source point itself, with no back-off.
-                    mySearchResults = refIntersector.Find(MyLocationPoint, MyLoc)
+                    mySearchResults = refIntersector.Find(MyLocationPoint, RayDirection)
                 Catch ex As Exception
                     MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.ApplicationModal, "Raytrace Move")
                     RayTransaction.RollBack()
                     Exit Sub
                 End Try
-                ' Second ray in the opposite plan direction. MyLoc keeps this reversed direction,
+                ' Second ray in the opposite plan direction. RayDirection keeps this reversed direction,
                 ' and the face search below compares against it.
-                Dim MyNewNewDirection As New Autodesk.Revit.DB.XYZ(-MyLoc.X, -MyLoc.Y, MyLoc.Z)
-                MyLoc = MyNewNewDirection
+                Dim MyNewNewDirection As New Autodesk.Revit.DB.XYZ(-RayDirection.X, -RayDirection.Y, RayDirection.Z)
+                RayDirection = MyNewNewDirection
                 Try
                     Dim refIntersector2 As New Autodesk.Revit.DB.ReferenceIntersector(view)
-                    Dim mySearchResults2 As IList = refIntersector2.Find(MyLocationPoint, MyLoc)
+                    Dim mySearchResults2 As IList = refIntersector2.Find(MyLocationPoint, RayDirection)
                     For Each Item As Object In mySearchResults2
                         ' Both rays' hits are merged into one list before the closest wall is
                         ' chosen.
@@ -803,7 +802,7 @@ Public Class SelectOpenDocument
                     Dim geomElement As Autodesk.Revit.DB.GeometryElement = myBestElement.Geometry(opt)
 
                     ' Looks through the planar faces of the chosen wall's solids for the face
-                    ' whose normal points, in plan, closest to MyLoc, which now holds the reversed
+                    ' whose normal points, in plan, closest to RayDirection, which now holds the reversed
                     ' second-ray direction.
                     For Each geomObj As Autodesk.Revit.DB.GeometryObject In geomElement
                         Dim geomSolid As Autodesk.Revit.DB.Solid = TryCast(geomObj, Autodesk.Revit.DB.Solid)
@@ -820,7 +819,7 @@ Public Class SelectOpenDocument
                                     ' Plan angles come from Atan2 and their difference is wrapped
                                     ' into 0..π. A ray at 170 degrees against a normal at -170
                                     ' degrees differs by 340 degrees, which wraps to 20.
-                                    Dim NewDiff As Double = Math.Abs(Math.Atan2(MyLoc.Y, MyLoc.X) - Math.Atan2(PlanarFace1.FaceNormal.Y, PlanarFace1.FaceNormal.X))
+                                    Dim NewDiff As Double = Math.Abs(Math.Atan2(RayDirection.Y, RayDirection.X) - Math.Atan2(PlanarFace1.FaceNormal.Y, PlanarFace1.FaceNormal.X))
                                     If NewDiff > Math.PI Then
                                         NewDiff = Math.Abs(NewDiff - Math.PI * 2)
                                     End If
@@ -983,7 +982,7 @@ NextElement:
         RayTransaction.Start()
         Dim n As Autodesk.Revit.DB.XYZ = Autodesk.Revit.DB.XYZ.BasisZ
         Dim x As Autodesk.Revit.DB.XYZ = -Autodesk.Revit.DB.XYZ.BasisZ
-        Dim MyLoc As Autodesk.Revit.DB.XYZ = x
+        Dim RayDirection As Autodesk.Revit.DB.XYZ = x
         Dim TargetPoint As Autodesk.Revit.DB.XYZ
         For Each ItemElement As Autodesk.Revit.DB.Element In SelectedElements
             Dim MyLocation As Autodesk.Revit.DB.LocationPoint = TryCast(ItemElement.Location, Autodesk.Revit.DB.LocationPoint)
@@ -1000,21 +999,21 @@ NextElement:
             End If
             MyDirection = MyFaminst.HandOrientation
             Dim MyNewDirection As Autodesk.Revit.DB.XYZ = New Autodesk.Revit.DB.XYZ(-MyDirection.Y, MyDirection.X, MyDirection.Z)
-            MyLoc = MyNewDirection
+            RayDirection = MyNewDirection
             Dim mySearchResults As IList
             Try
                 Dim refIntersector As New Autodesk.Revit.DB.ReferenceIntersector(view)
-                mySearchResults = refIntersector.Find(MyLocationPoint, MyLoc)
+                mySearchResults = refIntersector.Find(MyLocationPoint, RayDirection)
             Catch ex As Exception
                 MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.ApplicationModal, "Raytrace Move")
                 RayTransaction.RollBack()
                 Exit Sub
             End Try
-            Dim MyNewNewDirection As New Autodesk.Revit.DB.XYZ(-MyLoc.X, -MyLoc.Y, MyLoc.Z)
-            MyLoc = MyNewNewDirection
+            Dim MyNewNewDirection As New Autodesk.Revit.DB.XYZ(-RayDirection.X, -RayDirection.Y, RayDirection.Z)
+            RayDirection = MyNewNewDirection
             Try
                 Dim refIntersector2 As New Autodesk.Revit.DB.ReferenceIntersector(view)
-                Dim mySearchResults2 As IList = refIntersector2.Find(MyLocationPoint, MyLoc)
+                Dim mySearchResults2 As IList = refIntersector2.Find(MyLocationPoint, RayDirection)
                 For Each Item As Object In mySearchResults2
                     mySearchResults.Add(Item)
                 Next
@@ -1067,7 +1066,7 @@ NextElement:
                             For Each geomFace As Autodesk.Revit.DB.Face In geomSolid.Faces
                                 If TypeOf geomFace Is Autodesk.Revit.DB.PlanarFace Then
                                     Dim PlanarFace1 As Autodesk.Revit.DB.PlanarFace = TryCast(geomFace, Autodesk.Revit.DB.PlanarFace)
-                                    Dim NewDiff As Double = Math.Abs(Math.Atan2(MyLoc.Y, MyLoc.X) - Math.Atan2(PlanarFace1.FaceNormal.Y, PlanarFace1.FaceNormal.X))
+                                    Dim NewDiff As Double = Math.Abs(Math.Atan2(RayDirection.Y, RayDirection.X) - Math.Atan2(PlanarFace1.FaceNormal.Y, PlanarFace1.FaceNormal.X))
                                     If NewDiff > Math.PI Then
                                         NewDiff = Math.Abs(NewDiff - Math.PI * 2)
                                     End If
