@@ -435,19 +435,19 @@ Public Class RaytraceElementCopy
             If Path.GetFileName(doc.PathName) = docname Then
                 MyLinkDoc = doc
 
-                Dim ListOfWalls As ICollection(Of Element)
+                Dim ListOfViews As ICollection(Of Element)
                 Dim collector As New Autodesk.Revit.DB.FilteredElementCollector(doc)
 
                 Dim GZFilter As New Autodesk.Revit.DB.ElementCategoryFilter(BuiltInCategory.OST_Views)
 
-                ListOfWalls = collector.WherePasses(GZFilter).ToElements()
+                ListOfViews = collector.WherePasses(GZFilter).ToElements()
 
 
                 ' Walks every view element and keeps the last non-template View3D it sees, unless
                 ' one whose name contains "{3D" turns up first. Example: views "Section", "Site
                 ' 3D" and "{3D}" in that order end on "{3D}". Without a "{3D" view the last plain
                 ' 3D view is kept.
-                For Each MyElement In ListOfWalls 'Was ListOfLevels
+                For Each MyElement In ListOfViews
                     ' in Revit versions this check is necessary
                     If TypeOf (MyElement) Is View3D Then
                         Dim ThisView3D As Autodesk.Revit.DB.View3D
@@ -576,17 +576,17 @@ Public Class RaytraceElementCopy
             If Path.GetFileName(doc.PathName) = docname Then
                 MyLinkDoc = doc
 
-                Dim ListOfWalls As ICollection(Of Element)
+                Dim ListOfViews As ICollection(Of Element)
                 Dim collector As New Autodesk.Revit.DB.FilteredElementCollector(doc)
 
                 Dim GZFilter As New Autodesk.Revit.DB.ElementCategoryFilter(BuiltInCategory.OST_Views)
 
-                ListOfWalls = collector.WherePasses(GZFilter).ToElements()
+                ListOfViews = collector.WherePasses(GZFilter).ToElements()
 
 
                 ' Same 3D-view search as in MoveDown: the last non-template 3D view wins unless
                 ' one named with "{3D" is found first.
-                For Each MyElement In ListOfWalls 'Was ListOfLevels
+                For Each MyElement In ListOfViews
                     ' in Revit versions this check is necessary
                     If TypeOf (MyElement) Is View3D Then
                         Dim ThisView3D As Autodesk.Revit.DB.View3D
@@ -874,28 +874,28 @@ Public Class RaytraceElementCopy
         Dim LinkOrigin As XYZ = GetLinkTransformXYZ(MyLinkDoc)
 
         ' Begin loop to place windows.
-        Dim ThisElementFailed As Boolean
+        Dim TypeIsSelected As Boolean
         Dim IterationCounter As Integer = 0
         For Each MyElement In MyWindowSelection
             IterationCounter += 1
             Try
-                ThisElementFailed = False
+                TypeIsSelected = False
                 ' Set up rotation so that the hosting elements rotations are considered and allow placing the element on a wall.
                 ' Get the location of the element.
                 Dim MyFamInst As Autodesk.Revit.DB.FamilyInstance
                 MyFamInst = TryCast(MyElement, Autodesk.Revit.DB.FamilyInstance)
                 If MyFamInst IsNot Nothing Then
-                    Dim ElementFamilyName As String = MyFamInst.Symbol.Name
-                    Dim ElementElementTypeName As String = MyFamInst.Symbol.Family.Name & ": "
+                    Dim ElementTypeName As String = MyFamInst.Symbol.Name
+                    Dim ElementFamilyPrefix As String = MyFamInst.Symbol.Family.Name & ": "
                     ' The flag is True when the element's "Family: Type" is selected in an enabled
                     ' list, so True marks the element for copying. Example: a selected type
                     ' "Fixed: 36x48" sets it. An element that is not a FamilyInstance keeps False
                     ' and is skipped.
-                    If PanelCheckBox.Checked And CurtainPanelListBox.SelectedItems.Contains(ElementElementTypeName & ElementFamilyName) Then ThisElementFailed = True
-                    If WindowCheckBox.Checked And WindowTypeListBox.SelectedItems.Contains(ElementElementTypeName & ElementFamilyName) Then ThisElementFailed = True
+                    If PanelCheckBox.Checked And CurtainPanelListBox.SelectedItems.Contains(ElementFamilyPrefix & ElementTypeName) Then TypeIsSelected = True
+                    If WindowCheckBox.Checked And WindowTypeListBox.SelectedItems.Contains(ElementFamilyPrefix & ElementTypeName) Then TypeIsSelected = True
                 End If
                 ' Skip the element if its type is not selected.
-                If ThisElementFailed = False Then
+                If TypeIsSelected = False Then
                     ProgressBar1.Value += 1
                     ' Skipped elements still advance the bar. Redrawing every 20 and pumping
                     ' messages every 100 keeps the form responsive without slowing the loop.
@@ -1148,15 +1148,15 @@ Public Class RaytraceElementCopy
             If Path.GetFileName(doc.PathName) = docname Then
                 MyLinkDoc = doc
 
-                Dim ListOfWalls As ICollection(Of Element)
+                Dim ListOfViews As ICollection(Of Element)
                 Dim collector As New Autodesk.Revit.DB.FilteredElementCollector(doc)
 
                 Dim GZFilter As New Autodesk.Revit.DB.ElementCategoryFilter(BuiltInCategory.OST_Views)
 
-                ListOfWalls = collector.WherePasses(GZFilter).ToElements()
+                ListOfViews = collector.WherePasses(GZFilter).ToElements()
 
 
-                For Each MyElement In ListOfWalls 'Was ListOfLevels
+                For Each MyElement In ListOfViews
                     ' in Revit versions this check is necessary
                     If TypeOf (MyElement) Is View3D Then
                         Dim ThisView3D As Autodesk.Revit.DB.View3D
