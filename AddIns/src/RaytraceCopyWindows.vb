@@ -14,9 +14,9 @@ Imports System.Windows.Forms
 Public Class RaytraceCopyWindows
     Implements IExternalCommand
     Public Function Execute(revit As ExternalCommandData, ByRef message As String, elements As ElementSet) As Result Implements IExternalCommand.Execute
-        Dim MyCopyDoors As New RaytraceElementCopy(revit, "RaytraceCopyWindows")
+        Dim CopyWindowsDialog As New RaytraceElementCopy(revit, "RaytraceCopyWindows")
         Try
-            MyCopyDoors.ShowDialog()
+            CopyWindowsDialog.ShowDialog()
         Catch ex As Exception
             message = ex.Message
             Return Result.Failed
@@ -31,9 +31,9 @@ Public Class RaytraceCopyWindows
     Public Sub ExecuteCustomToolbox(Message As String, revitUIApp As Autodesk.Revit.UI.UIApplication)
         If Message.Contains("RFCustomToolbox") Then
             If Message.Contains(Diagnostics.Process.GetCurrentProcess.Id.ToString()) Then
-                Dim MyCopyDoors As New RaytraceElementCopy(revitUIApp, "RaytraceCopyWindows")
+                Dim CopyWindowsDialog As New RaytraceElementCopy(revitUIApp, "RaytraceCopyWindows")
                 Try
-                    MyCopyDoors.ShowDialog()
+                    CopyWindowsDialog.ShowDialog()
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, "RaytraceCopyWindows")
                 End Try
