@@ -125,21 +125,21 @@ Public Class SelectOpenDocumentForSpaces
                     Dim MyLinkedTransform = GetLinkTransformXYZ(LinkedDocument)
 
                     Dim collector As New FilteredElementCollector(doc)
-                    Dim MySpaces As ICollection(Of Element) = collector.WherePasses(New ElementCategoryFilter(BuiltInCategory.OST_Rooms)).ToElements()
+                    Dim SourceRooms As ICollection(Of Element) = collector.WherePasses(New ElementCategoryFilter(BuiltInCategory.OST_Rooms)).ToElements()
 
                     ' The level list is built once for the whole run, because the active model's
                     ' levels do not change while spaces are added.
-                    Dim SpaceElementSet As ElementSet = GetElementSetFromCategory(BuiltInCategory.OST_Levels)
+                    Dim LevelSet As ElementSet = GetElementSetFromCategory(BuiltInCategory.OST_Levels)
 
                     ' The bar's maximum is the total room count, so the counter below steps it
                     ' from 1 up to exactly that maximum.
-                    SpaceProgressBar.Maximum = MySpaces.Count
+                    SpaceProgressBar.Maximum = SourceRooms.Count
 
                     Dim thisRoom As Autodesk.Revit.DB.Element
-                    For Each thisRoom In MySpaces
+                    For Each thisRoom In SourceRooms
                         ProgressCounter += 1
                         SpaceProgressBar.Value = ProgressCounter
-                        ProgressLabel.Text = "Processing Room/Space " & ProgressCounter & "/" & MySpaces.Count
+                        ProgressLabel.Text = "Processing Room/Space " & ProgressCounter & "/" & SourceRooms.Count
                         ' Refresh and DoEvents let the label and bar repaint while the loop runs
                         ' on the UI thread.
                         Refresh()
@@ -160,7 +160,7 @@ Public Class SelectOpenDocumentForSpaces
                             ' replace it only when closer.
                             Dim firstLevelElevation As Double = -1
                             Dim firstLevel As Autodesk.Revit.DB.Level
-                            For Each thisLevel As Element In SpaceElementSet
+                            For Each thisLevel As Element In LevelSet
                                 Dim levelToCheck As Level = TryCast(thisLevel, Level)
                                 ' Nearest level is chosen by absolute elevation difference. For
                                 ' example, a source level at 10 with a link Z offset of 2 gives
@@ -200,26 +200,26 @@ Public Class SelectOpenDocumentForSpaces
 
                             ' NewSpace places the space on the matched level at the shifted XY
                             ' point.
-                            Dim newRoom As Autodesk.Revit.DB.Mechanical.Space = MyDoc.Create.NewSpace(firstLevel, spacelocation)
-                            newRoom.Number = targetRoom.Number
-                            newRoom.Name = targetRoom.Name.ToString
+                            Dim newSpace As Autodesk.Revit.DB.Mechanical.Space = MyDoc.Create.NewSpace(firstLevel, spacelocation)
+                            newSpace.Number = targetRoom.Number
+                            newSpace.Name = targetRoom.Name.ToString
                             ' InStr returns the position of the number in the name, and any
                             ' non-zero position counts as True. The name then loses as many
                             ' trailing characters as the number has. For example, "Office 101"
                             ' with number "101" becomes "Office".
-                            If InStr(newRoom.Name, newRoom.Number.ToString) Then newRoom.Name = targetRoom.Name.Substring(0, Len(targetRoom.Name) - Len(targetRoom.Number.ToString)).Trim
+                            If InStr(newSpace.Name, newSpace.Number.ToString) Then newSpace.Name = targetRoom.Name.Substring(0, Len(targetRoom.Name) - Len(targetRoom.Number.ToString)).Trim
 
 
                             ' The sentinel is reset so the same nearest-elevation search can be
                             ' reused for the upper limit.
                             firstLevelElevation = -1
                             Dim upperLevel As Autodesk.Revit.DB.Level
-                            For Each thisLevel As Element In SpaceElementSet
+                            For Each thisLevel As Element In LevelSet
                                 Dim levelToCheck As Level = TryCast(thisLevel, Level)
                                 ' If the source room has no upper limit, the new space's own level
                                 ' is used as its upper limit.
                                 If targetRoom.UpperLimit Is Nothing Then
-                                    upperLevel = newRoom.Level
+                                    upperLevel = newSpace.Level
                                     Exit For
                                 End If
                                 Dim checkElevation = Math.Abs(levelToCheck.Elevation - (targetRoom.UpperLimit.ProjectElevation + MyLinkedTransform.Z))
@@ -230,17 +230,17 @@ Public Class SelectOpenDocumentForSpaces
                             Next
 
                             If upperLevel IsNot Nothing Then
-                                newRoom.UpperLimit = upperLevel
+                                newSpace.UpperLimit = upperLevel
                             End If
                             ' The offsets are copied after the upper limit is set, so LimitOffset
                             ' is measured from the level just assigned.
-                            newRoom.BaseOffset = targetRoom.BaseOffset
-                            newRoom.LimitOffset = targetRoom.LimitOffset
+                            newSpace.BaseOffset = targetRoom.BaseOffset
+                            newSpace.LimitOffset = targetRoom.LimitOffset
 
                             ' If this parameter is missing or cannot be set, the failure is
                             ' ignored and the space is kept.
                             Try
-                                newRoom.get_Parameter(BuiltInParameter.ROOM_AREA_SCHEME_NAME).Set(1)
+                                newSpace.get_Parameter(BuiltInParameter.ROOM_AREA_SCHEME_NAME).Set(1)
                             Catch ex As Exception
 
                             End Try
@@ -345,12 +345,12 @@ Public Class SelectOpenDocumentForSpaces
 
                             ' The level set is rebuilt for every source space. The result is the
                             ' same each time, since the run adds spaces but no levels.
-                            Dim SpaceElementSet As ElementSet = GetElementSetFromCategory(BuiltInCategory.OST_Levels)
+                            Dim LevelSet As ElementSet = GetElementSetFromCategory(BuiltInCategory.OST_Levels)
 
 
                             Dim firstLevelElevation As Double = -1
                             Dim firstLevel As Autodesk.Revit.DB.Level
-                            For Each thisLevel As Element In SpaceElementSet
+                            For Each thisLevel As Element In LevelSet
                                 Dim levelToCheck As Level = TryCast(thisLevel, Level)
                                 Dim checkElevation = Math.Abs(levelToCheck.Elevation - (targetSpace.Level.ProjectElevation + MyLinkedTransform.Z))
                                 ' The nearest-elevation choice works the same way as in the room
@@ -409,7 +409,7 @@ Public Class SelectOpenDocumentForSpaces
                             firstLevelElevation = -1
                             Dim upperLevel As Autodesk.Revit.DB.Level = Nothing
                             If targetSpace.UpperLimit IsNot Nothing Then
-                                For Each thisLevel As Element In SpaceElementSet
+                                For Each thisLevel As Element In LevelSet
                                     Dim levelToCheck As Level = TryCast(thisLevel, Level)
                                     Dim checkElevation = Math.Abs(levelToCheck.Elevation - (targetSpace.UpperLimit.ProjectElevation + MyLinkedTransform.Z))
                                     If firstLevelElevation = -1 Or checkElevation < firstLevelElevation Then
