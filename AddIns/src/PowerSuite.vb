@@ -69,30 +69,30 @@ Public Class PowerSuite
     Function Execute(ByVal revit As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
         Dim MyGenTools As New GeneralTools
         MyGenTools.ClearAccessWarnings()
-        Dim uidoc As UIApplication = revit.Application
-        Dim CurrentDoc As Document = uidoc.ActiveUIDocument.Document
+        Dim uiApp As UIApplication = revit.Application
+        Dim CurrentDoc As Document = uiApp.ActiveUIDocument.Document
 
         ' Each query gets its own FilteredElementCollector, because filters applied to a collector
         ' narrow that same collector and cannot be undone for a different category.
         Dim IDCollector As New FilteredElementCollector(CurrentDoc)
         ' Collects electrical circuit elements together with those of a second category given by
         ' raw id. The circuit loop later writes rows only for systems whose type is PowerCircuit.
-        Dim panels As ICollection(Of Element) = IDCollector.WherePasses(New LogicalOrFilter(New ElementCategoryFilter(BuiltInCategory.OST_ElectricalCircuit),
+        Dim circuits As ICollection(Of Element) = IDCollector.WherePasses(New LogicalOrFilter(New ElementCategoryFilter(BuiltInCategory.OST_ElectricalCircuit),
                                                                                             New ElementCategoryFilter(CType(-2008152, BuiltInCategory)))).ToElements
 
         Dim FiltCol As FilteredElementCollector = New FilteredElementCollector(CurrentDoc)
-        ' funcs starts as every placed electrical equipment instance. The fixture loop below
+        ' devices starts as every placed electrical equipment instance. The fixture loop below
         ' appends flagged fixtures to it, so both kinds go through the same panel-file loop.
-        Dim funcs As ICollection(Of Element) = FiltCol.OfCategory(BuiltInCategory.OST_ElectricalEquipment).WhereElementIsNotElementType().ToElements()
+        Dim devices As ICollection(Of Element) = FiltCol.OfCategory(BuiltInCategory.OST_ElectricalEquipment).WhereElementIsNotElementType().ToElements()
         Dim elem As Element
         Dim FilteredCol As FilteredElementCollector = New FilteredElementCollector(CurrentDoc)
-        Dim mechs As ICollection(Of Element) = FilteredCol.OfCategory(BuiltInCategory.OST_ElectricalFixtures).WhereElementIsNotElementType().ToElements()
+        Dim fixtures As ICollection(Of Element) = FilteredCol.OfCategory(BuiltInCategory.OST_ElectricalFixtures).WhereElementIsNotElementType().ToElements()
 
         ' A fixture is exported when the first parameter whose name contains "export for calc", in
         ' any letter case, holds a nonzero integer. Instance parameters are searched first. The
         ' type is searched only when the instance has no such parameter, so an instance value of 0
         ' overrides a type value of 1.
-        For Each elem In mechs
+        For Each elem In fixtures
             Dim myPSIterator As ParameterSetIterator = elem.Parameters.GetEnumerator
             Dim ExportFound As Boolean = False
             Do While myPSIterator.MoveNext
@@ -105,7 +105,7 @@ Public Class PowerSuite
                             ' throws, the catch leaves the fixture out, and the flag still counts
                             ' as found.
                             ExportVal = CBool(thisparam.AsInteger)
-                            If ExportVal Then funcs.Add(elem)
+                            If ExportVal Then devices.Add(elem)
                         Catch ex As Exception
                             Dim mystring As String = ex.Message
                         End Try
@@ -128,7 +128,7 @@ Public Class PowerSuite
                                 Dim ExportVal As Boolean = False
                                 Try
                                     ExportVal = CBool(thisparam.AsInteger)
-                                    If ExportVal Then funcs.Add(elem)
+                                    If ExportVal Then devices.Add(elem)
                                 Catch ex As Exception
                                     Dim mystring As String = ex.Message
                                 End Try
@@ -214,7 +214,7 @@ Public Class PowerSuite
         ' Counter for circuits whose number reads "<unnamed>". They get 1, 2, 3 and so on in
         ' collector order, so such numbers are unique within one run but may differ between runs.
         Dim CktNum As Integer = 1
-        For Each elem In panels
+        For Each elem In circuits
             circ = TryCast(elem, Electrical.ElectricalSystem)
             ' Only power circuits produce a row; the system type is compared by its enum name as
             ' text.
@@ -306,7 +306,7 @@ Public Class PowerSuite
         ' 202 becomes "LP-1_202".
         Dim MyDeviceList As New List(Of String)
 
-        For Each elem In funcs
+        For Each elem In devices
             ' Only family instances are handled, since the Symbol and MEPModel read below exist on
             ' FamilyInstance.
             If TypeOf (elem) Is FamilyInstance Then
@@ -710,7 +710,7 @@ Public Class PowerSuite
         Dim FilePath3 As String = "C:\Revit\Common\Power Suite.ini"
         Dim FileStream3 As System.IO.FileStream = New System.IO.FileStream(FilePath3, System.IO.FileMode.Create, System.IO.FileAccess.Write)
         Dim StreamW3 As StreamWriter = New StreamWriter(FileStream3, Encoding.Unicode)
-        StreamW3.WriteLine("[RevitVersion]=" & uidoc.Application.VersionNumber)
+        StreamW3.WriteLine("[RevitVersion]=" & uiApp.Application.VersionNumber)
         StreamW3.WriteLine("[CompatiblePSVersion]=" & CompatiblePSVersion)
         StreamW3.WriteLine("[CompatiblePSRelease]=" & CompatiblePSRelease)
         StreamW3.WriteLine("[LatestPSVersion]=" & LatestPSVersion)
@@ -843,8 +843,8 @@ Public Class PowerSuite
     ''' column joins their values with ";".
     ''' </summary>
     Public Sub ExportMech(ByVal revit As ExternalCommandData)
-        Dim uidoc As UIApplication = revit.Application
-        Dim CurrentDoc As Document = uidoc.ActiveUIDocument.Document
+        Dim uiApp As UIApplication = revit.Application
+        Dim CurrentDoc As Document = uiApp.ActiveUIDocument.Document
         Dim FiltCol As FilteredElementCollector = New FilteredElementCollector(CurrentDoc)
         ' Unlike the other collectors, this one also returns element types; the FamilyInstance
         ' test below drops them.
