@@ -24,7 +24,7 @@ Public Class SetRevitIniValues
             MessageBoxDefaultButton.Button1)
 
         If userResult = DialogResult.OK Then
-            Dim vRevitProgramDataFolderPath As String = Nothing
+            Dim RevitIniPath As String = Nothing
             ' Each lookup opens and scans the shared settings file again. A key that is missing
             ' there comes back as an empty string.
             Dim LookupTableLocation As String = GetValueFromNetworkIni("LookupTableLocation", revit.Application)
@@ -34,20 +34,20 @@ Public Class SetRevitIniValues
 
             ' The local settings file is under the user's roaming application data folder. Both
             ' writes below go to this same file, one after the other.
-            vRevitProgramDataFolderPath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) _
+            RevitIniPath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) _
                 & "\Autodesk\Revit\Autodesk Revit " & revit.Application.Application.VersionNumber & "\Revit.ini"
 
             Dim iniWritten As Boolean = True
             If ImportLineweightsNameDWG <> "" Then
-                iniWritten = WriteValueToRevitIni(vRevitProgramDataFolderPath, "ImportLineweightsNameDWG", ImportLineweightsNameDWG)
+                iniWritten = WriteValueToRevitIni(RevitIniPath, "ImportLineweightsNameDWG", ImportLineweightsNameDWG)
             End If
             ' Writes a fixed value rather than one read from the shared file.
-            iniWritten = WriteValueToRevitIni(vRevitProgramDataFolderPath, "WorksharingDisplayFrequency", "61") AndAlso iniWritten
+            iniWritten = WriteValueToRevitIni(RevitIniPath, "WorksharingDisplayFrequency", "61") AndAlso iniWritten
 
             If iniWritten Then
                 MsgBox("Done modifying the Revit.ini files.  Please close Revit and re-open to have the changes take affect in the interface.")
             Else
-                MsgBox("The Revit.ini file was not found at " & vRevitProgramDataFolderPath & ".  No changes were made.")
+                MsgBox("The Revit.ini file was not found at " & RevitIniPath & ".  No changes were made.")
             End If
 
 
