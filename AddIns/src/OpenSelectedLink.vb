@@ -42,7 +42,7 @@ Public Class OpenSelectedLink : Implements IExternalCommand
         Dim UIapp As UIApplication = MyApp
         Dim UIdoc As UIDocument = UIapp.ActiveUIDocument
         Dim Currentdoc As Document = UIapp.ActiveUIDocument.Document
-        Dim IThing As Element
+        Dim SelectedElement As Element
         Dim acSelElements As ICollection(Of ElementId) = UIdoc.Selection.GetElementIds
         Dim FinalReducedList As New ElementSet
         For Each SelectedID As ElementId In acSelElements
@@ -61,12 +61,12 @@ Public Class OpenSelectedLink : Implements IExternalCommand
         Dim vMatchedPath As String
         ' vMatchedPath starts as Nothing and is set only on a match, which is how the check after
         ' the inner loop detects that nothing matched.
-        For Each IThing In FinalReducedList
+        For Each SelectedElement In FinalReducedList
             ' Gets the ids of every element in the document that refers to an external file. Each
             ' id is then tested in turn.
-            Dim allFileTypes As ICollection(Of ElementId) = ExternalFileUtils.GetAllExternalFileReferences(Currentdoc)
+            Dim ExternalRefIds As ICollection(Of ElementId) = ExternalFileUtils.GetAllExternalFileReferences(Currentdoc)
 
-            For Each vElementId As ElementId In allFileTypes
+            For Each vElementId As ElementId In ExternalRefIds
                 ' Get the ExternalFileReference associated with this id
                 Dim vElement As Element = Currentdoc.GetElement(vElementId)
                 Dim ref_ As ExternalFileReference = ExternalFileUtils.GetExternalFileReference(Currentdoc, vElementId)
@@ -81,7 +81,7 @@ Public Class OpenSelectedLink : Implements IExternalCommand
                 ' A reference matches when its file name equals the selected element's category name.
                 ' For example, category "Site.dwg" matches the path "C:\Cad\Site.dwg". The first
                 ' match wins.
-                If String.Equals(System.IO.Path.GetFileName(userVisiblePath), IThing.Category.Name, StringComparison.OrdinalIgnoreCase) Then
+                If String.Equals(System.IO.Path.GetFileName(userVisiblePath), SelectedElement.Category.Name, StringComparison.OrdinalIgnoreCase) Then
                     vMatchedPath = userVisiblePath
                     Exit For
                 End If

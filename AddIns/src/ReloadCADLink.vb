@@ -42,7 +42,7 @@ Public Class ReloadCADLink : Implements IExternalCommand
         Dim UIapp As UIApplication = MyApp
         Dim UIdoc As UIDocument = UIapp.ActiveUIDocument
         Dim Currentdoc As Document = UIapp.ActiveUIDocument.Document
-        Dim IThing As Element
+        Dim SelectedElement As Element
         Dim acSelElements As ICollection(Of ElementId) = UIdoc.Selection.GetElementIds
         Dim FinalReducedList As New ElementSet
         For Each SelectedID As ElementId In acSelElements
@@ -59,13 +59,13 @@ Public Class ReloadCADLink : Implements IExternalCommand
             Exit Sub
         End If
 
-        For Each IThing In FinalReducedList
+        For Each SelectedElement In FinalReducedList
             ' Reset for each selected element, so the check after the inner loop sees only this
             ' element's result.
             Dim vMatchedPath As String = Nothing
-            Dim allFileTypes As ICollection(Of ElementId) = ExternalFileUtils.GetAllExternalFileReferences(Currentdoc)
+            Dim ExternalRefIds As ICollection(Of ElementId) = ExternalFileUtils.GetAllExternalFileReferences(Currentdoc)
 
-            For Each vElementId As ElementId In allFileTypes
+            For Each vElementId As ElementId In ExternalRefIds
                 ' Get the ExternalFileReference associated with this id
                 Dim ref_ As ExternalFileReference = ExternalFileUtils.GetExternalFileReference(Currentdoc, vElementId)
 
@@ -77,7 +77,7 @@ Public Class ReloadCADLink : Implements IExternalCommand
                 ' Matches when the selected element's category name equals the file name of the
                 ' reference's user-visible path. For example, category "Site.dwg" matches "C:\Cad\Site.dwg".
                 ' The first match ends the search.
-                If String.Equals(System.IO.Path.GetFileName(userVisiblePath), IThing.Category.Name, StringComparison.OrdinalIgnoreCase) Then
+                If String.Equals(System.IO.Path.GetFileName(userVisiblePath), SelectedElement.Category.Name, StringComparison.OrdinalIgnoreCase) Then
                     ' we found the matching CAD link
                     Dim LinkedElement As Element = Currentdoc.GetElement(vElementId)
 
