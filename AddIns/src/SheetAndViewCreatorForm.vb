@@ -962,8 +962,8 @@ Public Class SheetAndViewCreatorForm
                 ' Clearing the "ViewList" named range first means a shorter new list leaves no
                 ' rows from the previous run. Delete shifts the cells below upward.
                 If MyRange.Name = "ViewList" Then
-                    Dim ReferencedWorksheetName As Integer = MyRange.RefersToRange.Worksheet.Index
-                    Dim ReferencedRange As Object = mExcelWorkbook.Worksheets(ReferencedWorksheetName)
+                    Dim ReferencedWorksheetIndex As Integer = MyRange.RefersToRange.Worksheet.Index
+                    Dim ReferencedRange As Object = mExcelWorkbook.Worksheets(ReferencedWorksheetIndex)
                     excelrange = ReferencedRange.Range(MyRange.RefersTo)
                     Exit For
                 End If
@@ -980,8 +980,8 @@ Public Class SheetAndViewCreatorForm
                 ' The sheet list is cleared the same way through the "SheetList" named range
                 ' before it is refilled.
                 If MyRange.Name = "SheetList" Then
-                    Dim ReferencedWorksheetName As Integer = MyRange.RefersToRange.Worksheet.Index
-                    Dim ReferencedRange As Object = mExcelWorkbook.Worksheets(ReferencedWorksheetName)
+                    Dim ReferencedWorksheetIndex As Integer = MyRange.RefersToRange.Worksheet.Index
+                    Dim ReferencedRange As Object = mExcelWorkbook.Worksheets(ReferencedWorksheetIndex)
                     excelrange = ReferencedRange.Range(MyRange.RefersTo)
                     Exit For
                 End If
