@@ -1080,16 +1080,16 @@ Partial Public Class SpaceAndZoneToolsForm
         MyElementSet = GetElementSetFromCategory(BuiltInCategory.OST_HVAC_Zones)
         Dim MyTransaction As Autodesk.Revit.DB.Transaction = New Autodesk.Revit.DB.Transaction(MyDoc, "Zone Rename")
         MyTransaction.Start()
-        Dim ZoneSpace As Mechanical.Zone
+        Dim ThisZone As Mechanical.Zone
         Dim aSpace As Mechanical.Space
         Dim SpaceSet As Autodesk.Revit.DB.Mechanical.Spaceset
         Dim NewZoneName As String
         Dim ParamName As String
 
         For Each MyElement In MyElementSet
-            ZoneSpace = TryCast(MyElement, Mechanical.Zone)
+            ThisZone = TryCast(MyElement, Mechanical.Zone)
             SpaceSet = New Autodesk.Revit.DB.Mechanical.SpaceSet
-            SpaceSet = ZoneSpace.Spaces
+            SpaceSet = ThisZone.Spaces
             NewZoneName = ""
             ' Only the first space the set yields is used, so for a zone holding several spaces
             ' the name depends on the set's iteration order.
@@ -1100,7 +1100,7 @@ Partial Public Class SpaceAndZoneToolsForm
             ParamName = "Name"
             ' The name is written through the zone's "Name" parameter with an exact match, so
             ' parameters that merely contain "Name" are not touched.
-            WriteElementParameters(MyDoc.GetElement(ZoneSpace.Id), "Instance", True, ParamName, NewZoneName, MyTransaction)
+            WriteElementParameters(MyDoc.GetElement(ThisZone.Id), "Instance", True, ParamName, NewZoneName, MyTransaction)
             If MyTransaction.GetStatus() <> TransactionStatus.Started Then Exit Sub
         Next
 
