@@ -243,14 +243,14 @@ Public Class RFTranslate
         'Get rows
         SetDataGridViewstoStaticTemprorarily()
         TranslateDataGridView.Rows.Clear()
-        For Each myLanguageString As FileRoutines.TranslationMap In GlobalTranslationMaps
+        For Each thisMap As FileRoutines.TranslationMap In GlobalTranslationMaps
             If SearchTextBox.Text = "" Or _
-                myLanguageString.Text.ToLower.Contains(SearchTextBox.Text.ToLower) Or _
-                myLanguageString.Translation.ToLower.Contains(SearchTextBox.Text.ToLower) Or _
-                myLanguageString.MyTranslationImprovement.ToLower.Contains(SearchTextBox.Text.ToLower) Then
+                thisMap.Text.ToLower.Contains(SearchTextBox.Text.ToLower) Or _
+                thisMap.Translation.ToLower.Contains(SearchTextBox.Text.ToLower) Or _
+                thisMap.MyTranslationImprovement.ToLower.Contains(SearchTextBox.Text.ToLower) Then
                 'String qualifies by search
-                If myLanguageString.Language = PreferredLanguageComboBox.Text Then
-                    TranslateDataGridView.Rows.Add(myLanguageString.Language, myLanguageString.Text, myLanguageString.Translation, myLanguageString.MyTranslationImprovement)
+                If thisMap.Language = PreferredLanguageComboBox.Text Then
+                    TranslateDataGridView.Rows.Add(thisMap.Language, thisMap.Text, thisMap.Translation, thisMap.MyTranslationImprovement)
                 End If
             End If
         Next
