@@ -56,15 +56,15 @@ Public Class RefreshKeynoteDB
         End Try
 
 
-        Dim KeyH2 As IO.FileStream
-        Dim KeyW2 As IO.StreamWriter
+        Dim KeynoteIniStream As IO.FileStream
+        Dim KeynoteIniWriter As IO.StreamWriter
         ' '
         Dim Keypath As String = "C:\Revit\Common\KeynotePath.ini"
         ' '
-        KeyH2 = New IO.FileStream(Keypath, IO.FileMode.Create, IO.FileAccess.Write)
-        KeyW2 = New IO.StreamWriter(KeyH2, System.Text.Encoding.Unicode)
-        KeyW2.WriteLine(keynoteTextName)
-        KeyW2.Close()
+        KeynoteIniStream = New IO.FileStream(Keypath, IO.FileMode.Create, IO.FileAccess.Write)
+        KeynoteIniWriter = New IO.StreamWriter(KeynoteIniStream, System.Text.Encoding.Unicode)
+        KeynoteIniWriter.WriteLine(keynoteTextName)
+        KeynoteIniWriter.Close()
 
         Dim FileH As String = "C:\Revit\Common\UpdateKeynoteDB.exe"
         Dim cOrgPath As String = "C:\Revit\Common\UpdateKeynoteDB.exe"
