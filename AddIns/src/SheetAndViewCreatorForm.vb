@@ -998,9 +998,9 @@ Public Class SheetAndViewCreatorForm
             Dim SheetCountNumber As Integer = 0
             Dim LevelCount As Integer = 0
             Dim StartRowNumber As Integer = 5
-            ' Not a count: this is the fixed first data row on the source tab, added to LevelCount
-            ' to form each source row number.
-            Dim SheetCount As Integer = 3
+            ' The fixed first data row on the source tab, added to LevelCount to form each source
+            ' row number.
+            Dim SourceFirstRow As Integer = 3
 
             Dim GenTool As GeneralTools = New GeneralTools
             Dim Myset = GenTool.GetElementSetFromCategory(MyDoc, BuiltInCategory.OST_Levels)
@@ -1011,9 +1011,9 @@ Public Class SheetAndViewCreatorForm
                 ' Fixed sheets are copied first, S to K and T to L, until the first blank S cell.
                 ' SheetCountNumber keeps running, so the per-level rows below follow straight
                 ' after them.
-                Do Until CStr(DataSheet.Range("S" & LevelCount + SheetCount).Value) = ""
-                    mExcelWorksheet.Range("K" & SheetCountNumber + StartRowNumber).Value = DataSheet.Range("S" & LevelCount + SheetCount).Value
-                    mExcelWorksheet.Range("L" & SheetCountNumber + StartRowNumber).Value = DataSheet.Range("T" & LevelCount + SheetCount).Value
+                Do Until CStr(DataSheet.Range("S" & LevelCount + SourceFirstRow).Value) = ""
+                    mExcelWorksheet.Range("K" & SheetCountNumber + StartRowNumber).Value = DataSheet.Range("S" & LevelCount + SourceFirstRow).Value
+                    mExcelWorksheet.Range("L" & SheetCountNumber + StartRowNumber).Value = DataSheet.Range("T" & LevelCount + SourceFirstRow).Value
                     SheetCountNumber = SheetCountNumber + 1
                     LevelCount = LevelCount + 1
                 Loop
@@ -1050,15 +1050,15 @@ Public Class SheetAndViewCreatorForm
                         'Start at the beginning of the excel list row and copy everything to the main excel sheet then offset it out according to level
 
 
-                        Do Until DataSheet.Range("V" & LevelCount + SheetCount).Value = ""
+                        Do Until DataSheet.Range("V" & LevelCount + SourceFirstRow).Value = ""
 
                             'Gather user name base for views from the data sheet
-                            Dim user_given_range As String = DataSheet.Range("V" & LevelCount + SheetCount).Value
+                            Dim user_given_range As String = DataSheet.Range("V" & LevelCount + SourceFirstRow).Value
 
                             'Put view name base into view sheet
                             mExcelWorksheet.Range("K" & SheetCountNumber + StartRowNumber).Value = user_given_range.Replace("#", LevelNumberToFind)
                             ' Calc level format in view name
-                            mExcelWorksheet.Range("L" & SheetCountNumber + StartRowNumber).Value = UCase(LevelElement.Name) & " - " & DataSheet.Range("W" & LevelCount + SheetCount).Value
+                            mExcelWorksheet.Range("L" & SheetCountNumber + StartRowNumber).Value = UCase(LevelElement.Name) & " - " & DataSheet.Range("W" & LevelCount + SourceFirstRow).Value
                             SheetCountNumber = SheetCountNumber + 1
 
                             LevelCount = LevelCount + 1
@@ -1093,16 +1093,16 @@ Public Class SheetAndViewCreatorForm
                     Next
                 End If
 
-                Do Until DataSheet.Range("C" & LevelCount + SheetCount).Value = ""
-                    mExcelWorksheet.Range("A" & listrow + StartRowNumber).Value = DataSheet.Range("C" & LevelCount + SheetCount).Value
+                Do Until DataSheet.Range("C" & LevelCount + SourceFirstRow).Value = ""
+                    mExcelWorksheet.Range("A" & listrow + StartRowNumber).Value = DataSheet.Range("C" & LevelCount + SourceFirstRow).Value
                     ' Set the default level to be the current active level.  Leave blank if current view is not a level based view.
                     mExcelWorksheet.Range("B" & listrow + StartRowNumber).Value = CurrentLvl.Name
-                    mExcelWorksheet.Range("C" & listrow + StartRowNumber).Value = DataSheet.Range("D" & LevelCount + SheetCount).Value
-                    mExcelWorksheet.Range("D" & listrow + StartRowNumber).Value = DataSheet.Range("E" & LevelCount + SheetCount).Value
-                    mExcelWorksheet.Range("E" & listrow + StartRowNumber).Value = DataSheet.Range("F" & LevelCount + SheetCount).Value
-                    mExcelWorksheet.Range("F" & listrow + StartRowNumber).Value = DataSheet.Range("G" & LevelCount + SheetCount).Value
-                    mExcelWorksheet.Range("G" & listrow + StartRowNumber).Value = DataSheet.Range("H" & LevelCount + SheetCount).Value
-                    mExcelWorksheet.Range("H" & listrow + StartRowNumber).Value = DataSheet.Range("I" & LevelCount + SheetCount).Value
+                    mExcelWorksheet.Range("C" & listrow + StartRowNumber).Value = DataSheet.Range("D" & LevelCount + SourceFirstRow).Value
+                    mExcelWorksheet.Range("D" & listrow + StartRowNumber).Value = DataSheet.Range("E" & LevelCount + SourceFirstRow).Value
+                    mExcelWorksheet.Range("E" & listrow + StartRowNumber).Value = DataSheet.Range("F" & LevelCount + SourceFirstRow).Value
+                    mExcelWorksheet.Range("F" & listrow + StartRowNumber).Value = DataSheet.Range("G" & LevelCount + SourceFirstRow).Value
+                    mExcelWorksheet.Range("G" & listrow + StartRowNumber).Value = DataSheet.Range("H" & LevelCount + SourceFirstRow).Value
+                    mExcelWorksheet.Range("H" & listrow + StartRowNumber).Value = DataSheet.Range("I" & LevelCount + SourceFirstRow).Value
                     listrow = listrow + 1
                     LevelCount = LevelCount + 1
                 Loop
@@ -1118,16 +1118,16 @@ Public Class SheetAndViewCreatorForm
                         CurrentLvl = TryCast(myElement, Level)
                         LevelCount = 0
 
-                        Do Until DataSheet.Range("K" & LevelCount + SheetCount).Value = ""
-                            mExcelWorksheet.Range("A" & listrow + StartRowNumber).Value = CurrentLvl.Name & " - " & DataSheet.Range("K" & LevelCount + SheetCount).Value
+                        Do Until DataSheet.Range("K" & LevelCount + SourceFirstRow).Value = ""
+                            mExcelWorksheet.Range("A" & listrow + StartRowNumber).Value = CurrentLvl.Name & " - " & DataSheet.Range("K" & LevelCount + SourceFirstRow).Value
                             ' Set the default level to be the current active level.  Leave blank if current view is not a level based view.
                             mExcelWorksheet.Range("B" & listrow + StartRowNumber).Value = CurrentLvl.Name
-                            mExcelWorksheet.Range("C" & listrow + StartRowNumber).Value = DataSheet.Range("L" & LevelCount + SheetCount).Value
-                            mExcelWorksheet.Range("D" & listrow + StartRowNumber).Value = DataSheet.Range("M" & LevelCount + SheetCount).Value
-                            mExcelWorksheet.Range("E" & listrow + StartRowNumber).Value = DataSheet.Range("N" & LevelCount + SheetCount).Value
-                            mExcelWorksheet.Range("F" & listrow + StartRowNumber).Value = DataSheet.Range("O" & LevelCount + SheetCount).Value
-                            mExcelWorksheet.Range("G" & listrow + StartRowNumber).Value = DataSheet.Range("P" & LevelCount + SheetCount).Value
-                            mExcelWorksheet.Range("H" & listrow + StartRowNumber).Value = DataSheet.Range("Q" & LevelCount + SheetCount).Value
+                            mExcelWorksheet.Range("C" & listrow + StartRowNumber).Value = DataSheet.Range("L" & LevelCount + SourceFirstRow).Value
+                            mExcelWorksheet.Range("D" & listrow + StartRowNumber).Value = DataSheet.Range("M" & LevelCount + SourceFirstRow).Value
+                            mExcelWorksheet.Range("E" & listrow + StartRowNumber).Value = DataSheet.Range("N" & LevelCount + SourceFirstRow).Value
+                            mExcelWorksheet.Range("F" & listrow + StartRowNumber).Value = DataSheet.Range("O" & LevelCount + SourceFirstRow).Value
+                            mExcelWorksheet.Range("G" & listrow + StartRowNumber).Value = DataSheet.Range("P" & LevelCount + SourceFirstRow).Value
+                            mExcelWorksheet.Range("H" & listrow + StartRowNumber).Value = DataSheet.Range("Q" & LevelCount + SourceFirstRow).Value
                             listrow = listrow + 1
                             LevelCount = LevelCount + 1
                         Loop
