@@ -615,7 +615,7 @@ Public Class JalbeNix
                     CurrentModel.Close(False)
                     CurrentModel = Nothing
                 Catch ex As Exception
-                    Dim myerroe As String = ""
+                    Dim myerror As String = ""
                 End Try
             End If
 
@@ -1565,9 +1565,9 @@ Public Class JalbeNix
                                                 ' Links always print every printable sheet sorted by
                                                 ' number; the prefix and print-set choices made for
                                                 ' the host model are not applied to linked models.
-                                                Dim SheetcoLL As ICollection(Of Element) = New FilteredElementCollector(LinkedModel).WherePasses(New ElementClassFilter(GetType(Autodesk.Revit.DB.ViewSheet), False)).ToElements()
+                                                Dim SheetColl As ICollection(Of Element) = New FilteredElementCollector(LinkedModel).WherePasses(New ElementClassFilter(GetType(Autodesk.Revit.DB.ViewSheet), False)).ToElements()
                                                 Dim MyLinkSheetElementList As New List(Of Autodesk.Revit.DB.ViewSheet)
-                                                For Each x As Autodesk.Revit.DB.Element In SheetcoLL
+                                                For Each x As Autodesk.Revit.DB.Element In SheetColl
                                                     Dim sht As ViewSheet = TryCast(x, ViewSheet)
                                                     If sht.CanBePrinted Then
                                                         MyLinkSheetElementList.Add(sht)
@@ -2054,7 +2054,7 @@ Public Class JalbeNix
                                                         AllViewportsToActivateCount = AllViewportsToActivateCount + ClashCountNumber
                                                         CurrentViewportsToActivateCount = CurrentViewportsToActivateCount + ClashCountNumber
                                                     Catch ex As Exception
-                                                        Dim MyAwfeawefawef As String = ""
+                                                        Dim IgnoredText As String = ""
                                                     End Try
                                                 Else
                                                     Exit For
@@ -2452,7 +2452,7 @@ Public Class JalbeNix
                                             Try
                                                 CurrentModel.Delete(curElement.Id)
                                             Catch ex As Exception
-                                                Dim egag As String = ex.Message
+                                                Dim ErrorMessage As String = ex.Message
                                             End Try
                                             ' Temporary view properties are turned off on the view
                                             ' being visited, which may be a dependent view even
@@ -2598,7 +2598,7 @@ Public Class JalbeNix
                                         AllViewportsToActivateCount = AllViewportsToActivateCount + ClashCountNumber
                                         CurrentViewportsToActivateCount = CurrentViewportsToActivateCount + ClashCountNumber
                                     Catch ex As Exception
-                                        Dim MyAwfeawefawef As String = ""
+                                        Dim IgnoredText As String = ""
                                     End Try
                                 Else
                                     Exit For
@@ -2675,7 +2675,7 @@ Public Class JalbeNix
                                 Try
                                     CurrentModel.Delete(curElement.Id)
                                 Catch ex As Exception
-                                    Dim egag As String = ex.Message
+                                    Dim ErrorMessage As String = ex.Message
                                 End Try
                                 TempCurView.DisableTemporaryViewMode(TemporaryViewMode.TemporaryViewProperties)
                                 Exit For

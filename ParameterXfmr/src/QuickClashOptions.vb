@@ -306,7 +306,7 @@ Public Class QuickClashOptions
                         IDsToAdd.Add(TempInt)
                     End If
                 Catch ex As Exception
-                    Dim xyz As String = ""
+                    Dim IgnoredText As String = ""
                 End Try
             Next
             ' A Nothing result leaves the template controls as they are, and an empty string
