@@ -47,14 +47,14 @@ Public Module FileRoutines
             Return retval
         End If
 
-        Dim foo As Array = IO.File.ReadAllLines(INIPathToRead)
-        ' The lines are copied into lists, so clearing foo afterwards leaves Myarray and its
+        Dim FileLines As Array = IO.File.ReadAllLines(INIPathToRead)
+        ' The lines are copied into lists, so clearing FileLines afterwards leaves Myarray and its
         ' text unchanged.
-        Dim arrayofstrings As New List(Of String)(foo)
+        Dim arrayofstrings As New List(Of String)(FileLines)
 
         Dim Myarray As List(Of String) = New List(Of String)
         Myarray.AddRange(arrayofstrings)
-        Array.Clear(foo, 0, foo.Length)
+        Array.Clear(FileLines, 0, FileLines.Length)
 
         Dim i As Integer
         For i = 0 To Myarray.Count - 1
