@@ -2442,15 +2442,15 @@ Public Class JalbeNix
                                 Else
                                     MyMainView = TempCurView
                                 End If
-                                Dim curElement As Autodesk.Revit.DB.Analysis.SpatialFieldManager = Autodesk.Revit.DB.Analysis.SpatialFieldManager.GetSpatialFieldManager(MyMainView)
-                                If curElement IsNot Nothing Then
-                                    Dim resultIDs As List(Of Integer) = curElement.GetRegisteredResults()
+                                Dim FieldManager As Autodesk.Revit.DB.Analysis.SpatialFieldManager = Autodesk.Revit.DB.Analysis.SpatialFieldManager.GetSpatialFieldManager(MyMainView)
+                                If FieldManager IsNot Nothing Then
+                                    Dim resultIDs As List(Of Integer) = FieldManager.GetRegisteredResults()
                                     For Each id As Integer In resultIDs
-                                        Dim schema As Autodesk.Revit.DB.Analysis.AnalysisResultSchema = curElement.GetResultSchema(id)
+                                        Dim schema As Autodesk.Revit.DB.Analysis.AnalysisResultSchema = FieldManager.GetResultSchema(id)
                                         If schema.Name = "RF Clashes" Then
-                                            curElement.Clear()
+                                            FieldManager.Clear()
                                             Try
-                                                CurrentModel.Delete(curElement.Id)
+                                                CurrentModel.Delete(FieldManager.Id)
                                             Catch ex As Exception
                                                 Dim ErrorMessage As String = ex.Message
                                             End Try
@@ -2665,15 +2665,15 @@ Public Class JalbeNix
                     Else
                         MyMainView = TempCurView
                     End If
-                    Dim curElement As Autodesk.Revit.DB.Analysis.SpatialFieldManager = Autodesk.Revit.DB.Analysis.SpatialFieldManager.GetSpatialFieldManager(MyMainView)
-                    If curElement IsNot Nothing Then
-                        Dim resultIDs As List(Of Integer) = curElement.GetRegisteredResults()
+                    Dim FieldManager As Autodesk.Revit.DB.Analysis.SpatialFieldManager = Autodesk.Revit.DB.Analysis.SpatialFieldManager.GetSpatialFieldManager(MyMainView)
+                    If FieldManager IsNot Nothing Then
+                        Dim resultIDs As List(Of Integer) = FieldManager.GetRegisteredResults()
                         For Each id As Integer In resultIDs
-                            Dim schema As Autodesk.Revit.DB.Analysis.AnalysisResultSchema = curElement.GetResultSchema(id)
+                            Dim schema As Autodesk.Revit.DB.Analysis.AnalysisResultSchema = FieldManager.GetResultSchema(id)
                             If schema.Name = "RF Clashes" Then
-                                curElement.Clear()
+                                FieldManager.Clear()
                                 Try
-                                    CurrentModel.Delete(curElement.Id)
+                                    CurrentModel.Delete(FieldManager.Id)
                                 Catch ex As Exception
                                     Dim ErrorMessage As String = ex.Message
                                 End Try
