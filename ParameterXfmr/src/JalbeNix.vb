@@ -59,11 +59,11 @@ Public Class JalbeNix
     Public Function Execute(uiapp As UIApplication) As Result
 
         ' set log file and create folder if it doesn't exist
-        Dim JalbeNixLogPath As String = Nothing
+        Dim DocumentsPath As String = Nothing
         ' The log folder and the task file both live under the user's Documents folder;
-        ' JalbeNixLogPath keeps the Documents root and is reused below to find the task list.
-        JalbeNixLogPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-        Dim myrftoolslogfolder = JalbeNixLogPath & "\RFTools Files\JalbeNix\Logs\"
+        ' DocumentsPath keeps the Documents root and is reused below to find the task list.
+        DocumentsPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+        Dim myrftoolslogfolder = DocumentsPath & "\RFTools Files\JalbeNix\Logs\"
         ' CreateDirectory creates every missing folder in the path and does nothing when the
         ' folder already exists, so repeating it on each call has no effect after the first.
         Microsoft.VisualBasic.FileIO.FileSystem.CreateDirectory(myrftoolslogfolder)
@@ -94,7 +94,7 @@ Public Class JalbeNix
         Try
 
             'load tasks and models
-            Dim RFATaskFilePath As String = JalbeNixLogPath & "\RFTools Files\JalbeNix\JalbeNixTaskList.txt"
+            Dim RFATaskFilePath As String = DocumentsPath & "\RFTools Files\JalbeNix\JalbeNixTaskList.txt"
             ' Built fresh on each run from the task file. Every non-header line that parses
             ' becomes one task, including tasks for other host versions; those are filtered out
             ' later in RunAllJalbeNixTasks. When the task file does not exist, none of the
@@ -409,11 +409,11 @@ Public Class JalbeNix
         Dim FirstLaunch As Boolean = False
 
         'set log file and create folder if it doesn't exist
-        Dim JalbeNixLogPath As String = Nothing
-        ' Same monthly log path as in Execute, rebuilt locally; JalbeNixLogPath keeps the
+        Dim DocumentsPath As String = Nothing
+        ' Same monthly log path as in Execute, rebuilt locally; DocumentsPath keeps the
         ' Documents root, which is also where new local copies are created below.
-        JalbeNixLogPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-        Dim myrftoolslogfolder = JalbeNixLogPath & "\RFTools Files\JalbeNix\Logs\"
+        DocumentsPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+        Dim myrftoolslogfolder = DocumentsPath & "\RFTools Files\JalbeNix\Logs\"
         Microsoft.VisualBasic.FileIO.FileSystem.CreateDirectory(myrftoolslogfolder)
         Dim stJalbeNixLogPath As String = myrftoolslogfolder & DateTime.Now.Year.ToString & "-" & DateTime.Now.Month.ToString & "_JalbeNixLog.txt"
 
@@ -549,7 +549,7 @@ Public Class JalbeNix
                             Dim filenameraw As String = Path.GetFileName(CurrentJalbeNixModel.CentralPath)
                             filenameraw = filenameraw.Substring(0, filenameraw.Length - 4)
                             Dim userid As String = "_" & uiapp.Application.Username & ".rvt"
-                            Dim newfilepath As String = JalbeNixLogPath & "\" & filenameraw & userid
+                            Dim newfilepath As String = DocumentsPath & "\" & filenameraw & userid
                             ' The local path becomes a ModelPath before the existence check so the
                             ' delete-failure branch can replace it with the central's ModelPath.
                             Dim mymodeldetach As ModelPath = ModelPathUtils.ConvertUserVisiblePathToModelPath(newfilepath)
@@ -669,9 +669,9 @@ Public Class JalbeNix
     Private Sub RunAllTasksForModel(uiapp As UIApplication, ByVal CurrentModel As Document, ByVal CurrentJalbeNixModel As JalbeNixModel, ByVal ListOfAllJalbeNixTasks As List(Of JalbeNixTask))
 
         'set log file and create folder if it doesn't exist
-        Dim JalbeNixLogPath As String = Nothing
-        JalbeNixLogPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-        Dim myrftoolslogfolder = JalbeNixLogPath & "\RFTools Files\JalbeNix\Logs\"
+        Dim DocumentsPath As String = Nothing
+        DocumentsPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+        Dim myrftoolslogfolder = DocumentsPath & "\RFTools Files\JalbeNix\Logs\"
         Microsoft.VisualBasic.FileIO.FileSystem.CreateDirectory(myrftoolslogfolder)
         Dim stJalbeNixLogPath As String = myrftoolslogfolder & DateTime.Now.Year.ToString & "-" & DateTime.Now.Month.ToString & "_JalbeNixLog.txt"
 
@@ -2493,7 +2493,7 @@ Public Class JalbeNix
                 WriteorCreateLog(stJalbeNixLogPath, "[Revit " & uiapp.Application.VersionNumber & ": COMPLETED TASK]" & vbTab & currenttaskstring)
 
                 'remove each task from the file as it gets processed, just in case something goes wrong during a build.
-                Dim RFATaskFilePath = JalbeNixLogPath & "\RFTools Files\JalbeNix\JalbeNixTaskList.txt"
+                Dim RFATaskFilePath = DocumentsPath & "\RFTools Files\JalbeNix\JalbeNixTaskList.txt"
                 ' The completion entry and the line removal are reached for every matching task,
                 ' including when the model failed to open or the tool name matched nothing.
                 RemoveLineFromJalbeNixFile(RFATaskFilePath, currenttaskstring)
@@ -2517,9 +2517,9 @@ Public Class JalbeNix
 
         'second, print the list of sheets to the folder with files
         'set the log path and name
-        Dim JalbeNixLogPath As String = Nothing
-        JalbeNixLogPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-        Dim myrftoolslogfolder = JalbeNixLogPath & "\RFTools Files\JalbeNix\Logs\"
+        Dim DocumentsPath As String = Nothing
+        DocumentsPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+        Dim myrftoolslogfolder = DocumentsPath & "\RFTools Files\JalbeNix\Logs\"
         Microsoft.VisualBasic.FileIO.FileSystem.CreateDirectory(myrftoolslogfolder)
         Dim stJalbeNixLogPath As String = myrftoolslogfolder & DateTime.Now.Year.ToString & "-" & DateTime.Now.Month.ToString & "_JalbeNixLog.txt"
 
@@ -2862,10 +2862,10 @@ Public Class JalbeNix
             MyMessage = tds.Message
 
             'set log file and create folder if it doesn't exist
-            Dim JalbeNixLogPath As String = Nothing
+            Dim DocumentsPath As String = Nothing
             ' The log path is built only for task dialogs, inside the branch that writes to it.
-            JalbeNixLogPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-            Dim myrftoolslogfolder = JalbeNixLogPath & "\RFTools Files\JalbeNix\Logs\"
+            DocumentsPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+            Dim myrftoolslogfolder = DocumentsPath & "\RFTools Files\JalbeNix\Logs\"
             Microsoft.VisualBasic.FileIO.FileSystem.CreateDirectory(myrftoolslogfolder)
             Dim stJalbeNixLogPath As String = myrftoolslogfolder & DateTime.Now.Year.ToString & "-" & DateTime.Now.Month.ToString & "_JalbeNixLog.txt"
 
@@ -2895,11 +2895,11 @@ Public Class JalbeNix
         For Each FaliureItem As Autodesk.Revit.DB.FailureMessageAccessor In FailureList
 
             'set log file and create folder if it doesn't exist
-            Dim JalbeNixLogPath As String = Nothing
+            Dim DocumentsPath As String = Nothing
             ' The log path is rebuilt for every failure message, so each message also repeats the
             ' folder creation.
-            JalbeNixLogPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-            Dim myrftoolslogfolder = JalbeNixLogPath & "\RFTools Files\JalbeNix\Logs\"
+            DocumentsPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+            Dim myrftoolslogfolder = DocumentsPath & "\RFTools Files\JalbeNix\Logs\"
             Microsoft.VisualBasic.FileIO.FileSystem.CreateDirectory(myrftoolslogfolder)
             Dim stJalbeNixLogPath As String = myrftoolslogfolder & DateTime.Now.Year.ToString & "-" & DateTime.Now.Month.ToString & "_JalbeNixLog.txt"
 
