@@ -800,10 +800,10 @@ Public Class JalbeNix
                                 '       -populate list with all links in model
                                 '       -select links inputted in code by name from list
                                 '       -check for boxes using code from 1
-                                For rowinlist77 = 0 To MyExportForm.LinksCheckedListBox.Items.Count - 1
+                                For LinkRow = 0 To MyExportForm.LinksCheckedListBox.Items.Count - 1
                                     ' Every link is unticked first so only the names from the task
                                     ' end up ticked, whatever state the form started in.
-                                    MyExportForm.LinksCheckedListBox.SetItemChecked(rowinlist77, False)
+                                    MyExportForm.LinksCheckedListBox.SetItemChecked(LinkRow, False)
                                 Next
                                 'get the indices of the checked boxes
                                 Dim ListOfCheckedLinks As New List(Of Integer)
@@ -897,12 +897,12 @@ Public Class JalbeNix
                                     MyExportForm.AutoSplitLevelsCheckBox.Checked = False
                                 End If
                                 'turn off all the views for viewnamescheckedlistbox
-                                For rowinlist98 = 0 To MyExportForm.ViewNamesCheckedListBox.Items.Count - 1
+                                For ViewRow = 0 To MyExportForm.ViewNamesCheckedListBox.Items.Count - 1
                                     ' Views follow the same pattern as links: all are unticked,
                                     ' then names from the eleventh field are ticked, with no
                                     ' "[ALL]" shortcut, and names must match the list text
                                     ' exactly.
-                                    MyExportForm.ViewNamesCheckedListBox.SetItemChecked(rowinlist98, False)
+                                    MyExportForm.ViewNamesCheckedListBox.SetItemChecked(ViewRow, False)
                                 Next
                                 'set only the views checked during the automation and load those
                                 'get the indices of the checked boxes
