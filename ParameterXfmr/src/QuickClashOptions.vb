@@ -713,8 +713,8 @@ Public Class QuickClashOptions
         Dim IDSToAddToFilter As ICollection(Of ElementId) = New List(Of ElementId)
         ' Kept as three lists because each gets its own analysis value when colored: 4 for host
         ' source elements, 14 for host elements they hit, and 24 for linked elements they hit.
-        Dim StructuralElementSolidList As New List(Of Solid)
-        Dim ArchitecturalElementSolidList As New List(Of Solid)
+        Dim ClashingElementSolidList As New List(Of Solid)
+        Dim InterferingElementSolidList As New List(Of Solid)
         Dim LinkedDocumentSolidList As New List(Of Solid)
 
         For Each CurrentElement As Element In CurrentElementsBeingClashed
@@ -1034,7 +1034,7 @@ Public Class QuickClashOptions
 
                                     If Not tempSolid2 Is Nothing Then
                                         tempSolid2 = SolidUtils.CreateTransformed(tempSolid2, TempTransform)
-                                        ArchitecturalElementSolidList.Add(tempSolid2)
+                                        InterferingElementSolidList.Add(tempSolid2)
                                     End If
                                 End If
                             Else
@@ -1061,7 +1061,7 @@ Public Class QuickClashOptions
 
                                     If Not tempsolid Is Nothing Then
                                         tempsolid = SolidUtils.CreateTransformed(tempsolid, TempTransform)
-                                        StructuralElementSolidList.Add(tempsolid)
+                                        ClashingElementSolidList.Add(tempsolid)
                                     End If
                                 End If
                             End If
@@ -1188,12 +1188,12 @@ Public Class QuickClashOptions
 
             ' Each face becomes its own spatial field primitive, carrying 4 for source elements,
             ' 14 for host elements hit and 24 for linked elements hit.
-            For Each tempsolid3 As Solid In StructuralElementSolidList
+            For Each tempsolid3 As Solid In ClashingElementSolidList
                 For Each tempfaceder As Face In tempsolid3.Faces
                     ColorElementFace(MyDoc, tempfaceder, 4, ViewToClash, SpatialFieldManager, AVFSchemaID)
                 Next
             Next
-            For Each tempsolid3 As Solid In ArchitecturalElementSolidList
+            For Each tempsolid3 As Solid In InterferingElementSolidList
                 For Each tempfaceder As Face In tempsolid3.Faces
                     ColorElementFace(MyDoc, tempfaceder, 14, ViewToClash, SpatialFieldManager, AVFSchemaID)
                 Next
