@@ -1189,18 +1189,18 @@ Public Class QuickClashOptions
             ' Each face becomes its own spatial field primitive, carrying 4 for source elements,
             ' 14 for host elements hit and 24 for linked elements hit.
             For Each tempsolid3 As Solid In ClashingElementSolidList
-                For Each tempfaceder As Face In tempsolid3.Faces
-                    ColorElementFace(MyDoc, tempfaceder, 4, ViewToClash, SpatialFieldManager, AVFSchemaID)
+                For Each SolidFace As Face In tempsolid3.Faces
+                    ColorElementFace(MyDoc, SolidFace, 4, ViewToClash, SpatialFieldManager, AVFSchemaID)
                 Next
             Next
             For Each tempsolid3 As Solid In InterferingElementSolidList
-                For Each tempfaceder As Face In tempsolid3.Faces
-                    ColorElementFace(MyDoc, tempfaceder, 14, ViewToClash, SpatialFieldManager, AVFSchemaID)
+                For Each SolidFace As Face In tempsolid3.Faces
+                    ColorElementFace(MyDoc, SolidFace, 14, ViewToClash, SpatialFieldManager, AVFSchemaID)
                 Next
             Next
             For Each tempsolid3 As Solid In LinkedDocumentSolidList
-                For Each tempfaceder As Face In tempsolid3.Faces
-                    ColorElementFace(MyDoc, tempfaceder, 24, ViewToClash, SpatialFieldManager, AVFSchemaID)
+                For Each SolidFace As Face In tempsolid3.Faces
+                    ColorElementFace(MyDoc, SolidFace, 24, ViewToClash, SpatialFieldManager, AVFSchemaID)
                 Next
             Next
 
