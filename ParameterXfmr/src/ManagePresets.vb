@@ -416,11 +416,9 @@ Public Class ManagePresets
     ''' </summary>
     Public Function GetSpecificValueFromString(ByVal StringToParse As String, ByVal MyIndex As Integer)
 
-        Dim myret As String = ""
         Dim MyParts() As String = StringToParse.Split(ControlChars.Tab)
-        myret = MyParts(MyIndex)
 
-        Return myret
+        Return MyParts(MyIndex)
 
     End Function
 

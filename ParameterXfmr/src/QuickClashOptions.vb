@@ -649,8 +649,7 @@ Public Class QuickClashOptions
                 ' Applies the deferred renames. Example: three clashes found in "View: Level 1"
                 ' turn that item into "View: Level 1 (Clashes: 3)".
                 For Each tempitem As ChecklistNewName In ChecklistItemNames
-                    Dim templongstring As String = tempitem.Name
-                    SheetsViewsCheckedListBox.Items(tempitem.Index) = templongstring
+                    SheetsViewsCheckedListBox.Items(tempitem.Index) = tempitem.Name
                 Next
 
                 ' A cancel in this branch is reported and cleared here. HasCancelled is also reset
