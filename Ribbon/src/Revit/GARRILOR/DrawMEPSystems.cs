@@ -97,17 +97,17 @@ namespace Revit.GARRILOR
                 // Looks for a duct type whose family name and type name both match
                 // case-insensitively. The first match wins and any later duplicates are ignored.
                 IList<Element> colduct = new FilteredElementCollector(Mydoc).OfCategory(BuiltInCategory.OST_DuctCurves).OfClass(typeof(ElementType)).ToElements();
-                ElementId dut_Element_Id = null;
+                ElementId CurveType_Element_Id = null;
                 foreach (ElementType ductype in colduct)
                 {
                     if (ductype.FamilyName.ToLower() == FamilyName.ToLower() && ductype.Name.ToLower() == TypeName.ToLower())
                     {
-                        dut_Element_Id = ductype.Id;
+                        CurveType_Element_Id = ductype.Id;
                         break;
                     }
                 }
 
-                if (SystemType_Element_Id != null && dut_Element_Id != null)
+                if (SystemType_Element_Id != null && CurveType_Element_Id != null)
                 {
 
                     // One transaction covers creation, parameter changes and hiding, so they
@@ -119,28 +119,28 @@ namespace Revit.GARRILOR
                     // project elevation plus the offset, so the segment is horizontal. For
                     // example, a level at 10 ft with OffsetHeightText "9" gives z = 19 at each
                     // end.
-                    Duct newduct = Duct.Create(Mydoc, SystemType_Element_Id, dut_Element_Id, CurrentLevel_ElementId, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight));
+                    Duct newduct = Duct.Create(Mydoc, SystemType_Element_Id, CurveType_Element_Id, CurrentLevel_ElementId, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight));
 
 
                     // Picks the OST_DuctSystem type whose name equals SystemTypeName, ignoring
                     // case. If none matches, the first type found is used instead. Setting the
                     // parameter below replaces the SupplyAir-based system type used at creation.
                     IList<Element> colcurvesyls = new FilteredElementCollector(Mydoc).OfCategory(BuiltInCategory.OST_DuctSystem).WhereElementIsElementType().ToElements();
-                    ElementId ype_Id = null;
-                    foreach (Element ypes in colcurvesyls)
+                    ElementId NamedSystemType_Id = null;
+                    foreach (Element systemType in colcurvesyls)
                     {
-                        if (ype_Id == null)
+                        if (NamedSystemType_Id == null)
                         {
-                            ype_Id = ypes.Id;
+                            NamedSystemType_Id = systemType.Id;
                         }
-                        if (ypes.Name.ToLower() == SystemTypeName.ToLower())
+                        if (systemType.Name.ToLower() == SystemTypeName.ToLower())
                         {
-                            ype_Id = ypes.Id;
+                            NamedSystemType_Id = systemType.Id;
                             break;
                         }
                     }
                     Parameter D = newduct.get_Parameter(BuiltInParameter.RBS_DUCT_SYSTEM_TYPE_PARAM);
-                    D.Set(ype_Id);
+                    D.Set(NamedSystemType_Id);
 
                     // Each size is divided by 12 to turn inches into feet, so WidthText "24"
                     // becomes 2.0. A size is written only if get_Parameter returns that parameter
@@ -157,8 +157,8 @@ namespace Revit.GARRILOR
                     // hidden.
                     try
                     {
-                        ICollection<ElementId> myyarut_element_ids = new List<ElementId>();
-                        myyarut_element_ids.Add(Mydoc.ActiveView.Id);
+                        ICollection<ElementId> activeViewIds = new List<ElementId>();
+                        activeViewIds.Add(Mydoc.ActiveView.Id);
 
                         ICollection<ElementId> checkoutelements = new List<ElementId>();
                         bool checkout = true;
@@ -170,7 +170,7 @@ namespace Revit.GARRILOR
                             //Workshared
                             try
                             {
-                                checkoutelements = WorksharingUtils.CheckoutElements(Mydoc, myyarut_element_ids);
+                                checkoutelements = WorksharingUtils.CheckoutElements(Mydoc, activeViewIds);
                                 if (checkoutelements.Count < 1) { checkout = false; }
                             }
                             catch (System.Exception)
@@ -180,11 +180,11 @@ namespace Revit.GARRILOR
                         }
                         if (checkout == true)
                         {
-                            ICollection<ElementId> myyarut_element_ids2 = new List<ElementId>();
-                            myyarut_element_ids2.Add(newduct.Id);
+                            ICollection<ElementId> newElementIds = new List<ElementId>();
+                            newElementIds.Add(newduct.Id);
                             // Hides the new duct only in the active view; other views still show
                             // it.
-                            Mydoc.ActiveView.HideElements(myyarut_element_ids2);
+                            Mydoc.ActiveView.HideElements(newElementIds);
                         }
                         else
                         {
@@ -202,11 +202,11 @@ namespace Revit.GARRILOR
                     tgroup.Commit();
 
                     //Select The New Duct
-                    IList<ElementId> yarutss = new List<ElementId>();
-                    yarutss.Add(newduct.Id);
+                    IList<ElementId> newSelection = new List<ElementId>();
+                    newSelection.Add(newduct.Id);
                     // Replaces the current selection with just the new duct, so it is selected
                     // when the posted command starts.
-                    UiApp.ActiveUIDocument.Selection.SetElementIds(yarutss);
+                    UiApp.ActiveUIDocument.Selection.SetElementIds(newSelection);
 
                     //We Need To Perform Event Registering
                     UpdaterId SUP_UPDATE = new UpdaterId(UiApp.ActiveAddInId, new Guid("AA43510F-4C06-42d4-97C1-D1B4EB593EFF"));
@@ -216,22 +216,22 @@ namespace Revit.GARRILOR
                         UpdaterRegistry.UnregisterUpdater(SUP_UPDATE);
 
                     // The updater receives the add-in id and the id of the element just created.
-                    SystemCreationCleanupUpdater yarut = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
+                    SystemCreationCleanupUpdater cleanupUpdater = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
                     
                     // The true argument registers the updater as optional, so opening a document
                     // where the updater is not loaded produces no warning.
-                    UpdaterRegistry.RegisterUpdater(yarut, true);
+                    UpdaterRegistry.RegisterUpdater(cleanupUpdater, true);
                     // The true argument inverts the filter, so it matches every element that is
                     // not an ElementType, meaning instances rather than types.
                     ElementClassFilter classFilter = new ElementClassFilter(typeof(ElementType), true);
                     
                     // Now trigger the Updater
-                    UpdaterRegistry.AddTrigger(yarut.GetUpdaterId(),
+                    UpdaterRegistry.AddTrigger(cleanupUpdater.GetUpdaterId(),
                     classFilter, Element.GetChangeTypeElementAddition());
 
                     // Adds a second trigger for any change to those elements. Together with the
                     // addition trigger, the updater runs when instances are added or modified.
-                    UpdaterRegistry.AddTrigger(yarut.GetUpdaterId(), classFilter,
+                    UpdaterRegistry.AddTrigger(cleanupUpdater.GetUpdaterId(), classFilter,
                     Element.GetChangeTypeAny());
 
                     // PostCommand only queues the command. It runs after this method and the
@@ -268,17 +268,17 @@ namespace Revit.GARRILOR
                 // Pipe types are matched the same way: family and type name, case-insensitive,
                 // first match wins.
                 IList<Element> colpipe = new FilteredElementCollector(Mydoc).OfCategory(BuiltInCategory.OST_PipeCurves).OfClass(typeof(ElementType)).ToElements();
-                ElementId dut_Element_Id = null;
+                ElementId CurveType_Element_Id = null;
                 foreach (ElementType pipetype in colpipe)
                 {
                     if (pipetype.FamilyName.ToLower() == FamilyName.ToLower() && pipetype.Name.ToLower() == TypeName.ToLower())
                     {
-                        dut_Element_Id = pipetype.Id;
+                        CurveType_Element_Id = pipetype.Id;
                         break;
                     }
                 }
 
-                if (SystemType_Element_Id != null && dut_Element_Id != null)
+                if (SystemType_Element_Id != null && CurveType_Element_Id != null)
                 {
 
                     Transaction tgroup = new Transaction(Mydoc, "Setting System Template");
@@ -286,28 +286,28 @@ namespace Revit.GARRILOR
 
                     // Holds a Pipe despite the variable name. It is created with the same 3-foot
                     // horizontal segment at level elevation plus offset.
-                    Pipe newduct = Pipe.Create(Mydoc, SystemType_Element_Id, dut_Element_Id, CurrentLevel_ElementId, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight));
+                    Pipe newduct = Pipe.Create(Mydoc, SystemType_Element_Id, CurveType_Element_Id, CurrentLevel_ElementId, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight));
 
 
                     // As with ducts, the type named SystemTypeName is used, or else the first
                     // OST_PipingSystem type; it replaces the DomesticColdWater-based type used at
                     // creation.
                     IList<Element> colcurvesyls = new FilteredElementCollector(Mydoc).OfCategory(BuiltInCategory.OST_PipingSystem).WhereElementIsElementType().ToElements();
-                    ElementId ype_Id = null;
-                    foreach (Element ypes in colcurvesyls)
+                    ElementId NamedSystemType_Id = null;
+                    foreach (Element systemType in colcurvesyls)
                     {
-                        if (ype_Id == null)
+                        if (NamedSystemType_Id == null)
                         {
-                            ype_Id = ypes.Id;
+                            NamedSystemType_Id = systemType.Id;
                         }
-                        if (ypes.Name.ToLower() == SystemTypeName.ToLower())
+                        if (systemType.Name.ToLower() == SystemTypeName.ToLower())
                         {
-                            ype_Id = ypes.Id;
+                            NamedSystemType_Id = systemType.Id;
                             break;
                         }
                     }
                     Parameter D = newduct.get_Parameter(BuiltInParameter.RBS_PIPING_SYSTEM_TYPE_PARAM);
-                    D.Set(ype_Id);
+                    D.Set(NamedSystemType_Id);
 
                     // Pipes take only a diameter, so the width and height inputs are parsed but
                     // unused here. DiameterText "6" gives 0.5 ft.
@@ -317,8 +317,8 @@ namespace Revit.GARRILOR
                     // Checkout, hiding and error handling follow the duct branch.
                     try
                     {
-                        ICollection<ElementId> myyarut_element_ids = new List<ElementId>();
-                        myyarut_element_ids.Add(Mydoc.ActiveView.Id);
+                        ICollection<ElementId> activeViewIds = new List<ElementId>();
+                        activeViewIds.Add(Mydoc.ActiveView.Id);
 
                         ICollection<ElementId> checkoutelements = new List<ElementId>();
                         bool checkout = true;
@@ -327,7 +327,7 @@ namespace Revit.GARRILOR
                             //Workshared
                             try
                             {
-                                checkoutelements = WorksharingUtils.CheckoutElements(Mydoc, myyarut_element_ids);
+                                checkoutelements = WorksharingUtils.CheckoutElements(Mydoc, activeViewIds);
                                 if (checkoutelements.Count < 1) { checkout = false; }
                             }
                             catch (System.Exception)
@@ -337,9 +337,9 @@ namespace Revit.GARRILOR
                         }
                             if (checkout == true)
                         {
-                            ICollection<ElementId> myyarut_element_ids2 = new List<ElementId>();
-                            myyarut_element_ids2.Add(newduct.Id);
-                            Mydoc.ActiveView.HideElements(myyarut_element_ids2);
+                            ICollection<ElementId> newElementIds = new List<ElementId>();
+                            newElementIds.Add(newduct.Id);
+                            Mydoc.ActiveView.HideElements(newElementIds);
                         }
                         else
                         {
@@ -356,9 +356,9 @@ namespace Revit.GARRILOR
                     tgroup.Commit();
 
                     //Select The New Pipe
-                    IList<ElementId> yarutss = new List<ElementId>();
-                    yarutss.Add(newduct.Id);
-                    UiApp.ActiveUIDocument.Selection.SetElementIds(yarutss);
+                    IList<ElementId> newSelection = new List<ElementId>();
+                    newSelection.Add(newduct.Id);
+                    UiApp.ActiveUIDocument.Selection.SetElementIds(newSelection);
 
                     //We Need To Perform Event Registering
                     UpdaterId SUP_UPDATE = new UpdaterId(UiApp.ActiveAddInId, new Guid("AA43510F-4C06-42d4-97C1-D1B4EB593EFF"));
@@ -366,16 +366,16 @@ namespace Revit.GARRILOR
                         UpdaterRegistry.UnregisterUpdater(SUP_UPDATE);
 
                     // The cleanup updater is bound to the new pipe's id.
-                    SystemCreationCleanupUpdater yarut = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
+                    SystemCreationCleanupUpdater cleanupUpdater = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
                     
-                    UpdaterRegistry.RegisterUpdater(yarut, true);
+                    UpdaterRegistry.RegisterUpdater(cleanupUpdater, true);
                     ElementClassFilter classFilter = new ElementClassFilter(typeof(ElementType), true);
                     
                     // Now trigger the Updater
-                    UpdaterRegistry.AddTrigger(yarut.GetUpdaterId(),
+                    UpdaterRegistry.AddTrigger(cleanupUpdater.GetUpdaterId(),
                     classFilter, Element.GetChangeTypeElementAddition());
 
-                    UpdaterRegistry.AddTrigger(yarut.GetUpdaterId(), classFilter,
+                    UpdaterRegistry.AddTrigger(cleanupUpdater.GetUpdaterId(), classFilter,
                     Element.GetChangeTypeAny());
 
                     // Posts the same CreateSimilar command the duct branch uses. It runs after
@@ -396,17 +396,17 @@ namespace Revit.GARRILOR
                 // Conduit needs no system type, so only the type lookup by family and type name
                 // decides whether anything is created.
                 IList<Element> colcon = new FilteredElementCollector(Mydoc).OfCategory(BuiltInCategory.OST_Conduit).OfClass(typeof(ElementType)).ToElements();
-                ElementId dut_Element_Id = null;
+                ElementId CurveType_Element_Id = null;
                 foreach (ElementType contype in colcon)
                 {
                     if (contype.FamilyName.ToLower() == FamilyName.ToLower() && contype.Name.ToLower() == TypeName.ToLower())
                     {
-                        dut_Element_Id = contype.Id;
+                        CurveType_Element_Id = contype.Id;
                         break;
                     }
                 }
 
-                if (dut_Element_Id != null)
+                if (CurveType_Element_Id != null)
                 {
 
                     Transaction tgroup = new Transaction(Mydoc, "Setting System Template");
@@ -415,7 +415,7 @@ namespace Revit.GARRILOR
                     // Conduit.Create takes the type, the two end points and then the level. This
                     // differs from the Duct.Create and Pipe.Create argument order, and there is no
                     // system type argument.
-                    Conduit newduct = Conduit.Create(Mydoc, dut_Element_Id, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight), CurrentLevel_ElementId);
+                    Conduit newduct = Conduit.Create(Mydoc, CurveType_Element_Id, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight), CurrentLevel_ElementId);
 
                     // Only the diameter is set, so width and height are unused here. DiameterText
                     // "1" gives about 0.0833 ft.
@@ -424,8 +424,8 @@ namespace Revit.GARRILOR
 
                     try
                     {
-                        ICollection<ElementId> myyarut_element_ids = new List<ElementId>();
-                        myyarut_element_ids.Add(Mydoc.ActiveView.Id);
+                        ICollection<ElementId> activeViewIds = new List<ElementId>();
+                        activeViewIds.Add(Mydoc.ActiveView.Id);
 
                         ICollection<ElementId> checkoutelements = new List<ElementId>();
                         bool checkout = true;
@@ -436,7 +436,7 @@ namespace Revit.GARRILOR
                             //Workshared
                             try
                             {
-                                checkoutelements = WorksharingUtils.CheckoutElements(Mydoc, myyarut_element_ids);
+                                checkoutelements = WorksharingUtils.CheckoutElements(Mydoc, activeViewIds);
                                 if (checkoutelements.Count < 1) { checkout = false; }
                             }
                             catch (System.Exception)
@@ -446,9 +446,9 @@ namespace Revit.GARRILOR
                         }
                         if (checkout == true)
                         {
-                            ICollection<ElementId> myyarut_element_ids2 = new List<ElementId>();
-                            myyarut_element_ids2.Add(newduct.Id);
-                            Mydoc.ActiveView.HideElements(myyarut_element_ids2);
+                            ICollection<ElementId> newElementIds = new List<ElementId>();
+                            newElementIds.Add(newduct.Id);
+                            Mydoc.ActiveView.HideElements(newElementIds);
                         }
                         else
                         {
@@ -464,10 +464,10 @@ namespace Revit.GARRILOR
                     tgroup.Commit();
 
                     //Select The New Conduit
-                    IList<ElementId> yarutss = new List<ElementId>();
-                    yarutss.Add(newduct.Id);
+                    IList<ElementId> newSelection = new List<ElementId>();
+                    newSelection.Add(newduct.Id);
                     // Selects only the new conduit before the updater is registered.
-                    UiApp.ActiveUIDocument.Selection.SetElementIds(yarutss);
+                    UiApp.ActiveUIDocument.Selection.SetElementIds(newSelection);
 
                     //We Need To Perform Event Registering
                     UpdaterId SUP_UPDATE = new UpdaterId(UiApp.ActiveAddInId, new Guid("AA43510F-4C06-42d4-97C1-D1B4EB593EFF"));
@@ -475,16 +475,16 @@ namespace Revit.GARRILOR
                         UpdaterRegistry.UnregisterUpdater(SUP_UPDATE);
 
                     // The cleanup updater is bound to the new conduit's id.
-                    SystemCreationCleanupUpdater yarut = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
+                    SystemCreationCleanupUpdater cleanupUpdater = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
                     
-                    UpdaterRegistry.RegisterUpdater(yarut, true);
+                    UpdaterRegistry.RegisterUpdater(cleanupUpdater, true);
                     ElementClassFilter classFilter = new ElementClassFilter(typeof(ElementType), true);
                     
                     // Now trigger the Updater
-                    UpdaterRegistry.AddTrigger(yarut.GetUpdaterId(),
+                    UpdaterRegistry.AddTrigger(cleanupUpdater.GetUpdaterId(),
                     classFilter, Element.GetChangeTypeElementAddition());
 
-                    UpdaterRegistry.AddTrigger(yarut.GetUpdaterId(), classFilter,
+                    UpdaterRegistry.AddTrigger(cleanupUpdater.GetUpdaterId(), classFilter,
                     Element.GetChangeTypeAny());
 
                     UiApp.PostCommand(RevitCommandId.LookupPostableCommandId(PostableCommand.CreateSimilar));
@@ -503,17 +503,17 @@ namespace Revit.GARRILOR
                 // Cable tray types are found the same way as conduit types and likewise need no
                 // system type.
                 IList<Element> colcon = new FilteredElementCollector(Mydoc).OfCategory(BuiltInCategory.OST_CableTray).OfClass(typeof(ElementType)).ToElements();
-                ElementId dut_Element_Id = null;
+                ElementId CurveType_Element_Id = null;
                 foreach (ElementType contype in colcon)
                 {
                     if (contype.FamilyName.ToLower() == FamilyName.ToLower() && contype.Name.ToLower() == TypeName.ToLower())
                     {
-                        dut_Element_Id = contype.Id;
+                        CurveType_Element_Id = contype.Id;
                         break;
                     }
                 }
 
-                if (dut_Element_Id != null)
+                if (CurveType_Element_Id != null)
                 {
 
                     Transaction tgroup = new Transaction(Mydoc, "Setting System Template");
@@ -521,7 +521,7 @@ namespace Revit.GARRILOR
 
                     // Uses the same placement as the other branches. The fully qualified name
                     // refers to the Electrical CableTray class.
-                    Autodesk.Revit.DB.Electrical.CableTray newduct = Autodesk.Revit.DB.Electrical.CableTray.Create(Mydoc, dut_Element_Id, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight), CurrentLevel_ElementId);
+                    Autodesk.Revit.DB.Electrical.CableTray newduct = Autodesk.Revit.DB.Electrical.CableTray.Create(Mydoc, CurveType_Element_Id, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight), CurrentLevel_ElementId);
 
                     // Cable trays take width and height, each divided by 12. WidthText "12" and
                     // HeightText "4" give 1.0 and about 0.333 ft. The diameter input is unused
@@ -533,8 +533,8 @@ namespace Revit.GARRILOR
 
                     try
                     {
-                        ICollection<ElementId> myyarut_element_ids = new List<ElementId>();
-                        myyarut_element_ids.Add(Mydoc.ActiveView.Id);
+                        ICollection<ElementId> activeViewIds = new List<ElementId>();
+                        activeViewIds.Add(Mydoc.ActiveView.Id);
 
                         ICollection<ElementId> checkoutelements = new List<ElementId>();
                         bool checkout = true;
@@ -545,7 +545,7 @@ namespace Revit.GARRILOR
                             //Workshared
                             try
                             {
-                                checkoutelements = WorksharingUtils.CheckoutElements(Mydoc, myyarut_element_ids);
+                                checkoutelements = WorksharingUtils.CheckoutElements(Mydoc, activeViewIds);
                                 if (checkoutelements.Count < 1) { checkout = false; }
                             }
                             catch (System.Exception)
@@ -555,9 +555,9 @@ namespace Revit.GARRILOR
                         }
                         if (checkout == true)
                         {
-                            ICollection<ElementId> myyarut_element_ids2 = new List<ElementId>();
-                            myyarut_element_ids2.Add(newduct.Id);
-                            Mydoc.ActiveView.HideElements(myyarut_element_ids2);
+                            ICollection<ElementId> newElementIds = new List<ElementId>();
+                            newElementIds.Add(newduct.Id);
+                            Mydoc.ActiveView.HideElements(newElementIds);
                         }
                         else
                         {
@@ -574,9 +574,9 @@ namespace Revit.GARRILOR
                     tgroup.Commit();
 
                     //Select The New Cable Tray
-                    IList<ElementId> yarutss = new List<ElementId>();
-                    yarutss.Add(newduct.Id);
-                    UiApp.ActiveUIDocument.Selection.SetElementIds(yarutss);
+                    IList<ElementId> newSelection = new List<ElementId>();
+                    newSelection.Add(newduct.Id);
+                    UiApp.ActiveUIDocument.Selection.SetElementIds(newSelection);
 
                     //We Need To Perform Event Registering
                     UpdaterId SUP_UPDATE = new UpdaterId(UiApp.ActiveAddInId, new Guid("AA43510F-4C06-42d4-97C1-D1B4EB593EFF"));
@@ -585,16 +585,16 @@ namespace Revit.GARRILOR
 
                     // The cleanup updater is bound to the new cable tray's id, after any updater
                     // under the earlier id was removed.
-                    SystemCreationCleanupUpdater yarut = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
+                    SystemCreationCleanupUpdater cleanupUpdater = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
                     
-                    UpdaterRegistry.RegisterUpdater(yarut, true);
+                    UpdaterRegistry.RegisterUpdater(cleanupUpdater, true);
                     ElementClassFilter classFilter = new ElementClassFilter(typeof(ElementType), true);
                     
                     // Now trigger the Updater
-                    UpdaterRegistry.AddTrigger(yarut.GetUpdaterId(),
+                    UpdaterRegistry.AddTrigger(cleanupUpdater.GetUpdaterId(),
                     classFilter, Element.GetChangeTypeElementAddition());
 
-                    UpdaterRegistry.AddTrigger(yarut.GetUpdaterId(), classFilter,
+                    UpdaterRegistry.AddTrigger(cleanupUpdater.GetUpdaterId(), classFilter,
                     Element.GetChangeTypeAny());
 
                     // Queues the same postable command as the other branches.
