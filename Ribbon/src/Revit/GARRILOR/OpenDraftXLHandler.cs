@@ -31,8 +31,8 @@ namespace Revit.GARRILOR
                 string classpath = "Revit.GARRILOR.DXL";
 
                 //using reflection to avoid putting the bridge assembly dependency in the installation
-                string path2022 = typeof(GARRILORRibbon).Assembly.Location.Replace("2027Ribbon.dll", "2027Addins.dll");
-                Assembly addinsAssembly = System.Reflection.Assembly.LoadFrom(path2022);
+                string addinsPath = typeof(GARRILORRibbon).Assembly.Location.Replace("2027Ribbon.dll", "2027Addins.dll");
+                Assembly addinsAssembly = System.Reflection.Assembly.LoadFrom(addinsPath);
 
                 Object obj = addinsAssembly.CreateInstance(classpath);
                 obj.GetType().InvokeMember("ExecuteOnStartup", BindingFlags.InvokeMethod, null, obj, new object[] { uiapp });

@@ -31,8 +31,8 @@ namespace Revit.GARRILOR
             string classpath = "Revit.GARRILOR.UpdateJalbeNix";
 
             //using reflection to avoid putting the bridge assembly dependency in the installation
-            string path2023 = typeof(GARRILORRibbon).Assembly.Location.Replace("2027Ribbon.dll", "2027Bridge.dll");
-            Assembly bridgeAssembly = System.Reflection.Assembly.LoadFrom(path2023);
+            string bridgePath = typeof(GARRILORRibbon).Assembly.Location.Replace("2027Ribbon.dll", "2027Bridge.dll");
+            Assembly bridgeAssembly = System.Reflection.Assembly.LoadFrom(bridgePath);
 
             Object obj = bridgeAssembly.CreateInstance(classpath);
             obj.GetType().InvokeMember("Execute", BindingFlags.InvokeMethod, null, obj, new object[] { uiapp });
