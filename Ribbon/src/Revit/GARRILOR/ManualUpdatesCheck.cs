@@ -31,12 +31,12 @@ namespace Revit.GARRILOR
             string yr = "2027";
             string MyDocPath = null;
             MyDocPath = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments);
-            string localLowAppDataStr = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData);
+            string roamingAppDataStr = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData);
 
             // Builds <roaming AppData>\Autodesk\Revit\Addins\2027\<bundle
             // name>2027.bundle\Contents\. Because yr is spliced in twice, changing the year
             // changes both the folder and the bundle name.
-            string pathRFToolsVersion = localLowAppDataStr + @"\Autodesk\Revit\Addins\" + yr + @"\LorvoVex" + yr + ".bundle\\Contents\\";
+            string pathRFToolsVersion = roamingAppDataStr + @"\Autodesk\Revit\Addins\" + yr + @"\LorvoVex" + yr + ".bundle\\Contents\\";
             string pathRFUpdates = null;
 
             pathRFUpdates = pathRFToolsVersion + @"Updates\";
@@ -52,12 +52,12 @@ namespace Revit.GARRILOR
                 // Swaps the assembly file name for the updater path. For example,
                 // ...\Contents\2027Ribbon.dll becomes
                 // ...\Contents\Updates\2027RFToolsWebUpdtr.exe.
-                string toolsFolder = typeof(GARRILORRibbon).Assembly.Location.Replace(yr + @"Ribbon.dll", @"Updates\" + yr + "RFToolsWebUpdtr.exe");
-                if (toolsFolder.Contains("C:"))
+                string updaterPath = typeof(GARRILORRibbon).Assembly.Location.Replace(yr + @"Ribbon.dll", @"Updates\" + yr + "RFToolsWebUpdtr.exe");
+                if (updaterPath.Contains("C:"))
                 {
                     try
                     {
-                      File.WriteAllBytes(toolsFolder, Ribbon.Properties.Resources._2027DaltaZa);
+                      File.WriteAllBytes(updaterPath, Ribbon.Properties.Resources._2027DaltaZa);
                     }
 
                     catch (Exception EX)
@@ -66,15 +66,15 @@ namespace Revit.GARRILOR
                       {
                         // Second choice is the Updates folder created above. If this write also
                         // throws, the temp folder is the last resort.
-                        toolsFolder = pathRFUpdates + yr + @"RFToolsWebUpdtr.exe";
-                        File.WriteAllBytes(toolsFolder, Ribbon.Properties.Resources._2027DaltaZa);
+                        updaterPath = pathRFUpdates + yr + @"RFToolsWebUpdtr.exe";
+                        File.WriteAllBytes(updaterPath, Ribbon.Properties.Resources._2027DaltaZa);
                       }
                       catch (Exception EX2)
                       {
-                        toolsFolder = Path.GetTempPath() + yr + @"RFToolsWebUpdtr.exe";
+                        updaterPath = Path.GetTempPath() + yr + @"RFToolsWebUpdtr.exe";
                         // An exception from this last write is not caught here and falls through
                         // to the outer catch.
-                        File.WriteAllBytes(toolsFolder, Ribbon.Properties.Resources._2027DaltaZa);
+                        File.WriteAllBytes(updaterPath, Ribbon.Properties.Resources._2027DaltaZa);
                       }
 
                     }
@@ -83,23 +83,23 @@ namespace Revit.GARRILOR
                 {
                     try
                     {
-                        toolsFolder = Path.GetTempPath() + yr  + @"RFToolsWebUpdtr.exe";
-                        File.WriteAllBytes(toolsFolder, Ribbon.Properties.Resources._2027DaltaZa);
+                        updaterPath = Path.GetTempPath() + yr  + @"RFToolsWebUpdtr.exe";
+                        File.WriteAllBytes(updaterPath, Ribbon.Properties.Resources._2027DaltaZa);
                     }
                     catch (Exception EX)
                     {
                         try
                         {
-                            toolsFolder = typeof(GARRILORRibbon).Assembly.Location.Replace(yr + @"Ribbon.dll", @"Updates\" + yr + "RFToolsWebUpdtr.exe");
-                            File.WriteAllBytes(toolsFolder, Ribbon.Properties.Resources._2027DaltaZa);
+                            updaterPath = typeof(GARRILORRibbon).Assembly.Location.Replace(yr + @"Ribbon.dll", @"Updates\" + yr + "RFToolsWebUpdtr.exe");
+                            File.WriteAllBytes(updaterPath, Ribbon.Properties.Resources._2027DaltaZa);
                         }
 
                         catch (Exception EX2)
                         {
-                          toolsFolder = pathRFUpdates + yr + @"RFToolsWebUpdtr.exe";
+                          updaterPath = pathRFUpdates + yr + @"RFToolsWebUpdtr.exe";
                           // As in the other branch, a failure of this final write reaches the
                           // outer catch and its message box.
-                          File.WriteAllBytes(toolsFolder, Ribbon.Properties.Resources._2027DaltaZa);
+                          File.WriteAllBytes(updaterPath, Ribbon.Properties.Resources._2027DaltaZa);
                         }
 
                     }
@@ -120,7 +120,7 @@ namespace Revit.GARRILOR
 
                 // The shell must be used for the Verb to take effect.
                 ps.UseShellExecute = true;
-                ps.FileName = toolsFolder;
+                ps.FileName = updaterPath;
 
 
                 try
