@@ -268,15 +268,15 @@ namespace Revit.GARRILOR
                                         // With Top 0 and Bottom 1040 the height goes from 1040 to
                                         // 940 and back to 1040, while the position and width stay
                                         // the same. A repaint is requested each time.
-                                        IntPtr handle2 = GlobalUIApp.MainWindowHandle;
+                                        IntPtr mainWindowHandle = GlobalUIApp.MainWindowHandle;
 
 
                                         // A zero handle means there is no main window to resize,
                                         // and the resize step is skipped.
-                                        if (!handle2.Equals(IntPtr.Zero))
+                                        if (!mainWindowHandle.Equals(IntPtr.Zero))
                                         {
                                             // Get current window dimensions
-                                            if (GetWindowRect(handle2, out RECT rect))
+                                            if (GetWindowRect(mainWindowHandle, out RECT rect))
                                             {
                                                 // Update height to be 100 pixels shorter
                                                 int newHeight = (rect.Bottom - rect.Top) - 100;
@@ -284,7 +284,7 @@ namespace Revit.GARRILOR
                                               
 
                                                 // Keep the window in the same position, only change height
-                                                MoveWindow(handle2,
+                                                MoveWindow(mainWindowHandle,
                                                           rect.Left,
                                                           rect.Top,
                                                           rect.Right - rect.Left,
@@ -292,7 +292,7 @@ namespace Revit.GARRILOR
                                                           true);
 
                                                 // Restore the original size
-                                                MoveWindow(handle2,
+                                                MoveWindow(mainWindowHandle,
                                                           rect.Left,
                                                           rect.Top,
                                                           rect.Right - rect.Left,
@@ -617,7 +617,7 @@ namespace Revit.GARRILOR
 
             // Stays null unless a plan view template with a matching name is found. That null
             // check is what separates "apply" from the "not found" message.
-            ElementId myViewFilterID = null;
+            ElementId viewTemplateId = null;
             FilteredElementCollector collectorV = new FilteredElementCollector(thedoc);
             // OfClass adds its filter to collectorV itself. The ToElements result is discarded,
             // but the collector keeps the ViewPlan filter for the loop below.
@@ -633,11 +633,11 @@ namespace Revit.GARRILOR
                 // the last one found is used, because the loop does not stop early.
                 if (viewPlan.IsTemplate == true && viewPlan.Name.ToLower() == ViewTemplateName.ToLower())
                 {
-                    myViewFilterID = viewPlan.Id;
+                    viewTemplateId = viewPlan.Id;
                 }
             }
 
-            if (null != myViewFilterID)
+            if (null != viewTemplateId)
             {
 
                 // set the visibility graphic settings for the view
@@ -663,7 +663,7 @@ namespace Revit.GARRILOR
                             // off, whichever template enabled them.
                             if (openView.IsInTemporaryViewMode(TemporaryViewMode.TemporaryViewProperties) == false)
                             {
-                                openView.EnableTemporaryViewPropertiesMode(myViewFilterID);
+                                openView.EnableTemporaryViewPropertiesMode(viewTemplateId);
                             }
                             else
                             {
@@ -712,7 +712,7 @@ namespace Revit.GARRILOR
                 // Explorer as its argument.
                 string myPath = ReceivedRFCustomToolboxEventData.Path;
                 myPath = FileRoutines.ConvertPathFromSystemVariables(myPath);
-                Process System = Process.Start("explorer.exe", myPath);
+                Process explorer = Process.Start("explorer.exe", myPath);
 
                 
             }
@@ -1160,16 +1160,16 @@ namespace Revit.GARRILOR
             // must equal "Arrow Filled 20 Degree" exactly.
             if (name.Contains("Loop")) //is design loop
             {
-                Element testNotSelected = doc.GetElement(new ElementId(649446L));
+                Element arrowhead = doc.GetElement(new ElementId(649446L));
 
-                if (testNotSelected != null && testNotSelected.Name.Contains("Loop")) return new ElementId(649446L);
+                if (arrowhead != null && arrowhead.Name.Contains("Loop")) return new ElementId(649446L);
                 else return null;
             }
             else //not design loop
             {
-                Element testNotSelected = doc.GetElement(new ElementId(137584L));
+                Element arrowhead = doc.GetElement(new ElementId(137584L));
 
-                if (testNotSelected != null && testNotSelected.Name == "Arrow Filled 20 Degree") return new ElementId(137584L);
+                if (arrowhead != null && arrowhead.Name == "Arrow Filled 20 Degree") return new ElementId(137584L);
                 else return null;
             }
         }
