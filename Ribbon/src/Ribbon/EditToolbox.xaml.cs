@@ -946,8 +946,8 @@ namespace Ribbon
             {
                 if (!string.IsNullOrEmpty(Textbox_Path.Text))
                 {
-                    string ConvertedImagePath = Revit.GARRILOR.FileRoutines.ConvertPathToSystemVariables(Textbox_Path.Text);
-                    if (Path.IsPathRooted(ConvertedImagePath) || ConvertedImagePath.StartsWith("%"))
+                    string ConvertedPath = Revit.GARRILOR.FileRoutines.ConvertPathToSystemVariables(Textbox_Path.Text);
+                    if (Path.IsPathRooted(ConvertedPath) || ConvertedPath.StartsWith("%"))
                     {
                         // The mode test reads the title text: every edit title contains Edit and
                         // no add title does, so renaming a title can change this default.
