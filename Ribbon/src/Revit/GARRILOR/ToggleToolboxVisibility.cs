@@ -23,12 +23,12 @@ namespace Revit.GARRILOR
           ExternalCommandData revit, ref string message, ElementSet elements)
         {
 
-            UIApplication direvit = revit.Application;
+            UIApplication uiapp = revit.Application;
             try
             {
                 // GetDockablePane throws when no pane with this id is registered, which sends
                 // control to the catch below.
-                DockablePane pane = direvit.GetDockablePane(
+                DockablePane pane = uiapp.GetDockablePane(
                     new DockablePaneId(new Guid("E95FBF55-E9F0-41DF-852F-95FBB8898C55")));
                 
                 // IsShown picks the direction: a shown pane is hidden, and any other pane is
