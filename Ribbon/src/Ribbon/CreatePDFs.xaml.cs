@@ -2549,10 +2549,10 @@ namespace Ribbon
                             {
                                 if (e.CanBePrinted)
                                 {
-                                    if (!string.IsNullOrEmpty(SheetStartCharactersTextBox.Text.ToString()))
+                                    if (!string.IsNullOrEmpty(SheetStartCharactersTextBox.Text))
                                     {
                                         // Split by comma and trim
-                                        var prefixes = SheetStartCharactersTextBox.Text.ToString()
+                                        var prefixes = SheetStartCharactersTextBox.Text
                                             .Split(',')
                                             .Select(x => x.Trim());
 
@@ -2639,9 +2639,9 @@ namespace Ribbon
                     // Combine asks for one PDF holding all ids in the task.
                     options.Combine = true;
 
-                    string template = CombinedCustomText.Text?.ToString() ?? string.Empty;
+                    string template = CombinedCustomText.Text ?? string.Empty;
 
-                    string sharedFileName = SharedFileNameTextBox.Text?.ToString() ?? string.Empty;
+                    string sharedFileName = SharedFileNameTextBox.Text ?? string.Empty;
 
                     var values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase)
                     {
@@ -2833,9 +2833,9 @@ namespace Ribbon
                         // Tower and collection Level 1, the default template gives "Tower - Level
                         // 1 - ", trimmed to Tower - Level 1. The blank group drops its token and
                         // yields Tower.
-                        string template = CombinedCustomText.Text?.ToString() ?? string.Empty;
+                        string template = CombinedCustomText.Text ?? string.Empty;
 
-                        string sharedFileName = SharedFileNameTextBox.Text?.ToString() ?? string.Empty;
+                        string sharedFileName = SharedFileNameTextBox.Text ?? string.Empty;
 
                         var values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase)
                         {
@@ -3030,9 +3030,9 @@ namespace Ribbon
 
                         // Here the group key fills Letters and Collection stays blank, so group A1
                         // of Tower gives Tower - A1.
-                        string template = CombinedCustomText.Text?.ToString() ?? string.Empty;
+                        string template = CombinedCustomText.Text ?? string.Empty;
 
-                        string sharedFileName = SharedFileNameTextBox.Text?.ToString() ?? string.Empty;
+                        string sharedFileName = SharedFileNameTextBox.Text ?? string.Empty;
 
                         var values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase)
                         {
@@ -3176,7 +3176,7 @@ namespace Ribbon
                     // A SheetData is filled only to hold the template values. A sheet supplies its
                     // name, number and collection; a view supplies its name, its type name as the
                     // number, and an empty collection.
-                    SheetData r = (SheetData)new SheetData();
+                    SheetData r = new SheetData();
 
                     var vs = vb as ViewSheet;
                     if (vs != null)
@@ -3199,7 +3199,7 @@ namespace Ribbon
                     // The first pass finds every bracketed token, matching lazily so that [A] -
                     // [B] gives A and B. Each Parameter: token is resolved on this element the
                     // same way as the extra grid column: formatted value first, then raw value.
-                    string template = IndividualCustomText.Text?.ToString() ?? string.Empty;
+                    string template = IndividualCustomText.Text ?? string.Empty;
 
                     // 1) Gather all [Something] tokens
                     var rx = new Regex(@"\[(.*?)\]");
@@ -3255,7 +3255,7 @@ namespace Ribbon
                     //    These come from r.SheetNumber, r.Name, r.Collection, SharedFileNameTextBox.Text
                     var values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase)
                     {
-                        ["SharedFileName"] = SharedFileNameTextBox.Text?.ToString() ?? string.Empty,
+                        ["SharedFileName"] = SharedFileNameTextBox.Text ?? string.Empty,
                         ["Collection"] = r.Collection ?? string.Empty,
                         ["SheetNumber"] = r.SheetNumber ?? string.Empty,
                         ["Name"] = r.Name ?? string.Empty
@@ -3395,7 +3395,7 @@ namespace Ribbon
             Directory.CreateDirectory(temp_directory);
 
             string inifile = temp_directory + "RFSettings.ini";
-            string SharedParamsText = ((int)RasterQualityComboBox.SelectedIndex).ToString() + "\t" + ((int)ColorsComboBox.SelectedIndex).ToString() + "\t" + VectorRadioButton.IsChecked.ToString() + "\t" + LinksInBlueCheckbox.IsChecked.ToString() + "\t" + HideRefPlanesCheckbox.IsChecked.ToString() + "\t" + HideUnreferencedViewTagsCheckbox.IsChecked.ToString() + "\t" + MaskRegionEdgesCheckbox.IsChecked.ToString() + "\t" + HideScopeBoxesCheckbox.IsChecked.ToString() + "\t" + HideCropBoundariesCheckbox.IsChecked.ToString() + "\t" + ReplaceHalftoneCheckbox.IsChecked.ToString() + "\t" + "\t" + "\t" + "\t" + "\t";
+            string SharedParamsText = RasterQualityComboBox.SelectedIndex.ToString() + "\t" + ColorsComboBox.SelectedIndex.ToString() + "\t" + VectorRadioButton.IsChecked.ToString() + "\t" + LinksInBlueCheckbox.IsChecked.ToString() + "\t" + HideRefPlanesCheckbox.IsChecked.ToString() + "\t" + HideUnreferencedViewTagsCheckbox.IsChecked.ToString() + "\t" + MaskRegionEdgesCheckbox.IsChecked.ToString() + "\t" + HideScopeBoxesCheckbox.IsChecked.ToString() + "\t" + HideCropBoundariesCheckbox.IsChecked.ToString() + "\t" + ReplaceHalftoneCheckbox.IsChecked.ToString() + "\t" + "\t" + "\t" + "\t" + "\t";
             FileRoutines.WriteorCreateValueAndIni(inifile, "RFAutomatorPrintSettings", SharedParamsText);
 
             MessageBox.Show("Defaults saved to " + inifile, "Write Default Settings");

@@ -156,7 +156,7 @@ namespace Ribbon
                 // The compiled resource set's base name is the host version text followed by
                 // Ribbon.g, so version 2026 gives 2026Ribbon.g; resources stored under another
                 // base name are not found.
-                string resourceBaseName = GlobalUIApp.Application.VersionNumber.ToString() + "Ribbon.g";
+                string resourceBaseName = GlobalUIApp.Application.VersionNumber + "Ribbon.g";
 
                 var resourceManager = new System.Resources.ResourceManager(resourceBaseName, assembly);
                 // Asks for the set of the current UI culture, creating it if needed and falling

@@ -324,7 +324,7 @@ namespace Revit.GARRILOR
                                 {
                                     //change arrowhead type of tags.  this example is for standard view setup
                                     if (LeaderArrowheadID(myFS.Name) != null)
-                                        myFS.get_Parameter(BuiltInParameter.LEADER_ARROWHEAD).Set((ElementId)LeaderArrowheadID(myFS.Name));
+                                        myFS.get_Parameter(BuiltInParameter.LEADER_ARROWHEAD).Set(LeaderArrowheadID(myFS.Name));
 
 
 
