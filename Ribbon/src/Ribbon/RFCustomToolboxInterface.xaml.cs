@@ -2908,8 +2908,7 @@ namespace Ribbon
                 // pulldown's folder.
                 CustomizeComboText.DataContext = new Revit.GARRILOR.ButtonDefinition { FolderPath = CurrentButton.FolderPath };
                 CustomizeComboText.MouseLeftButtonUp += Customize_AddItem;
-                var CustomizeComboItem = new ComboBoxItem { Content = CustomizeComboText };
-                return CustomizeComboItem;
+                return new ComboBoxItem { Content = CustomizeComboText };
             }
             // Same inclusive year range as elsewhere; out-of-range sub-buttons return null instead
             // of a row.
