@@ -59,12 +59,12 @@ Public Class MainWindow
         Dim MyArgs() As String = System.Environment.GetCommandLineArgs()
         QuietInstall = False
         PerformForceUpdate = False
-        For Each strting As String In MyArgs
-            If strting.ToLower.Contains("quiet") Then
+        For Each Arg As String In MyArgs
+            If Arg.ToLower.Contains("quiet") Then
                 QuietInstall = True
                 Me.Hide()
             End If
-            If strting.ToLower.Contains("force") Then
+            If Arg.ToLower.Contains("force") Then
                 PerformForceUpdate = True
             End If
         Next
