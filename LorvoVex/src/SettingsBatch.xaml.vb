@@ -8,7 +8,7 @@ Partial Public Class SettingsBatch
     ''' </summary>
     Public Property HasCancelled As Boolean = True
     Private Sub SelectSaveLocationButton_Click(sender As Object, e As RoutedEventArgs) Handles SelectSaveLocationButton.Click
-        Dim lv_XReferenceDirectory As String = ""
+        Dim lv_SaveLocation As String = ""
         Dim openFileDialog1 As New OpenFileDialog()
 
         ' With CheckFileExists and ValidateNames off, the placeholder file name can be accepted as
@@ -26,13 +26,13 @@ Partial Public Class SettingsBatch
             ' Only the chosen path's directory is kept: accepting the placeholder inside
             ' D:\Exports returns D:\Exports\[CURRENT FOLDER], whose directory is D:\Exports.
             Dim fileInfo As New FileInfo(openFileDialog1.FileName)
-            lv_XReferenceDirectory = fileInfo.Directory.FullName
+            lv_SaveLocation = fileInfo.Directory.FullName
         End If
 
         ' This runs only when a folder was chosen, replacing the text box with the
         ' result.
-        If lv_XReferenceDirectory = "" Then Exit Sub
-        Dim lv_Path As String = FileRoutines.GetUNCPath(lv_XReferenceDirectory)
+        If lv_SaveLocation = "" Then Exit Sub
+        Dim lv_Path As String = FileRoutines.GetUNCPath(lv_SaveLocation)
         SaveLocationTextBox.Text = lv_Path
     End Sub
 
