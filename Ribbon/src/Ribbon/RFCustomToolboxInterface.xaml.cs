@@ -2351,7 +2351,7 @@ namespace Ribbon
                             // mirroring failed, cache and source are the same path and nothing
                             // changes.
                             TabDefinition.FolderPath = folderPath.Replace(CacheFolder, OriginalFolder);
-                            var MyPanelDefinition = new List<Revit.GARRILOR.PanelDefinition>();
+                            var MyPanelDefinitions = new List<Revit.GARRILOR.PanelDefinition>();
                             //Get panels
                             List<string> folderPaths3 = Directory.EnumerateDirectories(folderPath, "*", SearchOption.TopDirectoryOnly).ToList();
                             // Panel folders are read one level below the tab, with the same name
@@ -2376,7 +2376,7 @@ namespace Ribbon
                                             PanelItem.MaxRevitYear = FolderItem2.MaxRevitYear;
                                             PanelItem.FolderPath = folderPath3.Replace(CacheFolder, OriginalFolder);
                                             PanelItem.StackVertical = FolderItem2.StackVertical;
-                                            var MyButtonDefinition = new List<Revit.GARRILOR.ButtonDefinition>();
+                                            var MyButtonDefinitions = new List<Revit.GARRILOR.ButtonDefinition>();
                                             //Get Buttons
                                             List<string> folderPaths4 = Directory.EnumerateDirectories(folderPath3, "*", SearchOption.TopDirectoryOnly).ToList();
                                             foreach (var folderPath4 in folderPaths4)
@@ -2448,7 +2448,7 @@ namespace Ribbon
                                                             ButtonItem.SystemWidth = FolderItem3.SystemWidth;
                                                             ButtonItem.SystemHeight = FolderItem3.SystemHeight;
                                                             ButtonItem.SystemDiameter = FolderItem3.SystemDiameter;
-                                                            MyButtonDefinition.Add(ButtonItem);
+                                                            MyButtonDefinitions.Add(ButtonItem);
                                                             break;
                                                         }
                                                         else if (FolderItem3.ItemType?.ToLower() == "pulldownbutton")
@@ -2479,7 +2479,7 @@ namespace Ribbon
                                                             ButtonItem.MinRevitYear = FolderItem3.MinRevitYear;
                                                             ButtonItem.MaxRevitYear = FolderItem3.MaxRevitYear;
                                                             ButtonItem.FolderPath = folderPath4.Replace(CacheFolder, OriginalFolder);
-                                                            var MyButtonDefinition2 = new List<Revit.GARRILOR.ButtonDefinition>();
+                                                            var MySubButtonDefinitions = new List<Revit.GARRILOR.ButtonDefinition>();
                                                             //Get Buttons
                                                             List<string> folderPaths5 = Directory.EnumerateDirectories(folderPath4, "*", SearchOption.TopDirectoryOnly).ToList();
                                                             // Sub-button folders are read one level down; the
@@ -2542,7 +2542,7 @@ namespace Ribbon
                                                                             ButtonItem2.SystemHeight = FolderItem4.SystemHeight;
                                                                             ButtonItem2.SystemDiameter = FolderItem4.SystemDiameter;
                                                                             ButtonItem2.FolderPath = folderPath5.Replace(CacheFolder, OriginalFolder);
-                                                                            MyButtonDefinition2.Add(ButtonItem2);
+                                                                            MySubButtonDefinitions.Add(ButtonItem2);
                                                                             break;
                                                                         }
                                                                     }
@@ -2551,8 +2551,8 @@ namespace Ribbon
                                                             // SubButtons is assigned here even when empty, which
                                                             // is what makes the renderers draw this entry as a
                                                             // pulldown.
-                                                            ButtonItem.SubButtons = MyButtonDefinition2;
-                                                            MyButtonDefinition.Add(ButtonItem);
+                                                            ButtonItem.SubButtons = MySubButtonDefinitions;
+                                                            MyButtonDefinitions.Add(ButtonItem);
                                                             break;
                                                         }
                                                         else
@@ -2565,14 +2565,14 @@ namespace Ribbon
                                             // Buttons are attached once all of the panel folder's
                                             // subfolders are done, and the panel's file loop then
                                             // ends.
-                                            PanelItem.Buttons = MyButtonDefinition;
-                                            MyPanelDefinition.Add(PanelItem);
+                                            PanelItem.Buttons = MyButtonDefinitions;
+                                            MyPanelDefinitions.Add(PanelItem);
                                             break;
                                         }
                                     }
                                 }
                             }
-                            TabDefinition.Panels = MyPanelDefinition;
+                            TabDefinition.Panels = MyPanelDefinitions;
                             ReturnTabDefinitions.Add(TabDefinition);
                             // Once a tab is built its file loop ends, so a second tab settings
                             // file in the same folder is ignored.
