@@ -192,24 +192,24 @@ Partial Public Class ProjectSetup
             For Each row As DataGridViewRow In DependentNamesDataGridView.Rows
                 If row.Cells(1).Value IsNot Nothing Then
                     If row.Cells(1).Value.ToString.Contains("[Scope Box]") Then
-                        Dim MyRoomParameter As String = row.Cells(1).Value.ToString
+                        Dim ScopeBoxCellText As String = row.Cells(1).Value.ToString
                         ' The name starts two characters after the first ']' and runs to the end:
                         ' for "[Scope Box] North" the ']' is at index 10, so start 12 and length
                         ' 17 - 10 - 2 = 5 give "North". Text must follow the tag and one separator
                         ' character.
-                        Dim TrimRoomParameter As String = MyRoomParameter.Substring(MyRoomParameter.IndexOf("]") + 2, MyRoomParameter.Length - MyRoomParameter.IndexOf("]") - 2)
+                        Dim TrimmedScopeBoxName As String = ScopeBoxCellText.Substring(ScopeBoxCellText.IndexOf("]") + 2, ScopeBoxCellText.Length - ScopeBoxCellText.IndexOf("]") - 2)
                         'Find out if the scope box name exists
-                        Dim ParameterNotFound As Boolean = False
+                        Dim ScopeBoxFound As Boolean = False
                         For Each Element As Autodesk.Revit.DB.Element In ReturnElementCollectionFromCategory(Autodesk.Revit.DB.BuiltInCategory.OST_VolumeOfInterest, MyDoc)
-                            If Element.Name = TrimRoomParameter Then
+                            If Element.Name = TrimmedScopeBoxName Then
                                 ' True here means a scope box with this name exists, and the
                                 ' search stops at the first one found.
-                                ParameterNotFound = True
+                                ScopeBoxFound = True
                                 Exit For
                             End If
                         Next
-                        If ParameterNotFound = False Then
-                            ListOfScopeBoxesNotFound.Add(TrimRoomParameter)
+                        If ScopeBoxFound = False Then
+                            ListOfScopeBoxesNotFound.Add(TrimmedScopeBoxName)
                         End If
                     End If
                 End If
@@ -281,15 +281,15 @@ Partial Public Class ProjectSetup
                                                 'Check for scope box
                                                 If MyNewRow.Cells(1).Value IsNot Nothing Then
                                                     If MyNewRow.Cells(1).Value.ToString.Contains("[Scope Box]") Then
-                                                        Dim MyRoomParameter As String = MyNewRow.Cells(1).Value.ToString
-                                                        Dim TrimRoomParameter As String = MyRoomParameter.Substring(MyRoomParameter.IndexOf("]") + 2, MyRoomParameter.Length - MyRoomParameter.IndexOf("]") - 2)
+                                                        Dim ScopeBoxCellText As String = MyNewRow.Cells(1).Value.ToString
+                                                        Dim TrimmedScopeBoxName As String = ScopeBoxCellText.Substring(ScopeBoxCellText.IndexOf("]") + 2, ScopeBoxCellText.Length - ScopeBoxCellText.IndexOf("]") - 2)
                                                         ' This parameter holds the view's scope box, and
                                                         ' setting it to a scope box id assigns that box.
                                                         Dim NeededScopeBoxParameter As DB.Parameter = NewDependentView.Parameter(Autodesk.Revit.DB.BuiltInParameter.VIEWER_VOLUME_OF_INTEREST_CROP)
                                                         ' The first scope box with this name wins; if none
                                                         ' matches, this row assigns no scope box.
                                                         For Each Element As Autodesk.Revit.DB.Element In ReturnElementCollectionFromCategory(Autodesk.Revit.DB.BuiltInCategory.OST_VolumeOfInterest, MyDoc)
-                                                            If Element.Name = TrimRoomParameter Then
+                                                            If Element.Name = TrimmedScopeBoxName Then
                                                                 NeededScopeBoxParameter.Set(Element.Id)
                                                                 Exit For
                                                             End If
