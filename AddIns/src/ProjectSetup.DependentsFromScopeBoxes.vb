@@ -60,7 +60,7 @@ Partial Public Class ProjectSetup
                 ' points to, so a grid that is out of date with the model creates nothing.
                 If ParentView Is Nothing OrElse row.Cells(0).Value.ToString <> ParentView.Name Then Continue For
 
-                For Each PlanView As String In ProjectScopeBoxesCheckedListBox.CheckedItems
+                For Each CheckedScopeBoxName As String In ProjectScopeBoxesCheckedListBox.CheckedItems
 
                     ' One dependent is made per checked scope box name, so two parent rows and
                     ' three checked boxes give six new views.
@@ -71,7 +71,7 @@ Partial Public Class ProjectSetup
                         ' Dependent names join the parent and the scope box, for example "Level 1"
                         ' and "Zone A" give "Level 1 - Zone A". When Revit refuses the name, the
                         ' new view is deleted again and a warning is kept for the final message.
-                        newView.Name = ParentView.Name & " - " & PlanView
+                        newView.Name = ParentView.Name & " - " & CheckedScopeBoxName
                     Catch ex As Exception
                         MyDoc.Delete(newView.Id)
 
@@ -91,7 +91,7 @@ Partial Public Class ProjectSetup
 
                         For Each element As Element In myScopeBoxList
 
-                            If element.Name = PlanView Then
+                            If element.Name = CheckedScopeBoxName Then
                                 MyPara.Set(element.Id)
                                 Exit For
                             End If
@@ -138,9 +138,9 @@ Partial Public Class ProjectSetup
             MsgBox("Select Parent Views", MsgBoxStyle.ApplicationModal + MsgBoxStyle.OkOnly, "Select Parent Views")
         Else
 
-            ' Despite the variable name this collects views, from which plan views and their
+            ' This collects the views, from which plan views and their
             ' dependents are taken.
-            Dim myScopeBoxes As ICollection(Of Element) = ReturnElementCollectionFromCategory(BuiltInCategory.OST_Views, MyDoc)
+            Dim AllViews As ICollection(Of Element) = ReturnElementCollectionFromCategory(BuiltInCategory.OST_Views, MyDoc)
 
             Dim myDependentList As Generic.List(Of ElementId) = New System.Collections.Generic.List(Of ElementId)
             myDependentList.Clear()
@@ -149,7 +149,7 @@ Partial Public Class ProjectSetup
 
             RemoveDependentView.Start()
 
-            For Each element As Element In myScopeBoxes
+            For Each element As Element In AllViews
 
                 Dim myView As View = TryCast(element, View)
 
@@ -361,7 +361,7 @@ Partial Public Class ProjectSetup
         Dim myViewName As String = LinkedDependentViewsForReferenceDataGridView.Rows(LinkedDependentViewsForReferenceDataGridView.CurrentCell.RowIndex).Cells(0).Value.ToString
         If LinkedModelComboBox.Text = "" Then Exit Sub
         Dim Linked2Doc As Document = GetDocumentFromDocumentName(LinkedModelComboBox.Text)
-        Dim myScopeBoxes As ICollection(Of Element) = ReturnElementCollectionFromCategory(BuiltInCategory.OST_Views, Linked2Doc)
+        Dim AllViews As ICollection(Of Element) = ReturnElementCollectionFromCategory(BuiltInCategory.OST_Views, Linked2Doc)
 
         ' The flag is lowered while the grid is cleared so handlers that watch DoneInitializing
         ' ignore the clearing.
@@ -369,7 +369,7 @@ Partial Public Class ProjectSetup
         DependentNamesDataGridView.Rows.Clear()
         DoneInitializing = True
 
-        For Each element As Element In myScopeBoxes
+        For Each element As Element In AllViews
 
             Dim myView As View = TryCast(element, View)
 
@@ -399,14 +399,14 @@ Partial Public Class ProjectSetup
                             ' Nothing before it is used.
                             Dim myPara As Parameter = CType(dependentScopeBox, Element).Parameter(BuiltInParameter.VIEWER_VOLUME_OF_INTEREST_CROP)
 
-                            Dim nothing1 As ElementId = Nothing
-                            Dim nothing2 As Element = Nothing
+                            Dim ScopeBoxId As ElementId = Nothing
+                            Dim ScopeBoxElement As Element = Nothing
 
-                            If myPara IsNot Nothing Then nothing1 = myPara.AsElementId
-                            If nothing1 IsNot Nothing Then nothing2 = Linked2Doc.GetElement(nothing1)
+                            If myPara IsNot Nothing Then ScopeBoxId = myPara.AsElementId
+                            If ScopeBoxId IsNot Nothing Then ScopeBoxElement = Linked2Doc.GetElement(ScopeBoxId)
 
                             Dim ScopeBoxName As String = ""
-                            If nothing2 IsNot Nothing Then ScopeBoxName = nothing2.Name
+                            If ScopeBoxElement IsNot Nothing Then ScopeBoxName = ScopeBoxElement.Name
 
                             If ScopeBoxName <> "" Then
                                 scopeBoxDescription = "[Scope Box]:" & ScopeBoxName
@@ -436,16 +436,16 @@ Partial Public Class ProjectSetup
 
                         Dim myViewName2 As String = myView.Name
 
-                        Dim nothing1 As Parameter = myView.Parameter(BuiltInParameter.VIEWER_VOLUME_OF_INTEREST_CROP)
+                        Dim ScopeBoxParam As Parameter = myView.Parameter(BuiltInParameter.VIEWER_VOLUME_OF_INTEREST_CROP)
 
-                        Dim nothing2 As ElementId = Nothing
-                        Dim nothing3 As Element = Nothing
+                        Dim ScopeBoxId As ElementId = Nothing
+                        Dim ScopeBoxElement As Element = Nothing
 
-                        If nothing1 IsNot Nothing Then nothing2 = nothing1.AsElementId
-                        If nothing2 IsNot Nothing Then nothing3 = Linked2Doc.GetElement(nothing2)
+                        If ScopeBoxParam IsNot Nothing Then ScopeBoxId = ScopeBoxParam.AsElementId
+                        If ScopeBoxId IsNot Nothing Then ScopeBoxElement = Linked2Doc.GetElement(ScopeBoxId)
 
                         Dim ScopeBoxName As String = ""
-                        If nothing3 IsNot Nothing Then ScopeBoxName = nothing3.Name
+                        If ScopeBoxElement IsNot Nothing Then ScopeBoxName = ScopeBoxElement.Name
 
                         If ScopeBoxName <> "" Then
                             scopeBoxDescription = "[Scope Box]:" & ScopeBoxName
