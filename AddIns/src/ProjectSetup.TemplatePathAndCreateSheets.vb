@@ -291,29 +291,29 @@ Partial Public Class ProjectSetup
         End If
 
         Dim fname As String = strTargetPath
-        Dim ViewTemplatesTextBox As OpenFileDialog = New OpenFileDialog()
-        ViewTemplatesTextBox.InitialDirectory = fname
-        ViewTemplatesTextBox.FileName = "View And Sheet Creator Data.xlsx"
+        Dim TemplateFileDialog As OpenFileDialog = New OpenFileDialog()
+        TemplateFileDialog.InitialDirectory = fname
+        TemplateFileDialog.FileName = "View And Sheet Creator Data.xlsx"
 
         ' Preselects the same file name that Reset writes for this user's domain.
         If Environment.UserDomainName.ToUpper.Contains("GARNETRA") Or Environment.UserDomainName.ToUpper = "TT" Then
-            ViewTemplatesTextBox.FileName = "View And Sheet Creator Data-GARNETRA.xlsx"
+            TemplateFileDialog.FileName = "View And Sheet Creator Data-GARNETRA.xlsx"
         Else
-            ViewTemplatesTextBox.FileName = "View And Sheet Creator Data.xlsx"
+            TemplateFileDialog.FileName = "View And Sheet Creator Data.xlsx"
         End If
 
         ' The first filter entry shows Excel workbooks only; the second shows all files.
-        ViewTemplatesTextBox.Filter = "Excel files|*.xls;*.xlsx;*.xlsm|All files (*.*)|*.*"
-        Dim results As DialogResult = ViewTemplatesTextBox.ShowDialog()
+        TemplateFileDialog.Filter = "Excel files|*.xls;*.xlsx;*.xlsm|All files (*.*)|*.*"
+        Dim results As DialogResult = TemplateFileDialog.ShowDialog()
         If results = System.Windows.Forms.DialogResult.OK Then
 
             Try
                 DoneInitializing = False
                 ' The recent-path list is updated before the workbook is loaded, so a file that
                 ' then fails to load still appears in the recent list.
-                UpdateIniWithLatestPath(ViewTemplatesTextBox.FileName)
-                SelectedTemplateTextBox.Text = ViewTemplatesTextBox.FileName
-                SelectedTemplateOnViewTabComboBox.Text = ViewTemplatesTextBox.FileName
+                UpdateIniWithLatestPath(TemplateFileDialog.FileName)
+                SelectedTemplateTextBox.Text = TemplateFileDialog.FileName
+                SelectedTemplateOnViewTabComboBox.Text = TemplateFileDialog.FileName
                 DoneInitializing = True
                 MyFilePath = SelectedTemplateTextBox.Text
 
@@ -472,10 +472,10 @@ Partial Public Class ProjectSetup
                 Dim collector5 As New FilteredElementCollector(MyDoc)
                 Dim TitleblockCategoryFilter As ElementCategoryFilter = New ElementCategoryFilter(BuiltInCategory.OST_TitleBlocks)
                 Dim FamilySymbolClassFilter As New ElementClassFilter(GetType(FamilySymbol))
-                Dim extensibleStorageFilter As LogicalAndFilter = New LogicalAndFilter(TitleblockCategoryFilter, FamilySymbolClassFilter)
+                Dim TitleBlockTypeFilter As LogicalAndFilter = New LogicalAndFilter(TitleblockCategoryFilter, FamilySymbolClassFilter)
                 ' Collects title-block types (family symbols in the title-block category) rather
                 ' than placed title blocks, giving the candidates for the new sheets.
-                Dim AllTitleBlockList As ICollection(Of Element) = collector5.WherePasses(extensibleStorageFilter).ToElements()
+                Dim AllTitleBlockList As ICollection(Of Element) = collector5.WherePasses(TitleBlockTypeFilter).ToElements()
 
                 ' An empty combo box skips the name match and goes straight to the
                 ' first-title-block fallback below.
