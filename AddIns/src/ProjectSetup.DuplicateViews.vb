@@ -33,12 +33,12 @@ Partial Public Class ProjectSetup
                 End If
             End If
         Next
-        Dim ETSD = New DuplicateViewOptions
-        ETSD.Text = "Duplicate " & CType(SelectedViewIds.Count, String) & " Selected Views"
-        ETSD.ShowDialog()
+        Dim DuplicateOptions = New DuplicateViewOptions
+        DuplicateOptions.Text = "Duplicate " & CType(SelectedViewIds.Count, String) & " Selected Views"
+        DuplicateOptions.ShowDialog()
         ' A cancelled dialog exits before any transaction is started, so the document is
         ' untouched.
-        If ETSD.StatusCancel Then Exit Sub
+        If DuplicateOptions.StatusCancel Then Exit Sub
         Dim T1 As Autodesk.Revit.DB.Transaction
         ' One transaction wraps every duplicate, so the whole batch is a single undo step. It is
         ' committed after the Try, so views made before an exception are kept.
@@ -58,37 +58,37 @@ Partial Public Class ProjectSetup
                 ProgressBarBottom.Value = ProgressBarBottom.Value + 1
                 ProgressBarBottom.Refresh()
                 'go through views and duplicate
-                Dim OV As Autodesk.Revit.DB.View
-                OV = MyDoc.GetElement(ViewId)
+                Dim OriginalView As Autodesk.Revit.DB.View
+                OriginalView = MyDoc.GetElement(ViewId)
 
                 ' Ids that no longer resolve to an element are skipped.
-                If OV Is Nothing Then
+                If OriginalView Is Nothing Then
 
                 Else
                     'duplicate new view
                     Dim NewViewId As ElementId
                     ' AsDependent takes precedence over WithDetailing if both are set.
-                    If ETSD.AsDependent Then
-                        NewViewId = OV.Duplicate(ViewDuplicateOption.AsDependent)
-                    ElseIf ETSD.WithDetailing Then
-                        NewViewId = OV.Duplicate(ViewDuplicateOption.WithDetailing)
+                    If DuplicateOptions.AsDependent Then
+                        NewViewId = OriginalView.Duplicate(ViewDuplicateOption.AsDependent)
+                    ElseIf DuplicateOptions.WithDetailing Then
+                        NewViewId = OriginalView.Duplicate(ViewDuplicateOption.WithDetailing)
                     Else
-                        NewViewId = OV.Duplicate(ViewDuplicateOption.Duplicate)
+                        NewViewId = OriginalView.Duplicate(ViewDuplicateOption.Duplicate)
                     End If
                     'get new view name
-                    Dim NewViewName As String = OV.Name
-                    If ETSD.FindText = "" Then
+                    Dim NewViewName As String = OriginalView.Name
+                    If DuplicateOptions.FindText = "" Then
 
                     Else
                         ' Replace is case-insensitive and changes every match. With the name
                         ' "Level 1 Plan", find text "plan" and replace text "Layout", the result
                         ' is "Level 1 Layout".
-                        NewViewName = Replace(NewViewName, ETSD.FindText, ETSD.ReplaceWithText, Compare:=CompareMethod.Text)
+                        NewViewName = Replace(NewViewName, DuplicateOptions.FindText, DuplicateOptions.ReplaceWithText, Compare:=CompareMethod.Text)
                     End If
-                    NewViewName = ETSD.PrefixText & NewViewName & ETSD.SuffixText
+                    NewViewName = DuplicateOptions.PrefixText & NewViewName & DuplicateOptions.SuffixText
                     ' If no find text, prefix or suffix changed the name, "_Copy" is appended, so
                     ' "Level 1" becomes "Level 1_Copy".
-                    If NewViewName = OV.Name Then
+                    If NewViewName = OriginalView.Name Then
                         NewViewName = NewViewName & "_Copy"
                     End If
                     Dim NewView As Autodesk.Revit.DB.View
