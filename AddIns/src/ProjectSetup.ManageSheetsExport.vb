@@ -163,19 +163,19 @@ Partial Public Class ProjectSetup
                             ProgressCancelButton.Visible = False
                             Exit While
                         End If
-                        Dim ManageSheetsSheetName As String
-                        ' An empty sheet-name cell becomes an empty string. A non-empty name gets
+                        Dim ManageSheetsSheetNumber As String
+                        ' An empty sheet-number cell becomes an empty string. A non-empty number gets
                         ' a leading apostrophe so Excel stores it as text; for example, 001 stays
                         ' 001 instead of becoming the number 1.
                         If ManageSheetsDataGridView.Rows(iRow).Cells(1).Value Is Nothing Then
-                            ManageSheetsSheetName = ""
+                            ManageSheetsSheetNumber = ""
                         Else
-                            ManageSheetsSheetName = ManageSheetsDataGridView.Rows(iRow).Cells(1).Value.ToString
+                            ManageSheetsSheetNumber = ManageSheetsDataGridView.Rows(iRow).Cells(1).Value.ToString
                         End If
-                        If ManageSheetsSheetName.Length > 0 Then ManageSheetsSheetName = "'" & ManageSheetsSheetName
+                        If ManageSheetsSheetNumber.Length > 0 Then ManageSheetsSheetNumber = "'" & ManageSheetsSheetNumber
                         'Export Data to Excel
                         mExcelWorksheet.Range("A" & RowCount + rowOffset).Value = ManageSheetsDataGridView.Rows(iRow).Cells(0).FormattedValue
-                        mExcelWorksheet.Range("B" & RowCount + rowOffset).Value = ManageSheetsSheetName
+                        mExcelWorksheet.Range("B" & RowCount + rowOffset).Value = ManageSheetsSheetNumber
                         mExcelWorksheet.Range("C" & RowCount + rowOffset).Value = ManageSheetsDataGridView.Rows(iRow).Cells(2).FormattedValue
                         mExcelWorksheet.Range("D" & RowCount + rowOffset).Value = ManageSheetsDataGridView.Rows(iRow).Cells(3).FormattedValue
                         mExcelWorksheet.Range("E" & RowCount + rowOffset).Value = ManageSheetsDataGridView.Rows(iRow).Cells(4).FormattedValue
