@@ -270,8 +270,8 @@ Partial Public Class ProjectSetup
         ' The True argument inverts the class filter, so element types are excluded and only sheet
         ' instances are collected.
         Dim filterClass As ElementClassFilter = New ElementClassFilter(GetType(ElementType), True)
-        Dim logicalOrFilter As LogicalAndFilter = New LogicalAndFilter(filterCategory, filterClass)
-        SheetList = collector.WherePasses(logicalOrFilter).ToElements()
+        Dim sheetInstanceFilter As LogicalAndFilter = New LogicalAndFilter(filterCategory, filterClass)
+        SheetList = collector.WherePasses(sheetInstanceFilter).ToElements()
 
         'setup views
         Dim myCategories As Categories = MyDoc.Settings.Categories
