@@ -186,13 +186,13 @@ Partial Public Class ProjectSetup
                                             ' first hit: typing "PERMIT" picks a collection named
                                             ' "Permit".
                                             Dim SheetSetElementIDToUse As New ElementId(-1)
-                                            Dim viewNameCollector As New FilteredElementCollector(MyDoc)
-                                            Dim ViewNameFilter As New ElementClassFilter(GetType(SheetCollection), False)
-                                            Dim ViewNames As ICollection(Of Element) = viewNameCollector.WherePasses(ViewNameFilter).ToElements
-                                            Dim ListofViewNames As New List(Of String)
-                                            For Each ViewName In ViewNames
-                                                If ViewName.Name.ToLower = CurrentSheentParameter.ToLower Then
-                                                    SheetSetElementIDToUse = ViewName.Id
+                                            Dim CollectionCollector As New FilteredElementCollector(MyDoc)
+                                            Dim CollectionFilter As New ElementClassFilter(GetType(SheetCollection), False)
+                                            Dim SheetCollections As ICollection(Of Element) = CollectionCollector.WherePasses(CollectionFilter).ToElements
+                                            Dim ListOfCollectionNames As New List(Of String)
+                                            For Each CollectionElement In SheetCollections
+                                                If CollectionElement.Name.ToLower = CurrentSheentParameter.ToLower Then
+                                                    SheetSetElementIDToUse = CollectionElement.Id
                                                     Exit For
                                                 End If
                                             Next
