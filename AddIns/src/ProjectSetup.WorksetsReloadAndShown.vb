@@ -15,15 +15,15 @@ Partial Public Class ProjectSetup
 
             ' The default workbook is Documents\RFTools Files\ManageWorksets.xlsx; the folder is
             ' created first, and CreateDirectory does nothing if it already exists.
-            Dim PurchaseOrderFolder As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments)
-            Dim PurchaseOrderDirectory As String = PurchaseOrderFolder & "\" & "RFTools Files\"
-            FileIO.FileSystem.CreateDirectory(PurchaseOrderDirectory)
-            Dim PurchaseOrderFilepath As String = PurchaseOrderDirectory & "ManageWorksets.xlsx"
+            Dim DocumentsFolder As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments)
+            Dim WorksetsDirectory As String = DocumentsFolder & "\" & "RFTools Files\"
+            FileIO.FileSystem.CreateDirectory(WorksetsDirectory)
+            Dim WorksetsFilePath As String = WorksetsDirectory & "ManageWorksets.xlsx"
             If LastUsedWorksetsFilePath <> "" Then
-                PurchaseOrderFilepath = LastUsedWorksetsFilePath
+                WorksetsFilePath = LastUsedWorksetsFilePath
             End If
 
-            InitializeExcel(PurchaseOrderFilepath, True, xlMinimized, True)
+            InitializeExcel(WorksetsFilePath, True, xlMinimized, True)
 
             For Each WorksheetItem As Excel.Worksheet In mExcelWorkbook.Worksheets
                 If WorksheetItem.Name = "Sheet1" Then
@@ -50,14 +50,14 @@ Partial Public Class ProjectSetup
             ' Before the grid is cleared, this takes a snapshot of keys made of category and name
             ' joined with nothing between them, such as "Arch" & "Level 1" giving "ArchLevel 1".
             ' Rows already shown in red are left out of the snapshot.
-            Dim RevisionIds = New List(Of String)
-            For Each PurRow As DataGridViewRow In WorksetsDataGridView.Rows
+            Dim RowKeysBefore = New List(Of String)
+            For Each WorksetRow As DataGridViewRow In WorksetsDataGridView.Rows
                 Dim RowCatgeory As String = ""
                 Dim RowName As String = ""
-                If PurRow.Cells(0).Value IsNot Nothing Then RowCatgeory = PurRow.Cells(0).Value.ToString
-                If PurRow.Cells(1).Value IsNot Nothing Then RowName = PurRow.Cells(1).Value.ToString
-                If PurRow.Cells(1).Style.ForeColor <> Drawing.Color.Red Then
-                    RevisionIds.Add(RowCatgeory & RowName)
+                If WorksetRow.Cells(0).Value IsNot Nothing Then RowCatgeory = WorksetRow.Cells(0).Value.ToString
+                If WorksetRow.Cells(1).Value IsNot Nothing Then RowName = WorksetRow.Cells(1).Value.ToString
+                If WorksetRow.Cells(1).Style.ForeColor <> Drawing.Color.Red Then
+                    RowKeysBefore.Add(RowCatgeory & RowName)
                 End If
             Next
             Try
@@ -103,16 +103,16 @@ Partial Public Class ProjectSetup
                 ' rows were added.
                 MsgBox(ex.Message)
             End Try
-            For Each PurRow As DataGridViewRow In WorksetsDataGridView.Rows
+            For Each WorksetRow As DataGridViewRow In WorksetsDataGridView.Rows
                 Dim RowCatgeory As String = ""
                 Dim RowName As String = ""
-                If PurRow.Cells(0).Value IsNot Nothing Then RowCatgeory = PurRow.Cells(0).Value.ToString
-                If PurRow.Cells(1).Value IsNot Nothing Then RowName = PurRow.Cells(1).Value.ToString
+                If WorksetRow.Cells(0).Value IsNot Nothing Then RowCatgeory = WorksetRow.Cells(0).Value.ToString
+                If WorksetRow.Cells(1).Value IsNot Nothing Then RowName = WorksetRow.Cells(1).Value.ToString
                 ' A row is marked red if its key was not in the snapshot or its category is empty.
                 ' A new row or a renamed row therefore turns red, and a row that was red before
                 ' the reload stays red because its key was never in the snapshot.
-                If Not RevisionIds.Contains(RowCatgeory & RowName) Or RowCatgeory = "" Then
-                    PurRow.Cells(1).Style.ForeColor = Drawing.Color.Red
+                If Not RowKeysBefore.Contains(RowCatgeory & RowName) Or RowCatgeory = "" Then
+                    WorksetRow.Cells(1).Style.ForeColor = Drawing.Color.Red
                 End If
             Next
             ' These button colours show that the grid now holds changes that have not been
