@@ -248,7 +248,7 @@ Partial Public Class ProjectSetup
                 If thisId IsNot Nothing Then
                     Dim RevisionDisplayText As String = ""
                     Dim settings As RevisionSettings = RevisionSettings.GetRevisionSettings(MyDoc)
-                    If settings.RevisionNumbering = 0 Then
+                    If settings.RevisionNumbering = RevisionNumbering.PerSheet Then
                         RevisionDisplayText = thisId.SequenceNumber & ": " & thisId.Description
                     Else
                         RevisionDisplayText = thisId.SequenceNumber & ": " & thisId.Description
