@@ -244,14 +244,14 @@ Partial Public Class ProjectSetup
             RevisionToManageComboBox.Items.Clear()
             Dim revIds As IList(Of ElementId) = Revision.GetAllRevisionIds(MyDoc)
             For Each rId In revIds
-                Dim thisId As Revision = MyDoc.GetElement(rId)
-                If thisId IsNot Nothing Then
+                Dim ThisRevision As Revision = MyDoc.GetElement(rId)
+                If ThisRevision IsNot Nothing Then
                     Dim RevisionDisplayText As String = ""
                     Dim settings As RevisionSettings = RevisionSettings.GetRevisionSettings(MyDoc)
                     If settings.RevisionNumbering = RevisionNumbering.PerSheet Then
-                        RevisionDisplayText = thisId.SequenceNumber & ": " & thisId.Description
+                        RevisionDisplayText = ThisRevision.SequenceNumber & ": " & ThisRevision.Description
                     Else
-                        RevisionDisplayText = thisId.SequenceNumber & ": " & thisId.Description
+                        RevisionDisplayText = ThisRevision.SequenceNumber & ": " & ThisRevision.Description
                     End If
                     If Not RevisionToManageComboBox.Items.Contains(RevisionDisplayText) Then
                         RevisionToManageComboBox.Items.Add(RevisionDisplayText)
