@@ -15,8 +15,8 @@ Partial Public Class ProjectSetup
         ' Column index 3 is the one that receives each sheet's collection name in the rows added
         ' below. If that column is not a combo column, TryCast gives Nothing and the choice list
         ' is left as it was.
-        Dim SheetDateTypeColumn As DataGridViewComboBoxColumn = TryCast(ManageSheetsDataGridView.Columns(3), DataGridViewComboBoxColumn)
-        If SheetDateTypeColumn IsNot Nothing Then
+        Dim SheetCollectionNameColumn As DataGridViewComboBoxColumn = TryCast(ManageSheetsDataGridView.Columns(3), DataGridViewComboBoxColumn)
+        If SheetCollectionNameColumn IsNot Nothing Then
             Dim SheetFilter As New FilteredElementCollector(MyDoc)
             Dim SheetCollectionFilter As ElementClassFilter = New ElementClassFilter(GetType(SheetCollection), False)
             Dim SheetCollections As ICollection(Of Element) = SheetFilter.WherePasses(SheetCollectionFilter).ToElements()
@@ -31,7 +31,7 @@ Partial Public Class ProjectSetup
             SheetCollectionList.Sort()
             ' Set before any rows are added, so every collection name written into column 3 is
             ' already one of the listed choices.
-            SheetDateTypeColumn.DataSource = SheetCollectionList
+            SheetCollectionNameColumn.DataSource = SheetCollectionList
         End If
 
         ' RE-POPULATE THE CURRENT SHEET DATAGRID:
