@@ -620,8 +620,8 @@ Partial Public Class ProjectSetup
     ''' </summary>
     Private Sub RunSpaceCopy()
 
-        Dim locVal As Integer
-        locVal = 0
+        Dim currentVal As Integer
+        currentVal = 0
 
         Dim currentStep As String
         currentStep = "E1"
@@ -674,16 +674,16 @@ Partial Public Class ProjectSetup
                     .ToElements()
             currentStep = "E2"
 
-            Dim bVal As Integer
-            ' bVal counts failures from both the inner and outer Try blocks, while outString keeps
+            Dim errorCount As Integer
+            ' errorCount counts failures from both the inner and outer Try blocks, while outString keeps
             ' only the last message.
-            bVal = 0
+            errorCount = 0
 
             For Each lcRoom As Element In lcElements
 
-                locVal = locVal + 1
-                SpaceProgressBar.Value = locVal
-                ProgressLabel.Text = "Processing Space " & locVal & "/" & lcElements.Count
+                currentVal = currentVal + 1
+                SpaceProgressBar.Value = currentVal
+                ProgressLabel.Text = "Processing Space " & currentVal & "/" & lcElements.Count
                 SpaceProgressBar.Refresh()
                 ProgressLabel.Refresh()
                 Application.DoEvents()
@@ -905,13 +905,13 @@ Partial Public Class ProjectSetup
                         newRoom.Parameter(BuiltInParameter.ROOM_CALCULATION_TYPE).Set(1)
 
                     Catch ex As Exception
-                        bVal = bVal + 1
+                        errorCount = errorCount + 1
                         outString = "Error Code:" & currentStep & " - " & ex.Message
                     End Try
 
 
                 Catch ex As Exception
-                    bVal = bVal + 1
+                    errorCount = errorCount + 1
                     outString = "Error Code:" & currentStep & " - " & ex.Message
                 End Try
 
@@ -920,8 +920,8 @@ Partial Public Class ProjectSetup
 
             ' One summary message covers all failed spaces. It shows the count and only the last
             ' error's step label and message.
-            If bVal > 0 Then
-                MsgBox(bVal & " errors transferring parameter data were encountered.  Please verify in a space schedule whether the spaces were created properly.  Contact support if this continues to occur." & vbCrLf & vbCrLf & outString, vbApplicationModal, "Errors Encountered")
+            If errorCount > 0 Then
+                MsgBox(errorCount & " errors transferring parameter data were encountered.  Please verify in a space schedule whether the spaces were created properly.  Contact support if this continues to occur." & vbCrLf & vbCrLf & outString, vbApplicationModal, "Errors Encountered")
             End If
 
         Catch ex As Exception
