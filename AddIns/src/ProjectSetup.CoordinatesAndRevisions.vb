@@ -361,15 +361,15 @@ Partial Public Class ProjectSetup
             Me.GlobalListOfRevisionToReport.Clear()
             Dim TopLevelSheetList As New List(Of ElementId)
             For Each dgvCell As DataGridViewCell In Me.ManageSheetsDataGridView.SelectedCells
-                Dim ThisSheetsBIC As String = ""
+                Dim ThisSheetIdText As String = ""
                 ' Column 0 holds the sheet's element id as text. Rows where it is empty are
                 ' skipped.
-                ThisSheetsBIC = Me.ManageSheetsDataGridView.Rows(dgvCell.RowIndex).Cells(0).EditedFormattedValue
-                If ThisSheetsBIC = "" Then
+                ThisSheetIdText = Me.ManageSheetsDataGridView.Rows(dgvCell.RowIndex).Cells(0).EditedFormattedValue
+                If ThisSheetIdText = "" Then
                     Continue For
                 End If
 
-                Dim ThisSheetIdElementId As New ElementId(CInt(ThisSheetsBIC))
+                Dim ThisSheetIdElementId As New ElementId(CInt(ThisSheetIdText))
                 ' Skips sheets already added, for example when more than one cell in the same row
                 ' is selected.
                 If TopLevelSheetList.Contains(ThisSheetIdElementId) Then
