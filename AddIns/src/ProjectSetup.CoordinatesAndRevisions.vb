@@ -409,7 +409,6 @@ Partial Public Class ProjectSetup
                     Exit For
                 End If
                 'Captures and logs base sheet revision data to Export Dataset
-                Dim KickOutcome As String = ""
                 Dim ReturnedSheet As ViewSheet = TryCast(MyDoc.GetElement(SelectedSheet), ViewSheet)
                 If Not ReturnedSheet Is Nothing Then
                     If HasCancelled Then
@@ -418,7 +417,7 @@ Partial Public Class ProjectSetup
                     ' The sheet itself is recorded first, with empty strings for the last two
                     ' arguments. Each placed view is then recorded under the same sheet name and
                     ' number.
-                    KickOutcome = AddToGlobalRevisionListFromView(ReturnedSheet, ReturnedSheet.Name, ReturnedSheet.SheetNumber, "", "")
+                    AddToGlobalRevisionListFromView(ReturnedSheet, ReturnedSheet.Name, ReturnedSheet.SheetNumber, "", "")
 
                     ' GetAllViewports returns viewport element ids. Each is turned into its
                     ' Viewport, then into the View it shows, through ViewId.
@@ -451,7 +450,7 @@ Partial Public Class ProjectSetup
                                 ThisViewZoomScopeName = ThisViewZoomScope.AsString
                             End If
 
-                            KickOutcome = AddToGlobalRevisionListFromView(ReturnedView, ReturnedSheet.Name, ReturnedSheet.SheetNumber, ThisCropScopeName, ThisViewZoomScopeName)
+                            AddToGlobalRevisionListFromView(ReturnedView, ReturnedSheet.Name, ReturnedSheet.SheetNumber, ThisCropScopeName, ThisViewZoomScopeName)
                         End If
                     Next
                 End If
