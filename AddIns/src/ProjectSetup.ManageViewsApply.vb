@@ -516,8 +516,8 @@ Partial Public Class ProjectSetup
 
                 ' A non-blocking notice reports completion, so the user is not held in a modal
                 ' box while Excel comes forward.
-                Dim blah As ModelessMessage = New ModelessMessage("Finished Writing to Excel." + vbCrLf + vbCrLf + "Note: This message can be ignored and will automatically close.", "Finished Write to Excel", 0.75, 3)
-                blah.Show()
+                Dim FinishedMessage As ModelessMessage = New ModelessMessage("Finished Writing to Excel." + vbCrLf + vbCrLf + "Note: This message can be ignored and will automatically close.", "Finished Write to Excel", 0.75, 3)
+                FinishedMessage.Show()
 
                 Dim xlfile As FileInfo = New FileInfo(xlPath)
                 'need to find the Excel window and bring it to the foreground 
