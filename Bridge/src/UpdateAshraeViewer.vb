@@ -38,10 +38,10 @@ Public Class UpdateAshraeViewer
         UProgram = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace("2027Bridge.dll", "ADNPlugin-RMEAshraeViewer.dll")
 
         Dim UpdateProgramNetwork As String
-        Dim comronroutines As New CommonRoutines
+        Dim MyCommonRoutines As New CommonRoutines
         ' The network copy is resolved by the same library file name, and it is the source for
         ' the first-time copy below.
-        UpdateProgramNetwork = comronroutines.GetNetworkPathForDll("ADNPlugin-RMEAshraeViewer.dll")
+        UpdateProgramNetwork = MyCommonRoutines.GetNetworkPathForDll("ADNPlugin-RMEAshraeViewer.dll")
 
         ' On first use the library is copied from the network into the bridge folder; FileCopy
         ' throws if the network file cannot be read.

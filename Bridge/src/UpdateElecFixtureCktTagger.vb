@@ -42,10 +42,10 @@ Public Class UpdateElecFixtureCktTagger
         UProgram = GetType(UpdateOtherTool2).Assembly.Location.Replace("2027Bridge.dll", "2027Addins.dll")
 
         Dim UpdateProgramNetwork As String
-        Dim comronroutines As New CommonRoutines
+        Dim MyCommonRoutines As New CommonRoutines
         ' The network copy is found by bare file name, so this text must match the name used
         ' in the Replace above.
-        UpdateProgramNetwork = comronroutines.GetNetworkPathForDll("2027Addins.dll")
+        UpdateProgramNetwork = MyCommonRoutines.GetNetworkPathForDll("2027Addins.dll")
 
         'now get file updates if UpdaterPath...
         GetFileUpdates(UProgram, UpdateProgramNetwork)

@@ -41,10 +41,10 @@ Public Class UpdateFamilyLoadForm
         UProgram = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace("2027Bridge.dll", "2027Addins.dll")
 
         Dim UpdateProgramNetwork As String
-        Dim comronroutines As New CommonRoutines
+        Dim MyCommonRoutines As New CommonRoutines
         ' This network path is looked up even when the local file is missing, although it is
         ' only used in the Else branch.
-        UpdateProgramNetwork = comronroutines.GetNetworkPathForDll("2027Addins.dll")
+        UpdateProgramNetwork = MyCommonRoutines.GetNetworkPathForDll("2027Addins.dll")
 
         ' Dir returns an empty string when no normal file exists at the path, so a missing
         ' library shows the notice instead of loading.

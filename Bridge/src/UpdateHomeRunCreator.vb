@@ -41,10 +41,10 @@ Public Class UpdateHomeRunCreator
         UProgram = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace("2027Bridge.dll", "2027Addins.dll")
 
         Dim UpdateProgramNetwork As String
-        Dim comronroutines As New CommonRoutines
+        Dim MyCommonRoutines As New CommonRoutines
         ' The network path is resolved from the same file name that the local path was built
         ' with, so both point to one library.
-        UpdateProgramNetwork = comronroutines.GetNetworkPathForDll("2027Addins.dll")
+        UpdateProgramNetwork = MyCommonRoutines.GetNetworkPathForDll("2027Addins.dll")
 
         'now get file updates if UpdaterPath...
         GetFileUpdates(UProgram, UpdateProgramNetwork)

@@ -41,10 +41,10 @@ Public Class UpdateIncludeCircuitsInSelection
         UProgram = GetType(Updateparametermodifier).Assembly.Location.Replace("2027Bridge.dll", "2027Addins.dll")
 
         Dim UpdateProgramNetwork As String
-        Dim comronroutines As New CommonRoutines
+        Dim MyCommonRoutines As New CommonRoutines
         ' The network location is resolved by the same Addins file name as the local path, so
         ' the update step works on one library.
-        UpdateProgramNetwork = comronroutines.GetNetworkPathForDll("2027Addins.dll")
+        UpdateProgramNetwork = MyCommonRoutines.GetNetworkPathForDll("2027Addins.dll")
 
         'now get file updates if UpdaterPath...
         GetFileUpdates(UProgram, UpdateProgramNetwork)

@@ -39,10 +39,10 @@ Public Class UpdateQuickClash
         ' parameter modifier command.
         UProgram = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace("2027Bridge.dll", "2027ParameterXfmr.dll")
         Dim UpdateProgramNetwork As String
-        Dim comronroutines As New CommonRoutines
+        Dim MyCommonRoutines As New CommonRoutines
         ' This path names the same ParameterXfmr file that the local path above was built
         ' with.
-        UpdateProgramNetwork = comronroutines.GetNetworkPathForDll("2027ParameterXfmr.dll")
+        UpdateProgramNetwork = MyCommonRoutines.GetNetworkPathForDll("2027ParameterXfmr.dll")
 
         'now get file updates if UpdaterPath...
         GetFileUpdates(UProgram, UpdateProgramNetwork)

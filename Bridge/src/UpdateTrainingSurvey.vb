@@ -41,10 +41,10 @@ Public Class UpdateTrainingSurvey
         UProgram = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace("2027Bridge.dll", "2027Addins.dll")
 
         Dim UpdateProgramNetwork As String
-        Dim comronroutines As New CommonRoutines
+        Dim MyCommonRoutines As New CommonRoutines
         ' GetFileUpdates receives this network path next, together with the local path, before
         ' the library is loaded.
-        UpdateProgramNetwork = comronroutines.GetNetworkPathForDll("2027Addins.dll")
+        UpdateProgramNetwork = MyCommonRoutines.GetNetworkPathForDll("2027Addins.dll")
 
         'now get file updates if UpdaterPath...
         GetFileUpdates(UProgram, UpdateProgramNetwork)

@@ -41,10 +41,10 @@ Public Class Updateparametermodifier
         UProgram = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace("2027Bridge.dll", "2027ParameterXfmr.dll")
 
         Dim UpdateProgramNetwork As String
-        Dim comronroutines As New CommonRoutines
+        Dim MyCommonRoutines As New CommonRoutines
         ' The network lookup uses the same ParameterXfmr file name, so the updater compares
         ' the same library in both places.
-        UpdateProgramNetwork = comronroutines.GetNetworkPathForDll("2027ParameterXfmr.dll")
+        UpdateProgramNetwork = MyCommonRoutines.GetNetworkPathForDll("2027ParameterXfmr.dll")
 
         'now get file updates if UpdaterPath...
         GetFileUpdates(UProgram, UpdateProgramNetwork)
