@@ -55,7 +55,7 @@ Public Class CategorySelector
             TranslateThisForm(Me, True) ' run the translation routine
         Catch ex As Exception
             Dim Response As String = "Unable to load Language Translations: " & ex.Message
-            MsgBox(Response, 0, "Language Translation Error")
+            MsgBox(Response, MsgBoxStyle.OkOnly, "Language Translation Error")
         End Try
     End Sub
 

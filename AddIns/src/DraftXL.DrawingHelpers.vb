@@ -70,10 +70,10 @@ Partial Public Class DraftXL
                     Catch ex2 As Exception
 
                     End Try
-                    MsgBox("Unable to Write History File for this Project to " & MyFileName & ".  Folder may be read-only." & vbCrLf & vbCrLf & "Making backup history file: " & BackupFilePath, 0, "Unable to Write History File")
+                    MsgBox("Unable to Write History File for this Project to " & MyFileName & ".  Folder may be read-only." & vbCrLf & vbCrLf & "Making backup history file: " & BackupFilePath, MsgBoxStyle.OkOnly, "Unable to Write History File")
                 End Try
             Catch ex As Exception
-                MsgBox(ex.Message, 0, "Read Error")
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Read Error")
             End Try
         Else
             ' With no file yet, the new file holds just this one record.
@@ -92,7 +92,7 @@ Partial Public Class DraftXL
                 Catch ex2 As Exception
 
                 End Try
-                MsgBox("Unable to Write History File for this Project to " & MyFileName & ".  Folder may be read-only." & vbCrLf & vbCrLf & "Making backup history file: " & BackupFilePath, 0, "Unable to Write History File")
+                MsgBox("Unable to Write History File for this Project to " & MyFileName & ".  Folder may be read-only." & vbCrLf & vbCrLf & "Making backup history file: " & BackupFilePath, MsgBoxStyle.OkOnly, "Unable to Write History File")
             End Try
         End If
     End Sub
@@ -133,7 +133,7 @@ Partial Public Class DraftXL
                 ' unchanged.
                 File.WriteAllLines(MyFileName, fileReader, System.Text.Encoding.Unicode)
             Catch ex As Exception
-                MsgBox(ex.Message, 0, "Write Error")
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Write Error")
             End Try
         End If
     End Sub

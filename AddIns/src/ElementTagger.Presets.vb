@@ -135,7 +135,7 @@ Partial Public Class ElementTagger
                 FileIO.FileSystem.CreateDirectory(RFTranslate.FolderFromFileName(MyTemplatesFilePath))
                 File.WriteAllBytes(MyTemplatesFilePath, My.Resources.ElementTaggerTemplates)
             Catch ex As Exception
-                MsgBox("Unable to find or create templates file: " & MyTemplatesFilePath, 0, "Missing File")
+                MsgBox("Unable to find or create templates file: " & MyTemplatesFilePath, MsgBoxStyle.OkOnly, "Missing File")
             End Try
         End If
 
@@ -335,7 +335,7 @@ Partial Public Class ElementTagger
                     End Try
                 Next
             Catch ex As Exception
-                MsgBox(ex.Message, 0, "Read Error")
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Read Error")
             End Try
         End If
     End Sub

@@ -299,7 +299,7 @@ Partial Public Class ProjectSetup
             Try
                 RVTFileDoc = MyApp.Application.OpenDocumentFile(RVTFilePath)
             Catch ex As Exception
-                MsgBox("The following document failed to load: " & RVTFilePath & vbCrLf & ex.Message, 0, "Load Failed")
+                MsgBox("The following document failed to load: " & RVTFilePath & vbCrLf & ex.Message, MsgBoxStyle.OkOnly, "Load Failed")
                 Return
             End Try
         End If

@@ -161,7 +161,7 @@ Partial Public Class ProjectSetup
                 Loop
 
             Catch ex As Exception
-                MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ProjectID & vbCrLf & vbCrLf & "Error: " & ex.Message, 0, "Microsoft Excel Missing")
+                MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ProjectID & vbCrLf & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Microsoft Excel Missing")
             End Try
 
             Try
@@ -350,7 +350,7 @@ Partial Public Class ProjectSetup
             Catch ex As Exception
                 ' Reached only if the view section throws; rows added before the failure stay in
                 ' the lists and grids.
-                MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ProjectID & vbCrLf & vbCrLf & "Error: " & ex.Message, 0, "Microsoft Excel Missing")
+                MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ProjectID & vbCrLf & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Microsoft Excel Missing")
             End Try
 
             ' Restores screen updating and shows the workbook's windows before closing. These
@@ -374,7 +374,7 @@ Partial Public Class ProjectSetup
             ' Catches failures outside the two read sections, such as collecting templates,
             ' clearing grids, opening Excel or closing it; ProjectID shows how far the reads had
             ' got.
-            MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ProjectID & vbCrLf & vbCrLf & "Error: " & ex.Message, 0, "Microsoft Excel Missing")
+            MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ProjectID & vbCrLf & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Microsoft Excel Missing")
         End Try
 
     End Sub

@@ -510,7 +510,7 @@ Public Class RaytraceElementCopy
                 Dim referenceIntersector As New ReferenceIntersector(My3DView)
                 hasIntersection = referenceIntersector.Find(InsertXYZ, MySearchDirection)
             Catch ex As System.Exception
-                MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support.", 0, "Raytrace Move Down")
+                MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support.", MsgBoxStyle.OkOnly, "Raytrace Move Down")
 
                 ' A failure rolls back the whole transaction, so elements already moved earlier in
                 ' the loop return to their places too.
@@ -655,7 +655,7 @@ Public Class RaytraceElementCopy
                 Dim referenceIntersector As New ReferenceIntersector(My3DView)
                 hasIntersection = referenceIntersector.Find(InsertXYZ, MySearchDirection)
             Catch ex As System.Exception
-                MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, 0, "Raytrace Move")
+                MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Raytrace Move")
                 GZTransaction.RollBack()
                 Exit Sub
             End Try
@@ -674,7 +674,7 @@ Public Class RaytraceElementCopy
                 Next
 
             Catch ex As System.Exception
-                MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, 0, "Raytrace Move")
+                MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Raytrace Move")
                 GZTransaction.RollBack()
                 Exit Sub
             End Try
@@ -1214,7 +1214,7 @@ Public Class RaytraceElementCopy
                 Dim referenceIntersector As New ReferenceIntersector(My3DView)
                 hasIntersection = referenceIntersector.Find(InsertXYZ, MySearchDirection)
             Catch ex As System.Exception
-                MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, 0, "Raytrace Move")
+                MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Raytrace Move")
                 GZTransaction.RollBack()
                 Exit Sub
             End Try
@@ -1229,7 +1229,7 @@ Public Class RaytraceElementCopy
                 Next
 
             Catch ex As System.Exception
-                MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, 0, "Raytrace Move")
+                MsgBox("There was an error accessing a valid 3D view.  If you continue to receive this error, contact support." & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Raytrace Move")
                 GZTransaction.RollBack()
                 Exit Sub
             End Try
