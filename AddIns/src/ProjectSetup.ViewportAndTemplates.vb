@@ -35,29 +35,29 @@ Partial Public Class ProjectSetup
         ' still run.
         Try
             '**********************************************************************
-            ' Get card numbers from selected cells
+            ' Get view ids from selected cells
             '**********************************************************************
-            Dim SheetDataGridViewCards As New List(Of ElementId)
+            Dim SelectedViewIds As New List(Of ElementId)
             ' Any selected cell stands for its whole row, and the id is read from column 0 of that
             ' row through EditedFormattedValue, so text still being edited is taken. Selecting two
             ' cells in the row whose column 0 holds 1234 yields one ElementId 1234, because the
             ' Contains check drops the second.
             For Each cell As DataGridViewCell In ManageViewsDataGridView.SelectedCells
-                Dim CardLineNumber As String = ""
-                CardLineNumber = ManageViewsDataGridView.Rows(cell.RowIndex).Cells(0).EditedFormattedValue
+                Dim ViewIdString As String = ""
+                ViewIdString = ManageViewsDataGridView.Rows(cell.RowIndex).Cells(0).EditedFormattedValue
                 ' Rows with an empty id cell are skipped before CInt, which would throw on empty
                 ' text.
-                If CardLineNumber = "" Then Continue For
-                Dim CardId As New ElementId(CInt(CardLineNumber))
-                If SheetDataGridViewCards.Contains(CardId) Then Continue For
-                SheetDataGridViewCards.Add(CardId)
+                If ViewIdString = "" Then Continue For
+                Dim ViewId As New ElementId(CInt(ViewIdString))
+                If SelectedViewIds.Contains(ViewId) Then Continue For
+                SelectedViewIds.Add(ViewId)
             Next
 
             ProgressBottomLabel.Text = "Applying changes.."
             ' Maximum equals the number of distinct ids and the value is raised before each view
             ' is handled. With 3 ids the bar reads 1, 2, 3 and ends full; with none, the loop
             ' never runs.
-            ProgressBarBottom.Maximum = SheetDataGridViewCards.Count
+            ProgressBarBottom.Maximum = SelectedViewIds.Count
             ProgressBarBottom.Value = 0
             ProgressBottomLabel.Visible = True
             ProgressBarBottom.Visible = True
@@ -70,79 +70,79 @@ Partial Public Class ProjectSetup
             ' for every view, rather than collected again per view.
             Dim allViewports As IList(Of Element) = catFilter.OfClass(GetType(Viewport)).ToElements
 
-            For Each CardId As ElementId In SheetDataGridViewCards
+            For Each ViewId As ElementId In SelectedViewIds
 
                 'Increment progress bar
                 ProgressBarBottom.Value += 1
                 ProgressBarBottom.Refresh()
 
                 'Extract views
-                Dim NewCard As View = MyDoc.GetElement(CardId)
+                Dim ThisView As View = MyDoc.GetElement(ViewId)
                 ' Ids that no longer resolve to an element are skipped.
-                If NewCard Is Nothing Then Continue For
+                If ThisView Is Nothing Then Continue For
                 Try
-                    Dim CardPrimaryViewId As ElementId = NewCard.GetPrimaryViewId
-                    Dim CardRightViewId As New ElementId(-1)
-                    Dim IsScheduleCard As Boolean = True
-                    Dim CardViewportId As ElementId = Nothing
-                    Dim NewGCCViewport As Viewport = Nothing
+                    Dim PrimaryViewId As ElementId = ThisView.GetPrimaryViewId
+                    Dim RightViewId As New ElementId(-1)
+                    Dim IsScheduleView As Boolean = True
+                    Dim ViewportId As ElementId = Nothing
+                    Dim OldViewport As Viewport = Nothing
                     Dim ViewType As String = ""
                     ' The view's type text comes from the parameter chosen by this numeric id; if
                     ' the parameter is missing, ViewType stays empty.
-                    Dim TypeParameter As Parameter = NewCard.Parameter(CType(-1006601, BuiltInParameter))
+                    Dim TypeParameter As Parameter = ThisView.Parameter(CType(-1006601, BuiltInParameter))
                     If TypeParameter IsNot Nothing Then ViewType = TypeParameter.AsString
                     Dim SheetNumber As String = ""
-                    Dim CardSheetNumber As String = ""
-                    Dim CardSheetName As String = ""
-                    Dim NewGCCSheet As ViewSheet
+                    Dim ViewsSheetNumber As String = ""
+                    Dim ViewsSheetName As String = ""
+                    Dim ViewsSheet As ViewSheet
                     ' Only views whose type text is neither empty nor "---" are looked up on a
-                    ' sheet; any other view keeps NewGCCViewport as Nothing and is left untouched.
+                    ' sheet; any other view keeps OldViewport as Nothing and is left untouched.
                     If ViewType <> "" And ViewType <> "---" Then
 
                         'Select viewport
-                        NewGCCSheet = Nothing
-                        NewGCCSheet = GetSheetForView(MyDoc, allViewports, NewCard.Id)
-                        If NewGCCSheet IsNot Nothing Then
-                            CardSheetName = NewGCCSheet.Name
+                        ViewsSheet = Nothing
+                        ViewsSheet = GetSheetForView(MyDoc, allViewports, ThisView.Id)
+                        If ViewsSheet IsNot Nothing Then
+                            ViewsSheetName = ViewsSheet.Name
                             ' The sheet's viewports are scanned for the one whose ViewId is this
                             ' view, stopping at the first match.
-                            Dim allViewportIds As ICollection(Of ElementId) = NewGCCSheet.GetAllViewports()
+                            Dim allViewportIds As ICollection(Of ElementId) = ViewsSheet.GetAllViewports()
                             For Each vpId As ElementId In allViewportIds
                                 Dim vp As Viewport = MyDoc.GetElement(vpId)
-                                If vp.ViewId = NewCard.Id Then
-                                    NewGCCViewport = vp
+                                If vp.ViewId = ThisView.Id Then
+                                    OldViewport = vp
                                     Exit For
                                 End If
                             Next
                         End If
                     End If
                     ' No sheet or no matching viewport means nothing is changed for this view.
-                    If NewGCCViewport Is Nothing Then
+                    If OldViewport Is Nothing Then
                         ' do nothing
                     Else
 
                         ' Get viewport type and location
-                        Dim PrimaryViewportTypeId As ElementId = NewGCCViewport.GetTypeId()
+                        Dim PrimaryViewportTypeId As ElementId = OldViewport.GetTypeId()
                         ' The centre is the midpoint of the box outline corners: Min (1, 2, 0) and
                         ' Max (3, 6, 0) give (2, 4, 0). Type and centre are read before the
                         ' delete, since the viewport element is gone afterward.
-                        Dim PrimaryViewportCenter As XYZ = (NewGCCViewport.GetBoxOutline.MaximumPoint + NewGCCViewport.GetBoxOutline.MinimumPoint) / 2
+                        Dim PrimaryViewportCenter As XYZ = (OldViewport.GetBoxOutline.MaximumPoint + OldViewport.GetBoxOutline.MinimumPoint) / 2
                         ' Delete viewport and replace with properly positioned viewport
-                        MyDoc.Delete(NewGCCViewport.Id)
+                        MyDoc.Delete(OldViewport.Id)
 
-                        Dim GCCsheetBBUV As BoundingBoxUV = NewGCCSheet.Outline
-                        Dim GCCsheetBBMinU As Double = GCCsheetBBUV.Min.U
-                        Dim GCCsheetBBMinV As Double = GCCsheetBBUV.Min.V
+                        Dim SheetOutline As BoundingBoxUV = ViewsSheet.Outline
+                        Dim SheetMinU As Double = SheetOutline.Min.U
+                        Dim SheetMinV As Double = SheetOutline.Min.V
 
                         ' A fresh viewport for the same view on the same sheet, centred on the old
                         ' centre, takes the place of the deleted one; building it anew is what
                         ' gives the title a new placement.
-                        Dim NewGCCViewport2 As Viewport = Viewport.Create(MyDoc, NewGCCSheet.Id, NewCard.Id, PrimaryViewportCenter)
+                        Dim NewViewport As Viewport = Viewport.Create(MyDoc, ViewsSheet.Id, ThisView.Id, PrimaryViewportCenter)
                         Try
                             ' Reapplies the old viewport type to the new viewport. This step has
                             ' its own Try, so a failed type change keeps the new viewport and the
                             ' loop continues.
-                            NewGCCViewport2.ChangeTypeId(PrimaryViewportTypeId)
+                            NewViewport.ChangeTypeId(PrimaryViewportTypeId)
                         Catch ex As Exception
                             Dim Dummy As String = ""
                         End Try
@@ -225,38 +225,38 @@ Partial Public Class ProjectSetup
             'Initialize transaction
             Dim CmdTransaction As New Transaction(MyDoc, "Apply View Template Properties")
             CmdTransaction.Start()
-            Dim CardCount As Integer = 0
+            Dim ViewCount As Integer = 0
             Try
 
-                Dim SheetDataGridViewCards As New List(Of ElementId)
+                Dim SelectedViewIds As New List(Of ElementId)
                 ' Ids are gathered as in ResetViewportButton_Click: column 0 of each selected
                 ' cell's row, blanks skipped, repeats dropped.
                 For Each cell As DataGridViewCell In ManageViewsDataGridView.SelectedCells
-                    Dim CardLineNumber As String = ""
-                    CardLineNumber = ManageViewsDataGridView.Rows(cell.RowIndex).Cells(0).EditedFormattedValue
-                    If CardLineNumber = "" Then Continue For
-                    Dim CardId As New ElementId(CInt(CardLineNumber))
-                    If SheetDataGridViewCards.Contains(CardId) Then Continue For
-                    SheetDataGridViewCards.Add(CardId)
+                    Dim ViewIdString As String = ""
+                    ViewIdString = ManageViewsDataGridView.Rows(cell.RowIndex).Cells(0).EditedFormattedValue
+                    If ViewIdString = "" Then Continue For
+                    Dim ViewId As New ElementId(CInt(ViewIdString))
+                    If SelectedViewIds.Contains(ViewId) Then Continue For
+                    SelectedViewIds.Add(ViewId)
                 Next
 
                 ProgressBottomLabel.Text = "Applying changes.."
-                ProgressBarBottom.Maximum = SheetDataGridViewCards.Count
+                ProgressBarBottom.Maximum = SelectedViewIds.Count
                 ProgressBarBottom.Value = 0
                 ProgressBottomLabel.Visible = True
                 ProgressBarBottom.Visible = True
                 ProgressBottomLabel.Refresh()
 
-                'Extract cards and apply changes
-                For Each CardId As ElementId In SheetDataGridViewCards
+                'Extract views and apply changes
+                For Each ViewId As ElementId In SelectedViewIds
 
                     'Increment progress bar
                     ProgressBarBottom.Value += 1
                     ProgressBarBottom.Refresh()
 
                     'Extract views
-                    Dim NewCard As View = MyDoc.GetElement(CardId)
-                    If NewCard Is Nothing Then Continue For
+                    Dim ThisView As View = MyDoc.GetElement(ViewId)
+                    If ThisView Is Nothing Then Continue For
                     ' Each chosen template name is applied to this view in list order. A failure
                     ' is caught so the other views still run, but it also skips the remaining
                     ' names for this view.
@@ -265,7 +265,7 @@ Partial Public Class ProjectSetup
                         'Loop through selected view templates
                         For Each NewItem As String In ViewTemplateListForm.ViewTemplateListBox.SelectedItems
                             'Apply view templates
-                            ApplyViewTemplateToView(NewCard, NewItem, False)
+                            ApplyViewTemplateToView(ThisView, NewItem, False)
                         Next
 
                     Catch ex As Exception
@@ -340,43 +340,43 @@ Partial Public Class ProjectSetup
             'Initialize transaction
             Dim CmdTransaction As New Transaction(MyDoc, "Set View Template")
             CmdTransaction.Start()
-            Dim CardCount As Integer = 0
+            Dim ViewCount As Integer = 0
             Try
 
                 ' The id list is rebuilt on each click from the current grid selection, so it
                 ' reflects whatever is selected when the button is pressed.
-                Dim SheetDataGridViewCards As New List(Of ElementId)
+                Dim SelectedViewIds As New List(Of ElementId)
                 For Each cell As DataGridViewCell In ManageViewsDataGridView.SelectedCells
-                    Dim CardLineNumber As String = ""
-                    CardLineNumber = ManageViewsDataGridView.Rows(cell.RowIndex).Cells(0).EditedFormattedValue
-                    If CardLineNumber = "" Then Continue For
-                    Dim CardId As New ElementId(CInt(CardLineNumber))
-                    If SheetDataGridViewCards.Contains(CardId) Then Continue For
-                    SheetDataGridViewCards.Add(CardId)
+                    Dim ViewIdString As String = ""
+                    ViewIdString = ManageViewsDataGridView.Rows(cell.RowIndex).Cells(0).EditedFormattedValue
+                    If ViewIdString = "" Then Continue For
+                    Dim ViewId As New ElementId(CInt(ViewIdString))
+                    If SelectedViewIds.Contains(ViewId) Then Continue For
+                    SelectedViewIds.Add(ViewId)
                 Next
 
                 ProgressBottomLabel.Text = "Applying changes.."
-                ProgressBarBottom.Maximum = SheetDataGridViewCards.Count
+                ProgressBarBottom.Maximum = SelectedViewIds.Count
                 ProgressBarBottom.Value = 0
                 ProgressBottomLabel.Visible = True
                 ProgressBarBottom.Visible = True
                 ProgressBottomLabel.Refresh()
 
-                For Each CardId As ElementId In SheetDataGridViewCards
+                For Each ViewId As ElementId In SelectedViewIds
 
                     'Increment progress bar
                     ProgressBarBottom.Value += 1
                     ProgressBarBottom.Refresh()
 
                     'Extract views
-                    Dim NewCard As View = MyDoc.GetElement(CardId)
-                    If NewCard Is Nothing Then Continue For
+                    Dim ThisView As View = MyDoc.GetElement(ViewId)
+                    If ThisView Is Nothing Then Continue For
                     Try
 
                         'Loop through selected view templates
                         For Each NewItem As String In ViewTemplateListForm.ViewTemplateListBox.SelectedItems
                             'Apply view templates
-                            ApplyViewTemplateToView(NewCard, NewItem, True)
+                            ApplyViewTemplateToView(ThisView, NewItem, True)
                         Next
 
                     Catch ex As Exception
