@@ -536,11 +536,11 @@ Public Class RFTranslate
     End Sub
 
     ''' <summary>
-    ''' Uploads the file at Location over FTP with a STOR command, using the URL argument as the
+    ''' Uploads the file at Location over FTP with a STOR command, using the RemoteFileName argument as the
     ''' remote file name. Any exception, including a missing file or a refused connection, is turned
     ''' into a False result.
     ''' </summary>
-    Function UploadFile(ByVal URL As String, ByVal Location As String) As Boolean
+    Function UploadFile(ByVal RemoteFileName As String, ByVal Location As String) As Boolean
 
         Dim MyClient As New System.Net.WebClient
         'Prepare the file to be uploaded
@@ -550,7 +550,7 @@ Public Class RFTranslate
             MyClient.Proxy.Credentials = Net.CredentialCache.DefaultCredentials
             MyClient.Credentials = New System.Net.NetworkCredential("YOUR_FTP_USER", "YOUR_FTP_PASSWORD")
             MyClient.Encoding = System.Text.Encoding.Unicode
-            MyClient.UploadFile("ftp://upload.toolsvendor.example/" & URL, "STOR", Location)
+            MyClient.UploadFile("ftp://upload.toolsvendor.example/" & RemoteFileName, "STOR", Location)
             Return True
         Catch ex As Exception
             Return False
