@@ -270,7 +270,6 @@ Partial Public Class ProjectSetup
                 ' Any exception while handling one link abandons the rest of that link's rows, and
                 ' the loop moves on to the next link. Rows already appended for that link stay in
                 ' myContent.
-                Dim debugme As String = "I hate VB.Net sometimes!"
             End Try
         Next
 
