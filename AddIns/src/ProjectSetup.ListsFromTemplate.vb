@@ -166,20 +166,20 @@ Partial Public Class ProjectSetup
 
                 ' Project rows are read through FormattedValue, the display text of each cell,
                 ' while per-level rows below read Value.
-                Dim ViewType As String = ViewsPerProjectDataGrid.Rows(i).Cells(0).FormattedValue		'ViewName
+                Dim ViewName As String = ViewsPerProjectDataGrid.Rows(i).Cells(0).FormattedValue		'Name
                 Dim Level As String = l.Name		'Level
-                Dim ViewPrefix As String = ViewsPerProjectDataGrid.Rows(i).Cells(1).FormattedValue		'ViewPrefix
-                Dim ElevationNumber As String = ViewsPerProjectDataGrid.Rows(i).Cells(2).FormattedValue	'ElevationNumber
-                Dim Direction As String = ViewsPerProjectDataGrid.Rows(i).Cells(3).FormattedValue		'Direction
-                Dim AutoCreateCallout As String = ViewsPerProjectDataGrid.Rows(i).Cells(4).FormattedValue	'AutoCreateCallout
-                Dim CalloutDetailNumberPrefix As String = ViewsPerProjectDataGrid.Rows(i).Cells(5).FormattedValue	'CalloutDetailNumberPrefix
-                Dim CalloutViewType As String = ViewsPerProjectDataGrid.Rows(i).Cells(6).FormattedValue	'CalloutViewType
-                Dim ViewTemplate As String = ViewsPerProjectDataGrid.Rows(i).Cells(7).FormattedValue	'ViewTemplate
+                Dim SubDiscipline As String = ViewsPerProjectDataGrid.Rows(i).Cells(1).FormattedValue		'SubDiscipline
+                Dim TemplateName1 As String = ViewsPerProjectDataGrid.Rows(i).Cells(2).FormattedValue	'Template 1
+                Dim TemplateName2 As String = ViewsPerProjectDataGrid.Rows(i).Cells(3).FormattedValue		'Template 2
+                Dim TemplateName3 As String = ViewsPerProjectDataGrid.Rows(i).Cells(4).FormattedValue	'Template 3
+                Dim TemplateName4 As String = ViewsPerProjectDataGrid.Rows(i).Cells(5).FormattedValue	'Additional Templates (csv)
+                Dim ViewType As String = ViewsPerProjectDataGrid.Rows(i).Cells(6).FormattedValue	'View Type
+                Dim PlaceOnSheetNum As String = ViewsPerProjectDataGrid.Rows(i).Cells(7).FormattedValue	'Place on Sheet #
 
                 ' The nine columns of ViewsToCreateDataGrid follow the same order as the template
-                ' grid: view type, level, prefix, elevation number, direction, callout flag,
-                ' callout prefix, callout view type and view template.
-                ViewsToCreateDataGrid.Rows.Add(ViewType, Level, ViewPrefix, ElevationNumber, Direction, AutoCreateCallout, CalloutDetailNumberPrefix, CalloutViewType, ViewTemplate)
+                ' grid, with the level put second: name, level, sub-discipline, four template
+                ' columns, view type and place-on-sheet number.
+                ViewsToCreateDataGrid.Rows.Add(ViewName, Level, SubDiscipline, TemplateName1, TemplateName2, TemplateName3, TemplateName4, ViewType, PlaceOnSheetNum)
 
                 i = i + 1
             End While
@@ -208,32 +208,32 @@ Partial Public Class ProjectSetup
                         For i = 0 To ViewsPerLevelDataGrid.Rows.Count - 2
 
 
-                        Dim TransformedViewType As String
+                        Dim TransformedViewName As String
                         Dim Level As String = l.Name	'Level
 
                         ' Unlike sheet names, view names keep the level name's original casing;
                         ' for example "Floor Plan" on "Level 2" gives "Floor Plan - Level 2" when
                         ' the checkbox is checked.
                         If LevelNameToComeAfterCheckBox.Checked = True Then
-                            TransformedViewType = ViewsPerLevelDataGrid.Rows(i).Cells(0).Value & " - " & l.Name
+                            TransformedViewName = ViewsPerLevelDataGrid.Rows(i).Cells(0).Value & " - " & l.Name
                         Else
-                            TransformedViewType = l.Name & " - " & ViewsPerLevelDataGrid.Rows(i).Cells(0).Value
+                            TransformedViewName = l.Name & " - " & ViewsPerLevelDataGrid.Rows(i).Cells(0).Value
                         End If
 
-                        Dim ViewPrefix As String = ViewsPerLevelDataGrid.Rows(i).Cells(1).Value
-                        Dim ElevationNumber As String = ViewsPerLevelDataGrid.Rows(i).Cells(2).Value
-                        Dim Direction As String = ViewsPerLevelDataGrid.Rows(i).Cells(3).Value
-                        Dim AutoCreateCallout As String = ViewsPerLevelDataGrid.Rows(i).Cells(4).Value
-                        Dim CalloutDetailNumberPrefix As String = ViewsPerLevelDataGrid.Rows(i).Cells(5).Value
-                        Dim CalloutViewType As String = ViewsPerLevelDataGrid.Rows(i).Cells(6).Value
-                        Dim ViewTemplate As String = ViewsPerLevelDataGrid.Rows(i).Cells(7).Value
+                        Dim SubDiscipline As String = ViewsPerLevelDataGrid.Rows(i).Cells(1).Value
+                        Dim TemplateName1 As String = ViewsPerLevelDataGrid.Rows(i).Cells(2).Value
+                        Dim TemplateName2 As String = ViewsPerLevelDataGrid.Rows(i).Cells(3).Value
+                        Dim TemplateName3 As String = ViewsPerLevelDataGrid.Rows(i).Cells(4).Value
+                        Dim TemplateName4 As String = ViewsPerLevelDataGrid.Rows(i).Cells(5).Value
+                        Dim ViewType As String = ViewsPerLevelDataGrid.Rows(i).Cells(6).Value
+                        Dim PlaceOnSheetNum As String = ViewsPerLevelDataGrid.Rows(i).Cells(7).Value
 
                         'Get the Level Flag that goes with the level name LevelFlag
                         Dim CurrentFlag As String = ""
-                        ' The flag is looked up only when a template name is given; with no
-                        ' template CurrentFlag stays "" and the Replace below has nothing to
+                        ' The flag is looked up only when a sheet number is given; with no
+                        ' number CurrentFlag stays "" and the Replace below has nothing to
                         ' change.
-                        If ViewTemplate <> "" Then	'Only need to look up the Level flag if the view template is not a null string
+                        If PlaceOnSheetNum <> "" Then	'Only need to look up the Level flag if the sheet number is not a null string
                             For k = 0 To LevelDataGrid.Rows.Count - 1
                                 If LevelFlag = LevelDataGrid.Rows(k).Cells(0).Value Then
                                     CurrentFlag = LevelDataGrid.Rows(k).Cells(1).Value
@@ -244,13 +244,13 @@ Partial Public Class ProjectSetup
                             If CurrentFlag = "" Then CurrentFlag = "X"
                         End If
 
-                        ' The view template name may carry "#" for the level flag; for example
-                        ' "Plan #" on a level flagged "2" becomes "Plan 2", and an unmatched flag
-                        ' gives "Plan X".
-                        If ViewTemplate IsNot Nothing Then ViewTemplate = ViewTemplate.Replace("#", CurrentFlag)
+                        ' The sheet number may carry "#" for the level flag; for example "A#01"
+                        ' on a level flagged "2" becomes "A201", and an unmatched flag gives
+                        ' "AX01".
+                        If PlaceOnSheetNum IsNot Nothing Then PlaceOnSheetNum = PlaceOnSheetNum.Replace("#", CurrentFlag)
 
 
-                        ViewsToCreateDataGrid.Rows.Add(TransformedViewType, Level, ViewPrefix, ElevationNumber, Direction, AutoCreateCallout, CalloutDetailNumberPrefix, CalloutViewType, ViewTemplate)
+                        ViewsToCreateDataGrid.Rows.Add(TransformedViewName, Level, SubDiscipline, TemplateName1, TemplateName2, TemplateName3, TemplateName4, ViewType, PlaceOnSheetNum)
 
                         Next
                     End If
@@ -258,7 +258,7 @@ Partial Public Class ProjectSetup
             Catch ex As Exception
 
             End Try
-            ' Sorting on column 0, the view type text, groups views by name rather than by level.
+            ' Sorting on column 0, the view name text, groups views by name rather than by level.
             ViewsToCreateDataGrid.Sort(ViewsToCreateDataGrid.Columns(0), System.ComponentModel.ListSortDirection.Ascending)
 
             SetDataGridViewsBackToDynamic()
