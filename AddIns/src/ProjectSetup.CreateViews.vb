@@ -176,25 +176,25 @@ Partial Public Class ProjectSetup
                             End Try
                         End If
 
-                        'DEAL WITH CASE WHERE MAXIMIZE VIEW NAME WAS CHECKED
-                        Dim IsMaxView As Boolean = False
+                        'DEAL WITH CASE WHERE NEW VIEWS ARE DEPENDENT ON TEMPLATE WAS CHECKED
+                        Dim RestoreDependentOnTemplate As Boolean = False
                         ' An integer parameter is read from the new view's type element, not from
                         ' the view. When it is 1 and writable, it is set to 0 on the type, the
                         ' view just made is deleted and recreated under that setting, and
-                        ' IsMaxView records that the type must be set back to 1 further down.
-                        Dim MaximizedParameter As Parameter = MyDoc.GetElement(NewView.GetTypeId).Parameter(BuiltInParameter.ASSIGN_TEMPLATE_ON_VIEW_CREATION)
-                        If MaximizedParameter IsNot Nothing Then
-                            If MaximizedParameter.AsInteger = 1 Then
-                                If MaximizedParameter.IsReadOnly = False Then
-                                    IsMaxView = True
-                                    MaximizedParameter.Set(0)
+                        ' RestoreDependentOnTemplate records that the type must be set back to 1 further down.
+                        Dim DependentOnTemplateParameter As Parameter = MyDoc.GetElement(NewView.GetTypeId).Parameter(BuiltInParameter.ASSIGN_TEMPLATE_ON_VIEW_CREATION)
+                        If DependentOnTemplateParameter IsNot Nothing Then
+                            If DependentOnTemplateParameter.AsInteger = 1 Then
+                                If DependentOnTemplateParameter.IsReadOnly = False Then
+                                    RestoreDependentOnTemplate = True
+                                    DependentOnTemplateParameter.Set(0)
                                     ' The recreate path repeats the same create-then-rename steps,
                                     ' with the same delete-and-record handling if the name is
                                     ' already taken.
                                     MyDoc.Delete(NewView.Id)
                                     If NewViewsToCreate(i).ViewType = "Drafting" Then
                                         NewView = ViewDrafting.Create(MyDoc, FoundViewFamilyType.Id)
-                                        MaximizedParameter.Set(1)
+                                        DependentOnTemplateParameter.Set(1)
                                         Try
                                             ' If creating a drafting view, throws error if name already exists
                                             NewView.Name = ViewName
@@ -208,7 +208,7 @@ Partial Public Class ProjectSetup
                                         End Try
                                     Else
                                         NewView = ViewPlan.Create(MyDoc, FoundViewFamilyType.Id, FoundLevel.Id)
-                                        MaximizedParameter.Set(1)
+                                        DependentOnTemplateParameter.Set(1)
                                         Try
                                             ' If creating a plan view, throws error if name already exists
                                             NewView.Name = ViewName
@@ -289,11 +289,11 @@ Partial Public Class ProjectSetup
                             End If
                         Loop
 
-                        'Return maximized value if needed
-                        If IsMaxView Then
+                        'Return dependent on template value if needed
+                        If RestoreDependentOnTemplate Then
                             ' Restores the type parameter set to 0 above, after the view has been
                             ' created and configured.
-                            MaximizedParameter.Set(1)
+                            DependentOnTemplateParameter.Set(1)
                         End If
 
                         'DEAL WITH CASE OF PLACING VIEW ON SHEET
