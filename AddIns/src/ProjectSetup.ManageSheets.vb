@@ -128,26 +128,26 @@ Partial Public Class ProjectSetup
             For Each row As DataGridViewRow In ManageSheetsDataGridView.Rows
                 ProgressBarBottom.Value += 1
                 ProgressBarBottom.Refresh()
-                Dim SheetElementParameter As String
+                Dim SheetIdText As String
                 If row.Cells(0).Value IsNot Nothing Then
-                    SheetElementParameter = row.Cells(0).Value.ToString
+                    SheetIdText = row.Cells(0).Value.ToString
                 End If
-                If SheetElementParameter IsNot Nothing Then
+                If SheetIdText IsNot Nothing Then
                     ' The first row with an empty id cell ends the whole loop, so no rows after it
                     ' are applied.
-                    If SheetElementParameter = "" Then
+                    If SheetIdText = "" Then
                         Exit For
                     End If
-                    Dim CurrentSheentParameter As String = ""
+                    Dim NewValue As String = ""
                     ' Only cells whose fore colour is red count as edited. A Nothing value is
                     ' written as an empty string.
                     For Each MyCell As DataGridViewCell In row.Cells
                         If MyCell.Style.ForeColor = System.Drawing.Color.Red Then
-                            CurrentSheentParameter = MyCell.Value
-                            If CurrentSheentParameter Is Nothing Then
-                                CurrentSheentParameter = ""
+                            NewValue = MyCell.Value
+                            If NewValue Is Nothing Then
+                                NewValue = ""
                             End If
-                            Dim mysheetID As New ElementId(CInt(SheetElementParameter))
+                            Dim mysheetID As New ElementId(CInt(SheetIdText))
                             Dim mysheet As ViewSheet = MyDoc.GetElement(mysheetID)
                             If mysheet IsNot Nothing Then
                                 Try
@@ -170,12 +170,12 @@ Partial Public Class ProjectSetup
 
                                     Select Case MyCell.ColumnIndex
                                         Case 1 'Sheet Number
-                                            mysheet.Parameter(BuiltInParameter.SHEET_NUMBER).Set(CurrentSheentParameter)
+                                            mysheet.Parameter(BuiltInParameter.SHEET_NUMBER).Set(NewValue)
                                             DoneInitializing = False
                                             MyCell.Value = mysheet.Parameter(BuiltInParameter.SHEET_NUMBER).AsString 'set value in case there was a trailing space added and removed and need to re-sync to show no change
                                             DoneInitializing = True
                                         Case 2 'Sheet Name
-                                            mysheet.Name = CurrentSheentParameter
+                                            mysheet.Name = NewValue
                                             DoneInitializing = False
                                             MyCell.Value = mysheet.Name 'set value in case there was a trailing space added and removed and need to re-sync visually to show no change
                                             DoneInitializing = True
@@ -191,7 +191,7 @@ Partial Public Class ProjectSetup
                                             Dim SheetCollections As ICollection(Of Element) = CollectionCollector.WherePasses(CollectionFilter).ToElements
                                             Dim ListOfCollectionNames As New List(Of String)
                                             For Each CollectionElement In SheetCollections
-                                                If CollectionElement.Name.ToLower = CurrentSheentParameter.ToLower Then
+                                                If CollectionElement.Name.ToLower = NewValue.ToLower Then
                                                     SheetSetElementIDToUse = CollectionElement.Id
                                                     Exit For
                                                 End If
@@ -208,7 +208,7 @@ Partial Public Class ProjectSetup
                                             ' placeholder; any other text, including "true" or an
                                             ' empty cell, sets it to 0. The cell is then refilled
                                             ' from the model, so it shows what Revit kept.
-                                            If CurrentSheentParameter = "True" Then
+                                            If NewValue = "True" Then
                                                 mysheet.Parameter(BuiltInParameter.SHEET_IS_PLACEHOLDER).Set(1)
                                             Else
                                                 mysheet.Parameter(BuiltInParameter.SHEET_IS_PLACEHOLDER).Set(0)
@@ -229,7 +229,7 @@ Partial Public Class ProjectSetup
                                             ' written but the cell is still re-read.
                                             If SelectedRevisionElementID IsNot Nothing Then
                                                 Dim AdditionalRevisionIDs As IList(Of ElementId) = mysheet.GetAdditionalRevisionIds()
-                                                If CurrentSheentParameter = "True" Then
+                                                If NewValue = "True" Then
                                                     Try
                                                         AdditionalRevisionIDs.Add(SelectedRevisionElementID)
                                                         mysheet.SetAdditionalRevisionIds(AdditionalRevisionIDs)
@@ -265,7 +265,7 @@ Partial Public Class ProjectSetup
                                             ' The combo box text names the parameter to write and
                                             ' to read back into the cell.
                                             If ManageSheetsDataGridView.Columns("ColumnCustom").Visible = True Then
-                                                GeneralToolsInstance.WriteElementParameters(mysheet, "Both", True, ComboBoxSheetParams.Text, CurrentSheentParameter, SetParametersTransaction, MyDoc, "BottomLeft")
+                                                GeneralToolsInstance.WriteElementParameters(mysheet, "Both", True, ComboBoxSheetParams.Text, NewValue, SetParametersTransaction, MyDoc, "BottomLeft")
                                                 MyCell.Value = GeneralToolsInstance.GetParameterOrPropertyValue(mysheet, ComboBoxSheetParams.Text, MyDoc, "Either", MyDoc)
                                             End If
                                     End Select
