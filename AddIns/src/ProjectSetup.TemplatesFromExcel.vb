@@ -39,7 +39,7 @@ Partial Public Class ProjectSetup
         ' sheet loops start, then 1.n while reading per-project sheet row n (row 2 gives 1.2),
         ' 2.00 between the loops and 2.n in the per-level loop. The view loops do not change it,
         ' so a failure there reports the last value the sheet loops left.
-        Dim ProjectID As String = "0.0"
+        Dim ErrorID As String = "0.0"
 
         Try
             ' Paired with SetDataGridViewsBackToDynamic near the end; an exception that reaches
@@ -122,7 +122,7 @@ Partial Public Class ProjectSetup
                 ' read.
                 Do Until CStr(BsData.range("S" & (RowNum + RowOffset)).Value) = ""
 
-                    ProjectID = "1." & RowNum.ToString
+                    ErrorID = "1." & RowNum.ToString
 
                     Dim ThisSheetInit As SheetInfoToCreate
                     With ThisSheetInit
@@ -138,7 +138,7 @@ Partial Public Class ProjectSetup
                     RowNum += 1
                 Loop
 
-                ProjectID = "2.00"
+                ErrorID = "2.00"
 
                 'Get Sheets per level
                 RowNum = 0
@@ -146,7 +146,7 @@ Partial Public Class ProjectSetup
                 ' Same pattern for per-level sheets, using V for the number and W for the name.
                 Do Until CStr(BsData.range("V" & (RowNum + RowOffset)).Value) = ""
 
-                    ProjectID = "2." & RowNum.ToString
+                    ErrorID = "2." & RowNum.ToString
 
                     Dim ThisSheetInit As SheetInfoToCreate
                     With ThisSheetInit
@@ -161,7 +161,7 @@ Partial Public Class ProjectSetup
                 Loop
 
             Catch ex As Exception
-                MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ProjectID & vbCrLf & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Microsoft Excel Missing")
+                MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ErrorID & vbCrLf & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Microsoft Excel Missing")
             End Try
 
             Try
@@ -350,7 +350,7 @@ Partial Public Class ProjectSetup
             Catch ex As Exception
                 ' Reached only if the view section throws; rows added before the failure stay in
                 ' the lists and grids.
-                MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ProjectID & vbCrLf & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Microsoft Excel Missing")
+                MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ErrorID & vbCrLf & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Microsoft Excel Missing")
             End Try
 
             ' Restores screen updating and shows the workbook's windows before closing. These
@@ -372,9 +372,9 @@ Partial Public Class ProjectSetup
 
         Catch ex As Exception
             ' Catches failures outside the two read sections, such as collecting templates,
-            ' clearing grids, opening Excel or closing it; ProjectID shows how far the reads had
+            ' clearing grids, opening Excel or closing it; ErrorID shows how far the reads had
             ' got.
-            MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ProjectID & vbCrLf & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Microsoft Excel Missing")
+            MsgBox("Unable to load templates using Microsoft Excel.  You will be unable to load or save templates until this is resolved.  Use the 'Reset to Preset...' button to verify that your template is not currupted or verify that Microsoft Excel is installed.  Contact support if you continue to receive this error.  Error ID:" & ErrorID & vbCrLf & vbCrLf & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Microsoft Excel Missing")
         End Try
 
     End Sub
