@@ -47,17 +47,17 @@ Partial Public Class ProjectSetup
             Dim rowCtr As Integer = 0
             Dim RowOffset As Integer = 0
             Dim HeaderOffset As Integer = 2
-            ' Before the grid is cleared, this takes a snapshot of keys made of category and name
-            ' joined with nothing between them, such as "Arch" & "Level 1" giving "ArchLevel 1".
+            ' Before the grid is cleared, this takes a snapshot of keys made of id and name joined
+            ' with nothing between them, such as "1234" & "Interior" giving "1234Interior".
             ' Rows already shown in red are left out of the snapshot.
             Dim RowKeysBefore = New List(Of String)
             For Each WorksetRow As DataGridViewRow In WorksetsDataGridView.Rows
-                Dim RowCatgeory As String = ""
+                Dim RowId As String = ""
                 Dim RowName As String = ""
-                If WorksetRow.Cells(0).Value IsNot Nothing Then RowCatgeory = WorksetRow.Cells(0).Value.ToString
+                If WorksetRow.Cells(0).Value IsNot Nothing Then RowId = WorksetRow.Cells(0).Value.ToString
                 If WorksetRow.Cells(1).Value IsNot Nothing Then RowName = WorksetRow.Cells(1).Value.ToString
                 If WorksetRow.Cells(1).Style.ForeColor <> Drawing.Color.Red Then
-                    RowKeysBefore.Add(RowCatgeory & RowName)
+                    RowKeysBefore.Add(RowId & RowName)
                 End If
             Next
             Try
@@ -80,11 +80,11 @@ Partial Public Class ProjectSetup
                     If CellValueWorksetName = "" Then
                         Exit Do
                     Else
-                        Dim CellValueWorksetCategory As String = ""
+                        Dim CellValueWorksetId As String = ""
                         If mExcelWorksheet.Range("A" & RowOffset + HeaderOffset).Value IsNot Nothing Then
-                            CellValueWorksetCategory = mExcelWorksheet.Range("A" & RowOffset + HeaderOffset).Value.ToString
+                            CellValueWorksetId = mExcelWorksheet.Range("A" & RowOffset + HeaderOffset).Value.ToString
                         Else
-                            CellValueWorksetCategory = ""
+                            CellValueWorksetId = ""
                         End If
                         Dim CellValueWorksetDefaultVisibility As String = ""
                         If mExcelWorksheet.Range("B" & RowOffset + HeaderOffset).Value IsNot Nothing Then
@@ -94,7 +94,7 @@ Partial Public Class ProjectSetup
                         End If
                         ' Each sheet row becomes one grid row, with column A as the first cell and
                         ' column B as the second.
-                        WorksetsDataGridView.Rows.Add(CellValueWorksetCategory, CellValueWorksetDefaultVisibility)
+                        WorksetsDataGridView.Rows.Add(CellValueWorksetId, CellValueWorksetDefaultVisibility)
                         RowOffset += 1
                     End If
                 Loop
@@ -104,14 +104,14 @@ Partial Public Class ProjectSetup
                 MsgBox(ex.Message)
             End Try
             For Each WorksetRow As DataGridViewRow In WorksetsDataGridView.Rows
-                Dim RowCatgeory As String = ""
+                Dim RowId As String = ""
                 Dim RowName As String = ""
-                If WorksetRow.Cells(0).Value IsNot Nothing Then RowCatgeory = WorksetRow.Cells(0).Value.ToString
+                If WorksetRow.Cells(0).Value IsNot Nothing Then RowId = WorksetRow.Cells(0).Value.ToString
                 If WorksetRow.Cells(1).Value IsNot Nothing Then RowName = WorksetRow.Cells(1).Value.ToString
-                ' A row is marked red if its key was not in the snapshot or its category is empty.
+                ' A row is marked red if its key was not in the snapshot or its id is empty.
                 ' A new row or a renamed row therefore turns red, and a row that was red before
                 ' the reload stays red because its key was never in the snapshot.
-                If Not RowKeysBefore.Contains(RowCatgeory & RowName) Or RowCatgeory = "" Then
+                If Not RowKeysBefore.Contains(RowId & RowName) Or RowId = "" Then
                     WorksetRow.Cells(1).Style.ForeColor = Drawing.Color.Red
                 End If
             Next
