@@ -441,15 +441,15 @@ Partial Public Class ProjectSetup
                             If Not ThisViewPortCropRegionShapeVis Is Nothing Then
                                 ThisCropScopeName = ThisViewPortCropRegionShapeVis.AsString
                             End If
-                            Dim ThisViewZoomScopeName As String = ""
+                            Dim ThisViewName As String = ""
                             ' The view's VIEW_NAME parameter supplies the fifth argument. It stays
                             ' empty if the parameter is missing.
-                            Dim ThisViewZoomScope As Parameter = ReturnedView.Parameter(BuiltInParameter.VIEW_NAME)
-                            If Not ThisViewZoomScope Is Nothing Then
-                                ThisViewZoomScopeName = ThisViewZoomScope.AsString
+                            Dim ThisViewNameParameter As Parameter = ReturnedView.Parameter(BuiltInParameter.VIEW_NAME)
+                            If Not ThisViewNameParameter Is Nothing Then
+                                ThisViewName = ThisViewNameParameter.AsString
                             End If
 
-                            AddToGlobalRevisionListFromView(ReturnedView, ReturnedSheet.Name, ReturnedSheet.SheetNumber, ThisCropScopeName, ThisViewZoomScopeName)
+                            AddToGlobalRevisionListFromView(ReturnedView, ReturnedSheet.Name, ReturnedSheet.SheetNumber, ThisCropScopeName, ThisViewName)
                         End If
                     Next
                 End If
