@@ -284,9 +284,9 @@ namespace Revit.GARRILOR
                     Transaction tgroup = new Transaction(Mydoc, "Setting System Template");
                     tgroup.Start();
 
-                    // Holds a Pipe despite the variable name. It is created with the same 3-foot
-                    // horizontal segment at level elevation plus offset.
-                    Pipe newduct = Pipe.Create(Mydoc, SystemType_Element_Id, CurveType_Element_Id, CurrentLevel_ElementId, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight));
+                    // It is created with the same 3-foot horizontal segment at level elevation
+                    // plus offset.
+                    Pipe newpipe = Pipe.Create(Mydoc, SystemType_Element_Id, CurveType_Element_Id, CurrentLevel_ElementId, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight));
 
 
                     // As with ducts, the type named SystemTypeName is used, or else the first
@@ -306,12 +306,12 @@ namespace Revit.GARRILOR
                             break;
                         }
                     }
-                    Parameter D = newduct.get_Parameter(BuiltInParameter.RBS_PIPING_SYSTEM_TYPE_PARAM);
+                    Parameter D = newpipe.get_Parameter(BuiltInParameter.RBS_PIPING_SYSTEM_TYPE_PARAM);
                     D.Set(NamedSystemType_Id);
 
                     // Pipes take only a diameter, so the width and height inputs are parsed but
                     // unused here. DiameterText "6" gives 0.5 ft.
-                    Parameter diameter_param = newduct.get_Parameter(BuiltInParameter.RBS_PIPE_DIAMETER_PARAM);
+                    Parameter diameter_param = newpipe.get_Parameter(BuiltInParameter.RBS_PIPE_DIAMETER_PARAM);
                     if (diameter_param != null) { diameter_param.Set(diameter / 12); }
 
                     // Checkout, hiding and error handling follow the duct branch.
@@ -338,7 +338,7 @@ namespace Revit.GARRILOR
                             if (checkout == true)
                         {
                             ICollection<ElementId> newElementIds = new List<ElementId>();
-                            newElementIds.Add(newduct.Id);
+                            newElementIds.Add(newpipe.Id);
                             Mydoc.ActiveView.HideElements(newElementIds);
                         }
                         else
@@ -357,7 +357,7 @@ namespace Revit.GARRILOR
 
                     //Select The New Pipe
                     IList<ElementId> newSelection = new List<ElementId>();
-                    newSelection.Add(newduct.Id);
+                    newSelection.Add(newpipe.Id);
                     UiApp.ActiveUIDocument.Selection.SetElementIds(newSelection);
 
                     //We Need To Perform Event Registering
@@ -366,7 +366,7 @@ namespace Revit.GARRILOR
                         UpdaterRegistry.UnregisterUpdater(SUP_UPDATE);
 
                     // The cleanup updater is bound to the new pipe's id.
-                    SystemCreationCleanupUpdater cleanupUpdater = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
+                    SystemCreationCleanupUpdater cleanupUpdater = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newpipe.Id);
                     
                     UpdaterRegistry.RegisterUpdater(cleanupUpdater, true);
                     ElementClassFilter classFilter = new ElementClassFilter(typeof(ElementType), true);
@@ -415,11 +415,11 @@ namespace Revit.GARRILOR
                     // Conduit.Create takes the type, the two end points and then the level. This
                     // differs from the Duct.Create and Pipe.Create argument order, and there is no
                     // system type argument.
-                    Conduit newduct = Conduit.Create(Mydoc, CurveType_Element_Id, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight), CurrentLevel_ElementId);
+                    Conduit newconduit = Conduit.Create(Mydoc, CurveType_Element_Id, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight), CurrentLevel_ElementId);
 
                     // Only the diameter is set, so width and height are unused here. DiameterText
                     // "1" gives about 0.0833 ft.
-                    Parameter diameter_param = newduct.get_Parameter(BuiltInParameter.RBS_CONDUIT_DIAMETER_PARAM);
+                    Parameter diameter_param = newconduit.get_Parameter(BuiltInParameter.RBS_CONDUIT_DIAMETER_PARAM);
                     if (diameter_param != null) { diameter_param.Set(diameter / 12); }
 
                     try
@@ -447,7 +447,7 @@ namespace Revit.GARRILOR
                         if (checkout == true)
                         {
                             ICollection<ElementId> newElementIds = new List<ElementId>();
-                            newElementIds.Add(newduct.Id);
+                            newElementIds.Add(newconduit.Id);
                             Mydoc.ActiveView.HideElements(newElementIds);
                         }
                         else
@@ -465,7 +465,7 @@ namespace Revit.GARRILOR
 
                     //Select The New Conduit
                     IList<ElementId> newSelection = new List<ElementId>();
-                    newSelection.Add(newduct.Id);
+                    newSelection.Add(newconduit.Id);
                     // Selects only the new conduit before the updater is registered.
                     UiApp.ActiveUIDocument.Selection.SetElementIds(newSelection);
 
@@ -475,7 +475,7 @@ namespace Revit.GARRILOR
                         UpdaterRegistry.UnregisterUpdater(SUP_UPDATE);
 
                     // The cleanup updater is bound to the new conduit's id.
-                    SystemCreationCleanupUpdater cleanupUpdater = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
+                    SystemCreationCleanupUpdater cleanupUpdater = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newconduit.Id);
                     
                     UpdaterRegistry.RegisterUpdater(cleanupUpdater, true);
                     ElementClassFilter classFilter = new ElementClassFilter(typeof(ElementType), true);
@@ -521,14 +521,14 @@ namespace Revit.GARRILOR
 
                     // Uses the same placement as the other branches. The fully qualified name
                     // refers to the Electrical CableTray class.
-                    Autodesk.Revit.DB.Electrical.CableTray newduct = Autodesk.Revit.DB.Electrical.CableTray.Create(Mydoc, CurveType_Element_Id, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight), CurrentLevel_ElementId);
+                    Autodesk.Revit.DB.Electrical.CableTray newcabletray = Autodesk.Revit.DB.Electrical.CableTray.Create(Mydoc, CurveType_Element_Id, new XYZ(-1000, -1000, CurrentLevel.ProjectElevation + offsetheight), new XYZ(-997, -1000, CurrentLevel.ProjectElevation + offsetheight), CurrentLevel_ElementId);
 
                     // Cable trays take width and height, each divided by 12. WidthText "12" and
                     // HeightText "4" give 1.0 and about 0.333 ft. The diameter input is unused
                     // here.
-                    Parameter width_param = newduct.get_Parameter(BuiltInParameter.RBS_CABLETRAY_WIDTH_PARAM);
+                    Parameter width_param = newcabletray.get_Parameter(BuiltInParameter.RBS_CABLETRAY_WIDTH_PARAM);
                     if (width_param != null) { width_param.Set(width / 12); }
-                    Parameter height_param = newduct.get_Parameter(BuiltInParameter.RBS_CABLETRAY_HEIGHT_PARAM);
+                    Parameter height_param = newcabletray.get_Parameter(BuiltInParameter.RBS_CABLETRAY_HEIGHT_PARAM);
                     if (height_param != null) { height_param.Set(height / 12); }
 
                     try
@@ -556,7 +556,7 @@ namespace Revit.GARRILOR
                         if (checkout == true)
                         {
                             ICollection<ElementId> newElementIds = new List<ElementId>();
-                            newElementIds.Add(newduct.Id);
+                            newElementIds.Add(newcabletray.Id);
                             Mydoc.ActiveView.HideElements(newElementIds);
                         }
                         else
@@ -575,7 +575,7 @@ namespace Revit.GARRILOR
 
                     //Select The New Cable Tray
                     IList<ElementId> newSelection = new List<ElementId>();
-                    newSelection.Add(newduct.Id);
+                    newSelection.Add(newcabletray.Id);
                     UiApp.ActiveUIDocument.Selection.SetElementIds(newSelection);
 
                     //We Need To Perform Event Registering
@@ -585,7 +585,7 @@ namespace Revit.GARRILOR
 
                     // The cleanup updater is bound to the new cable tray's id, after any updater
                     // under the earlier id was removed.
-                    SystemCreationCleanupUpdater cleanupUpdater = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newduct.Id);
+                    SystemCreationCleanupUpdater cleanupUpdater = new SystemCreationCleanupUpdater(UiApp.ActiveAddInId, newcabletray.Id);
                     
                     UpdaterRegistry.RegisterUpdater(cleanupUpdater, true);
                     ElementClassFilter classFilter = new ElementClassFilter(typeof(ElementType), true);
