@@ -112,8 +112,8 @@ namespace Revit.GARRILOR
 
                     // One transaction covers creation, parameter changes and hiding, so they
                     // commit together as a single undo step.
-                    Transaction tgroup = new Transaction(Mydoc, "Setting System Template");
-                    tgroup.Start();
+                    Transaction transaction = new Transaction(Mydoc, "Setting System Template");
+                    transaction.Start();
 
                     // The duct runs 3 feet along X at (-1000, -1000). Both ends sit at the level's
                     // project elevation plus the offset, so the segment is horizontal. For
@@ -199,7 +199,7 @@ namespace Revit.GARRILOR
 
                     // Selection and updater registration below run after this commit and work on
                     // the committed element.
-                    tgroup.Commit();
+                    transaction.Commit();
 
                     //Select The New Duct
                     IList<ElementId> newSelection = new List<ElementId>();
@@ -281,8 +281,8 @@ namespace Revit.GARRILOR
                 if (SystemType_Element_Id != null && CurveType_Element_Id != null)
                 {
 
-                    Transaction tgroup = new Transaction(Mydoc, "Setting System Template");
-                    tgroup.Start();
+                    Transaction transaction = new Transaction(Mydoc, "Setting System Template");
+                    transaction.Start();
 
                     // It is created with the same 3-foot horizontal segment at level elevation
                     // plus offset.
@@ -353,7 +353,7 @@ namespace Revit.GARRILOR
 
 
                     // Commits creation, sizing and hiding even if the hiding step above threw.
-                    tgroup.Commit();
+                    transaction.Commit();
 
                     //Select The New Pipe
                     IList<ElementId> newSelection = new List<ElementId>();
@@ -409,8 +409,8 @@ namespace Revit.GARRILOR
                 if (CurveType_Element_Id != null)
                 {
 
-                    Transaction tgroup = new Transaction(Mydoc, "Setting System Template");
-                    tgroup.Start();
+                    Transaction transaction = new Transaction(Mydoc, "Setting System Template");
+                    transaction.Start();
 
                     // Conduit.Create takes the type, the two end points and then the level. This
                     // differs from the Duct.Create and Pipe.Create argument order, and there is no
@@ -461,7 +461,7 @@ namespace Revit.GARRILOR
                     }
 
 
-                    tgroup.Commit();
+                    transaction.Commit();
 
                     //Select The New Conduit
                     IList<ElementId> newSelection = new List<ElementId>();
@@ -516,8 +516,8 @@ namespace Revit.GARRILOR
                 if (CurveType_Element_Id != null)
                 {
 
-                    Transaction tgroup = new Transaction(Mydoc, "Setting System Template");
-                    tgroup.Start();
+                    Transaction transaction = new Transaction(Mydoc, "Setting System Template");
+                    transaction.Start();
 
                     // Uses the same placement as the other branches. The fully qualified name
                     // refers to the Electrical CableTray class.
@@ -571,7 +571,7 @@ namespace Revit.GARRILOR
 
 
                     // Commits creation, sizing and hiding together, even if hiding failed.
-                    tgroup.Commit();
+                    transaction.Commit();
 
                     //Select The New Cable Tray
                     IList<ElementId> newSelection = new List<ElementId>();
