@@ -163,8 +163,8 @@ Public Class Create3DViews
             'set location variables
             Dim myLeft As Double, myRight As Double
             ' In the drawn and selected modes, myLeft and myRight hold the X extent, and
-            ' myBottomClipPlane and myTipClipPlane hold the Y extent.
-            Dim myTipClipPlane As Double, myBottomClipPlane As Double
+            ' myBottomClipPlane and myTopClipPlane hold the Y extent.
+            Dim myTopClipPlane As Double, myBottomClipPlane As Double
 
             'AUTOMATIC WHEN SELECTION IS BASED ON LEVEL OR CEILING
             'if we're on a level then automatically get range, otherwise user defined
@@ -236,9 +236,9 @@ Public Class Create3DViews
 
                 If (revSelPickBox.Min.Y < revSelPickBox.Max.Y) Then
                     myBottomClipPlane = revSelPickBox.Min.Y
-                    myTipClipPlane = revSelPickBox.Max.Y
+                    myTopClipPlane = revSelPickBox.Max.Y
                 Else
-                    myTipClipPlane = revSelPickBox.Min.Y
+                    myTopClipPlane = revSelPickBox.Min.Y
                     myBottomClipPlane = revSelPickBox.Max.Y
                 End If
 
@@ -389,7 +389,7 @@ Public Class Create3DViews
                         myLeft = myBoundingBox.Min.X
                         myRight = myBoundingBox.Max.X
                         myBottomClipPlane = myBoundingBox.Min.Y
-                        myTipClipPlane = myBoundingBox.Max.Y
+                        myTopClipPlane = myBoundingBox.Max.Y
                         myRevTop = myBoundingBox.Min.Z
                         myRevBottom = myBoundingBox.Max.Z
                         first = False
@@ -401,8 +401,8 @@ Public Class Create3DViews
                         If myBoundingBox.Min.X < myLeft Then
                             myLeft = myBoundingBox.Min.X
                         End If
-                        If myBoundingBox.Max.Y > myTipClipPlane Then
-                            myTipClipPlane = myBoundingBox.Max.Y
+                        If myBoundingBox.Max.Y > myTopClipPlane Then
+                            myTopClipPlane = myBoundingBox.Max.Y
                         End If
                         If myBoundingBox.Min.Y < myBottomClipPlane Then
                             myBottomClipPlane = myBoundingBox.Min.Y
@@ -421,13 +421,11 @@ Public Class Create3DViews
             'finally if nothing is found then return defaults
 
             'COLLECT CROP REGIONS FROM CEILING ELEMENTS IF THE COMMAND IS BASED BASED ON LEVEL OR CEILING AND CROP REGIONS ARE ON
-            Dim myElementCropTop As Double = -100 'guess for the maximum
+            Dim myElementCropMinX As Double = -100 'guess for the minimum
             ' These defaults stand when no element in the active view gives a box.
-            ' myElementCropTop and myElementCropBottom end up holding the minimum and maximum X,
-            ' and myElementCropLeft and myElementCropRight the minimum and maximum Y.
-            Dim myElementCropBottom As Double = 300 'guess for the minimum
-            Dim myElementCropLeft As Double = -100 'guess for the maximum
-            Dim myElementCropRight As Double = 300 'guess for the minimum
+            Dim myElementCropMaxX As Double = 300 'guess for the maximum
+            Dim myElementCropMinY As Double = -100 'guess for the minimum
+            Dim myElementCropMaxY As Double = 300 'guess for the maximum
             Dim myCurrentLevelName As String = ""
             ' Only a plan tied to a level records the level name and computes this extent. Without
             ' a level, myCurrentLevelName stays empty, so every level gets a view even in a
@@ -463,40 +461,40 @@ Public Class Create3DViews
                                 ' The first usable element seeds the extent, and ceilingBB is
                                 ' merged once at that point so the link's box is covered too. If
                                 ' no element qualifies, ceilingBB is never merged.
-                                myElementCropTop = myBoundingBox.Min.X
-                                myElementCropBottom = myBoundingBox.Max.X
-                                myElementCropLeft = myBoundingBox.Min.Y
-                                myElementCropRight = myBoundingBox.Max.Y
+                                myElementCropMinX = myBoundingBox.Min.X
+                                myElementCropMaxX = myBoundingBox.Max.X
+                                myElementCropMinY = myBoundingBox.Min.Y
+                                myElementCropMaxY = myBoundingBox.Max.Y
                                 'transfer crop bounds if they exist
                                 'possible failure if ceiling has offset, not sure if ceilings have crop regions though
                                 If ceilingBB IsNot Nothing Then
-                                    If ceilingBB.Min.X < myElementCropTop Then
-                                        myElementCropTop = ceilingBB.Min.X
+                                    If ceilingBB.Min.X < myElementCropMinX Then
+                                        myElementCropMinX = ceilingBB.Min.X
                                     End If
-                                    If ceilingBB.Min.Y < myElementCropLeft Then
-                                        myElementCropLeft = ceilingBB.Min.Y
+                                    If ceilingBB.Min.Y < myElementCropMinY Then
+                                        myElementCropMinY = ceilingBB.Min.Y
                                     End If
-                                    If ceilingBB.Max.X > myElementCropBottom Then
-                                        myElementCropBottom = ceilingBB.Max.X
+                                    If ceilingBB.Max.X > myElementCropMaxX Then
+                                        myElementCropMaxX = ceilingBB.Max.X
                                     End If
-                                    If ceilingBB.Max.Y > myElementCropRight Then
-                                        myElementCropRight = ceilingBB.Max.Y
+                                    If ceilingBB.Max.Y > myElementCropMaxY Then
+                                        myElementCropMaxY = ceilingBB.Max.Y
                                     End If
                                 End If
                                 firstCrop = False
                             Else
-                                If myBoundingBox.Max.X > myElementCropBottom Then
-                                    myElementCropBottom = myBoundingBox.Max.X
+                                If myBoundingBox.Max.X > myElementCropMaxX Then
+                                    myElementCropMaxX = myBoundingBox.Max.X
                                 End If
-                                If myBoundingBox.Min.X < myElementCropTop Then
-                                    myElementCropTop = myBoundingBox.Min.X
+                                If myBoundingBox.Min.X < myElementCropMinX Then
+                                    myElementCropMinX = myBoundingBox.Min.X
                                 End If
-                                If myBoundingBox.Max.Y > myElementCropRight Then
-                                    myElementCropRight = myBoundingBox.Max.Y
+                                If myBoundingBox.Max.Y > myElementCropMaxY Then
+                                    myElementCropMaxY = myBoundingBox.Max.Y
                                 End If
-                                If myBoundingBox.Min.Y < myElementCropLeft Then
+                                If myBoundingBox.Min.Y < myElementCropMinY Then
 
-                                    myElementCropLeft = myBoundingBox.Min.Y
+                                    myElementCropMinY = myBoundingBox.Min.Y
                                 End If
                             End If
                         Next
@@ -509,13 +507,13 @@ Public Class Create3DViews
 
 
                 'expand crop region 10 feet in all directions
-                myElementCropTop = myElementCropTop - 10
+                myElementCropMinX = myElementCropMinX - 10
                 ' The extent grows by 10 feet, the Revit internal length unit, on every side.
                 ' Example: X 0..50 and Y 0..30 become X -10..60 and Y -10..40. With no boxes
                 ' found, the defaults become -110..310 on both axes.
-                myElementCropBottom = myElementCropBottom + 10
-                myElementCropLeft = myElementCropLeft - 10
-                myElementCropRight = myElementCropRight + 10
+                myElementCropMaxX = myElementCropMaxX + 10
+                myElementCropMinY = myElementCropMinY - 10
+                myElementCropMaxY = myElementCropMaxY + 10
             End If
 
             'now create boxes and crop regions for all levels in the model
@@ -647,11 +645,11 @@ Public Class Create3DViews
                         curSectionBox.Min = New XYZ(myLeft, myBottomClipPlane, myRevTop)
                     Else
                         ' In the level-based modes, the minimum corner takes X from
-                        ' myElementCropTop and Y from myElementCropLeft. Its Z is the level
+                        ' myElementCropMinX and Y from myElementCropMinY. Its Z is the level
                         ' elevation, raised in Ceiling mode.
-                        curSectionBox.Min = New XYZ(myElementCropTop, myElementCropLeft, offsetElevation)
+                        curSectionBox.Min = New XYZ(myElementCropMinX, myElementCropMinY, offsetElevation)
                     End If
-                    'crop top default at -100 if no element crops are present
+                    'crop minimum default at -100 if no element crops are present
 
                     'now use level elevation +10' for the ABOVE LEVEL field
 
@@ -695,7 +693,7 @@ Public Class Create3DViews
                         End If
                     End If
                     If Not revSelPickBox Is Nothing Then
-                        curSectionBox.Max = New XYZ(myRight, myTipClipPlane, myRevBottom)
+                        curSectionBox.Max = New XYZ(myRight, myTopClipPlane, myRevBottom)
                         'transform bounding box to include rotation
                         Dim Dir As XYZ = uiDoc.ActiveView.RightDirection
                         Dim theta As Double = Math.Atan2(Dir.Y, Dir.X)
@@ -707,9 +705,9 @@ Public Class Create3DViews
                         curSectionBox.[Transform] = curSectionBox.[Transform].Multiply(rotateToReturn)
 
                     ElseIf ElementSelect = True Then
-                        curSectionBox.Max = New XYZ(myRight, myTipClipPlane, myRevBottom)
+                        curSectionBox.Max = New XYZ(myRight, myTopClipPlane, myRevBottom)
                     Else
-                        curSectionBox.Max = New XYZ(myElementCropBottom, myElementCropRight, getTopElevation)
+                        curSectionBox.Max = New XYZ(myElementCropMaxX, myElementCropMaxY, getTopElevation)
                     End If
 
 
