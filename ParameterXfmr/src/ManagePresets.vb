@@ -352,22 +352,22 @@ Public Class ManagePresets
                             'if this is the preset to set, set it.
                             'set fields
                             TemplateNameTextBox.Text = GetSpecificValueFromString(ValueOfPreset, 0)
-                            Dim attr1 As String = GetSpecificValueFromString(ValueOfPreset, 1)
+                            Dim categoriesField As String = GetSpecificValueFromString(ValueOfPreset, 1)
                             ' Empty pieces are dropped below, so an empty category field clears
                             ' the list and adds nothing.
-                            Dim attr1parts() As String = attr1.Split(";")
+                            Dim categoryNames() As String = categoriesField.Split(";")
 
                             CategoriesListBox.Items.Clear()
-                            For Each acat As String In attr1parts
+                            For Each acat As String In categoryNames
                                 If acat <> "" Then
                                     CategoriesListBox.Items.Add(acat)
                                 End If
 
                             Next
 
-                            Dim attr2 As String = GetSpecificValueFromString(ValueOfPreset, 2)
-                            Dim attr3 As String = GetSpecificValueFromString(ValueOfPreset, 3)
-                            If attr2 = "True" Then
+                            Dim includeFilterField As String = GetSpecificValueFromString(ValueOfPreset, 2)
+                            Dim runFilterField As String = GetSpecificValueFromString(ValueOfPreset, 3)
+                            If includeFilterField = "True" Then
                                 IncludeParameterFilterCheckBox.Checked = True
                             Else
                                 IncludeParameterFilterCheckBox.Checked = False
@@ -380,16 +380,16 @@ Public Class ManagePresets
 
                             ' Any scope text other than "Type" or "Instance", including an empty
                             ' field, selects Either.
-                            Dim attr8 As String = GetSpecificValueFromString(ValueOfPreset, 7)
-                            If attr8 = "Type" Then
+                            Dim scopeField As String = GetSpecificValueFromString(ValueOfPreset, 7)
+                            If scopeField = "Type" Then
                                 FilterByTypeRadioButton.Checked = True
-                            ElseIf attr8 = "Instance" Then
+                            ElseIf scopeField = "Instance" Then
                                 FilterByInstanceRadioButton.Checked = True
                             Else
                                 FilterByEitherRadioButton.Checked = True
                             End If
 
-                            If attr3 = "True" Then
+                            If runFilterField = "True" Then
                                 RunFilterCheckBox.Checked = True
                             Else
                                 RunFilterCheckBox.Checked = False
