@@ -522,16 +522,16 @@ Partial Public Class PSched2
                             AlreadyDoneFamilies.Add(FamName)
                             Try
                                 'this can contain a True or Yes/no or numeric value
-                                For Each pInfos As Autodesk.Revit.DB.Parameter In el.Parameters
+                                For Each param As Autodesk.Revit.DB.Parameter In el.Parameters
                                     Try
                                         ' IsShared is tested before GUID is read, since only
                                         ' shared parameters carry one. An error reading either
                                         ' skips that parameter.
-                                        If pInfos.IsShared = True Then
+                                        If param.IsShared = True Then
                                             'shared parameter
                                             'this can contain a True or Yes/no or numeric value
-                                            If pInfos.GUID.ToString = pInfo_Missing.GUID Then
-                                                FoundParameter = pInfos
+                                            If param.GUID.ToString = pInfo_Missing.GUID Then
+                                                FoundParameter = param
                                                 Exit For
                                             End If
 
@@ -550,13 +550,13 @@ Partial Public Class PSched2
                                     ' instance search counts.
                                     If TypeParameters IsNot Nothing Then
                                         While TypeParameters.MoveNext()
-                                            Dim pInfos As Autodesk.Revit.DB.Parameter = TypeParameters.Current
+                                            Dim param As Autodesk.Revit.DB.Parameter = TypeParameters.Current
                                             Try
-                                                If pInfos.IsShared = True Then
+                                                If param.IsShared = True Then
                                                     'shared parameter
                                                     'this can contain a True or Yes/no or numeric value
-                                                    If pInfos.GUID.ToString = pInfo_Missing.GUID Then
-                                                        FoundParameter = pInfos
+                                                    If param.GUID.ToString = pInfo_Missing.GUID Then
+                                                        FoundParameter = param
                                                         Exit While
                                                     End If
 
