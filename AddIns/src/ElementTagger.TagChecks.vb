@@ -553,114 +553,114 @@ Partial Public Class ElementTagger
 
     ''' <summary>
     ''' Compares an element's parameter value with a condition value according to the operator name,
-    ''' and serves all four conditions despite the 2 in its parameter names. Text operators ignore
+    ''' and serves all four conditions. Text operators ignore
     ''' case by lowering both sides. Ordering operators compare as numbers when the condition value
     ''' parses as a Decimal, converting both sides with CDbl and treating an empty value as 0.
     ''' Otherwise they fall back to Visual Basic string comparison of the raw texts. Any
     ''' unrecognised operator is treated as "equals".
     ''' </summary>
-    Private Function PassCheck(Param2Operator As String, ValueToCheck2 As String, CompareValue2 As String) As Boolean
+    Private Function PassCheck(CompareOperator As String, ValueToCheck As String, CompareValue As String) As Boolean
 
-        Dim AllParams2aAreMet As Boolean = False
-        If Param2Operator = "contains" Then
+        Dim ConditionIsMet As Boolean = False
+        If CompareOperator = "contains" Then
             ' An empty condition value is contained in, begins and ends every text. So "contains",
             ' "begins with" and "ends with" then always pass, and their negations always fail.
-            If ValueToCheck2.ToLower.Contains(CompareValue2.ToLower) Then
-                AllParams2aAreMet = True
+            If ValueToCheck.ToLower.Contains(CompareValue.ToLower) Then
+                ConditionIsMet = True
             End If
-        ElseIf Param2Operator = "begins with" Then
-            If ValueToCheck2.ToLower.StartsWith(CompareValue2.ToLower) Then
-                AllParams2aAreMet = True
+        ElseIf CompareOperator = "begins with" Then
+            If ValueToCheck.ToLower.StartsWith(CompareValue.ToLower) Then
+                ConditionIsMet = True
             End If
-        ElseIf Param2Operator = "does not begin with" Then
-            If ValueToCheck2.ToLower.StartsWith(CompareValue2.ToLower) Then
+        ElseIf CompareOperator = "does not begin with" Then
+            If ValueToCheck.ToLower.StartsWith(CompareValue.ToLower) Then
             Else
-                AllParams2aAreMet = True
+                ConditionIsMet = True
             End If
-        ElseIf Param2Operator = "ends with" Then
-            If ValueToCheck2.ToLower.EndsWith(CompareValue2.ToLower) Then
-                AllParams2aAreMet = True
+        ElseIf CompareOperator = "ends with" Then
+            If ValueToCheck.ToLower.EndsWith(CompareValue.ToLower) Then
+                ConditionIsMet = True
             End If
-        ElseIf Param2Operator = "does not end with" Then
-            If ValueToCheck2.ToLower.EndsWith(CompareValue2.ToLower) Then
+        ElseIf CompareOperator = "does not end with" Then
+            If ValueToCheck.ToLower.EndsWith(CompareValue.ToLower) Then
             Else
-                AllParams2aAreMet = True
+                ConditionIsMet = True
             End If
-        ElseIf Param2Operator = "is greater than" Then
-            Dim NewNum2 As Decimal
-            Dim ContainsNumber As Boolean = Decimal.TryParse(CompareValue2, NewNum2)
+        ElseIf CompareOperator = "is greater than" Then
+            Dim NewNum As Decimal
+            Dim ContainsNumber As Boolean = Decimal.TryParse(CompareValue, NewNum)
             If ContainsNumber = True Then
                 ' "is greater than" with value "12" and condition "5" passes here, though as text
                 ' "12" sorts before "5". A value that is not a number, such as "abc", makes CDbl
                 ' throw, and the caller then returns False.
-                If ValueToCheck2 = "" Then ValueToCheck2 = "0"
-                If CDbl(ValueToCheck2) > CDbl(CompareValue2) Then
-                    AllParams2aAreMet = True
+                If ValueToCheck = "" Then ValueToCheck = "0"
+                If CDbl(ValueToCheck) > CDbl(CompareValue) Then
+                    ConditionIsMet = True
                 End If
             Else
                 ' Without a numeric condition value, the raw texts are compared with no lowering,
                 ' unlike in the text operators above.
-                If ValueToCheck2 > CompareValue2 Then
-                    AllParams2aAreMet = True
+                If ValueToCheck > CompareValue Then
+                    ConditionIsMet = True
                 End If
             End If
-        ElseIf Param2Operator = "is greater than or equal to" Then
-            Dim NewNum2 As Decimal
-            Dim ContainsNumber As Boolean = Decimal.TryParse(CompareValue2, NewNum2)
+        ElseIf CompareOperator = "is greater than or equal to" Then
+            Dim NewNum As Decimal
+            Dim ContainsNumber As Boolean = Decimal.TryParse(CompareValue, NewNum)
             If ContainsNumber = True Then
-                If ValueToCheck2 = "" Then ValueToCheck2 = "0"
-                If CDbl(ValueToCheck2) >= CDbl(CompareValue2) Then
-                    AllParams2aAreMet = True
+                If ValueToCheck = "" Then ValueToCheck = "0"
+                If CDbl(ValueToCheck) >= CDbl(CompareValue) Then
+                    ConditionIsMet = True
                 End If
             Else
-                If ValueToCheck2 >= CompareValue2 Then
-                    AllParams2aAreMet = True
+                If ValueToCheck >= CompareValue Then
+                    ConditionIsMet = True
                 End If
             End If
-        ElseIf Param2Operator = "is less than" Then
-            Dim NewNum2 As Decimal
-            Dim ContainsNumber As Boolean = Decimal.TryParse(CompareValue2, NewNum2)
+        ElseIf CompareOperator = "is less than" Then
+            Dim NewNum As Decimal
+            Dim ContainsNumber As Boolean = Decimal.TryParse(CompareValue, NewNum)
             If ContainsNumber = True Then
-                If ValueToCheck2 = "" Then ValueToCheck2 = "0"
-                If CDbl(ValueToCheck2) < CDbl(CompareValue2) Then
-                    AllParams2aAreMet = True
+                If ValueToCheck = "" Then ValueToCheck = "0"
+                If CDbl(ValueToCheck) < CDbl(CompareValue) Then
+                    ConditionIsMet = True
                 End If
             Else
-                If ValueToCheck2 < CompareValue2 Then
-                    AllParams2aAreMet = True
+                If ValueToCheck < CompareValue Then
+                    ConditionIsMet = True
                 End If
             End If
-        ElseIf Param2Operator = "is less than or equal to" Then
-            Dim NewNum2 As Decimal
-            Dim ContainsNumber As Boolean = Decimal.TryParse(CompareValue2, NewNum2)
+        ElseIf CompareOperator = "is less than or equal to" Then
+            Dim NewNum As Decimal
+            Dim ContainsNumber As Boolean = Decimal.TryParse(CompareValue, NewNum)
             If ContainsNumber = True Then
-                If ValueToCheck2 = "" Then ValueToCheck2 = "0"
-                If CDbl(ValueToCheck2) <= CDbl(CompareValue2) Then
-                    AllParams2aAreMet = True
+                If ValueToCheck = "" Then ValueToCheck = "0"
+                If CDbl(ValueToCheck) <= CDbl(CompareValue) Then
+                    ConditionIsMet = True
                 End If
             Else
-                If ValueToCheck2 <= CompareValue2 Then
-                    AllParams2aAreMet = True
+                If ValueToCheck <= CompareValue Then
+                    ConditionIsMet = True
                 End If
             End If
-        ElseIf Param2Operator = "does not equal" Then
+        ElseIf CompareOperator = "does not equal" Then
             ' The default "equals" check below trims both sides, so " ABC " equals "abc". This
             ' test does not trim, so "abc " and "abc" count as different here.
-            If ValueToCheck2.ToLower <> CompareValue2.ToLower Then
-                AllParams2aAreMet = True
+            If ValueToCheck.ToLower <> CompareValue.ToLower Then
+                ConditionIsMet = True
             End If
-        ElseIf Param2Operator = "does not contain" Then
-            If ValueToCheck2.ToLower.Contains(CompareValue2.ToLower) Then
+        ElseIf CompareOperator = "does not contain" Then
+            If ValueToCheck.ToLower.Contains(CompareValue.ToLower) Then
             Else
-                AllParams2aAreMet = True
+                ConditionIsMet = True
             End If
         Else
             'by default now assume that the operator is "equals"
-            If ValueToCheck2.ToLower.Trim = CompareValue2.ToLower.Trim Then
-                AllParams2aAreMet = True
+            If ValueToCheck.ToLower.Trim = CompareValue.ToLower.Trim Then
+                ConditionIsMet = True
             End If
         End If
-        Return AllParams2aAreMet
+        Return ConditionIsMet
 
     End Function
 
