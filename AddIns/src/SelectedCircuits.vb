@@ -190,8 +190,9 @@ Public Class SelectedCircuits
                             'electricalelementset holds all the elements to add to the circuit
                             Dim passSet = electricalElementSet
                             ' passSet is the same ElementSet object as electricalElementSet, so
-                            ' each Erase below also shrinks the selection set itself.
-                            For Each passElement As Element In passSet
+                            ' each Erase below also shrinks the selection set itself. The loop walks
+                            ' a copy, as a set must not change while it is walked.
+                            For Each passElement As Element In passSet.Cast(Of Element).ToList()
                                 If (TypeOf passElement Is FamilyInstance) Then
                                     'Is the element already connected to the system?  If so, erase it from the set.
                                     If (elSystem.Elements.Contains(passElement)) Then

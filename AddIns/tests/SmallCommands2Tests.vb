@@ -143,6 +143,15 @@ Public Class SmallCommands2Tests
         Assert.Contains("name=""3"" panel=""LP-1"" circuit=""3"" voltage=""120"" rating=""20"" poles=""1"" elements=""""", saved)
     End Sub
 
+    ''' <summary>A selected receptacle without an electrical connector is left out of the merge; the rest still moves.</summary>
+    <Fact>
+    Public Sub MergeCircuitsLeavesOutAnElementWithoutAnElectricalConnector()
+        Dim file = Model("Electrical.xml", "name=""Duplex Receptacle"" type=""50"" level=""10"">" & vbLf & "    <point xyz=""25", "name=""Duplex Receptacle"" type=""50"" level=""10"" selected=""true"" connectors=""DomainElectrical PowerCircuit"">" & vbLf & "    <point xyz=""25",
+                         "</model>", "<element id=""54"" class=""FamilyInstance"" category=""OST_ElectricalFixtures"" name=""Duplex Receptacle"" type=""50"" level=""10"" selected=""true""><point xyz=""35,0.5,1.5"" /></element></model>")
+        Assert.Contains("[2027AddIns] Successfully added elements!", Drive(file, "Merge Circuits", Sub(F) Click(F, "CktMergeButton")))
+        Assert.Contains("elements=""51,52,53""", IO.File.ReadAllText(file))
+    End Sub
+
     ''' <summary>The tag is made 2.1 ft below the fixture with the chosen type, then moved by what its box says.</summary>
     <Fact>
     Public Sub FixtureCircuitTaggerPlacesTheChosenTagByItsBox()

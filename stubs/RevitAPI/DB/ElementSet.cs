@@ -11,8 +11,8 @@ namespace Autodesk.Revit.DB
         public void Clear() => items.Clear();
         public int Size => items.Count;
         public bool IsEmpty => items.Count == 0;
-        /// <summary>Walks a copy, so an element may be erased from the set while it is walked.</summary>
-        public IEnumerator<Element> GetEnumerator() => new List<Element>(items).GetEnumerator();
+        /// <summary>As in the host, a change to the set while it is walked ends the walk with an InvalidOperationException.</summary>
+        public IEnumerator<Element> GetEnumerator() => items.GetEnumerator();
         System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() => GetEnumerator();
     }
 }
