@@ -79,9 +79,9 @@ Public Class SelectedCircuits
             If TypeOf electricalelement Is Autodesk.Revit.DB.FamilyInstance Then
                 Dim newFamilyInstance As FamilyInstance = TryCast(electricalelement, FamilyInstance)
                 Dim myMEPModel = newFamilyInstance.MEPModel
-                Dim MEPSystems As HashSet(Of ElectricalSystem) = CType(myMEPModel.GetElectricalSystems, HashSet(Of ElectricalSystem))
-                ' A Nothing result means the element belongs to no system, and nothing is removed
-                ' for it.
+                Dim MEPSystems As HashSet(Of ElectricalSystem) = If(myMEPModel Is Nothing, Nothing, CType(myMEPModel.GetElectricalSystems, HashSet(Of ElectricalSystem)))
+                ' A Nothing result means the element has no MEP model (furniture, say) or belongs
+                ' to no system, and nothing is removed for it.
                 If (MEPSystems Is Nothing) Then
                 Else
                     'Element is conected to a system!
@@ -178,7 +178,7 @@ Public Class SelectedCircuits
             If TypeOf electricalelement Is Autodesk.Revit.DB.FamilyInstance Then
                 Dim newFamilyInstance As FamilyInstance = TryCast(electricalelement, FamilyInstance)
                 Dim myMEPModel = newFamilyInstance.MEPModel
-                Dim MEPSystems As HashSet(Of ElectricalSystem) = CType(myMEPModel.GetElectricalSystems, HashSet(Of ElectricalSystem))
+                Dim MEPSystems As HashSet(Of ElectricalSystem) = If(myMEPModel Is Nothing, Nothing, CType(myMEPModel.GetElectricalSystems, HashSet(Of ElectricalSystem)))
                 If (MEPSystems Is Nothing) Then
                 Else
                     'Element is conected to a system!
@@ -357,7 +357,7 @@ CommitMerge:
                 Dim newFamilyInstance As FamilyInstance = TryCast(electricalelement, FamilyInstance)
                 Dim myMEPModel = newFamilyInstance.MEPModel
 
-                Dim MEPSystems As HashSet(Of ElectricalSystem) = CType(myMEPModel.GetElectricalSystems, HashSet(Of ElectricalSystem))
+                Dim MEPSystems As HashSet(Of ElectricalSystem) = If(myMEPModel Is Nothing, Nothing, CType(myMEPModel.GetElectricalSystems, HashSet(Of ElectricalSystem)))
                 If (MEPSystems Is Nothing) Then
                 Else
                     'Element is conected to a system!

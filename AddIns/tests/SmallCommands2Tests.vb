@@ -152,6 +152,15 @@ Public Class SmallCommands2Tests
         Assert.Contains("elements=""51,52,53""", IO.File.ReadAllText(file))
     End Sub
 
+    ''' <summary>A selected desk, a family instance with no MEP model, is passed over; the receptacles still merge.</summary>
+    <Fact>
+    Public Sub MergeCircuitsPassesOverAFamilyInstanceWithoutAnMEPModel()
+        Dim file = Model("Electrical.xml", "name=""Duplex Receptacle"" type=""50"" level=""10"">" & vbLf & "    <point xyz=""25", "name=""Duplex Receptacle"" type=""50"" level=""10"" selected=""true"" connectors=""DomainElectrical PowerCircuit"">" & vbLf & "    <point xyz=""25",
+                         "</model>", "<element id=""82"" class=""FamilySymbol"" category=""OST_Furniture"" name=""Desk"" familyName=""Desk"" /><element id=""83"" class=""FamilyInstance"" category=""OST_Furniture"" name=""Desk"" type=""82"" level=""10"" selected=""true""><point xyz=""10,5,0"" /></element></model>")
+        Assert.Contains("[2027AddIns] Successfully added elements!", Drive(file, "Merge Circuits", Sub(F) Click(F, "CktMergeButton")))
+        Assert.Contains("elements=""51,52,53""", IO.File.ReadAllText(file))
+    End Sub
+
     ''' <summary>The tag is made 2.1 ft below the fixture with the chosen type, then moved by what its box says.</summary>
     <Fact>
     Public Sub FixtureCircuitTaggerPlacesTheChosenTagByItsBox()

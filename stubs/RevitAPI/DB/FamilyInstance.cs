@@ -7,7 +7,8 @@ namespace Autodesk.Revit.DB
         public Architecture.Room Room => Document?.GetRoomAtPoint((Location as LocationPoint)?.Point);
         public Mechanical.Space Space => Document?.GetSpaceAtPoint((Location as LocationPoint)?.Point);
         public Element Host => Document?.GetElement(new ElementId((long)GetDouble("host")));
-        public MEPModel MEPModel => new MEPModel(this);
+        /// <summary>Furniture has no MEP model (null), as in the host.</summary>
+        public MEPModel MEPModel => Bic == BuiltInCategory.OST_Furniture ? null : new MEPModel(this);
         double Turn => (Location as LocationPoint)?.Rotation ?? 0;
         /// <summary>The instance's axes come from its location's rotation; a flip is a model-file value ("facingFlipped").</summary>
         public XYZ HandOrientation => new XYZ(System.Math.Cos(Turn), System.Math.Sin(Turn), 0);
