@@ -350,8 +350,9 @@ CommitMerge:
             electricalElementSet.Insert(myDoc.GetElement(elementId1))
         Next
 
-        ' Each circuit is added once, however many selected elements share it.
-        For Each electricalelement In electricalElementSet
+        ' Each circuit is added once, however many selected elements share it. The loop walks a copy,
+        ' as the Erase below must not change the set while it is walked.
+        For Each electricalelement In electricalElementSet.Cast(Of Element).ToList()
 
             If TypeOf electricalelement Is Autodesk.Revit.DB.FamilyInstance Then
                 Dim newFamilyInstance As FamilyInstance = TryCast(electricalelement, FamilyInstance)

@@ -161,6 +161,15 @@ Public Class SmallCommands2Tests
         Assert.Contains("elements=""51,52,53""", IO.File.ReadAllText(file))
     End Sub
 
+    ''' <summary>A selected wall, neither a family instance nor a circuit, is passed over; the new panel still feeds the circuit.</summary>
+    <Fact>
+    Public Sub MergeCircuitsPassesOverASelectedWall()
+        Dim file = Model("Electrical.xml", "type=""30"" level=""10"">", "type=""30"" level=""10"" selected=""true"">",
+                         "</model>", "<element id=""62"" class=""FamilyInstance"" category=""OST_ElectricalEquipment"" name=""LP-2"" type=""60"" level=""10""><point xyz=""40,1,4"" /></element><pick type=""element"" id=""62"" /></model>")
+        Drive(file, "Merge Circuits", Sub(F) Click(F, "SelectPanelButton"))
+        Assert.Contains("name=""1"" panel=""LP-2""", IO.File.ReadAllText(file))
+    End Sub
+
     ''' <summary>The tag is made 2.1 ft below the fixture with the chosen type, then moved by what its box says.</summary>
     <Fact>
     Public Sub FixtureCircuitTaggerPlacesTheChosenTagByItsBox()
