@@ -339,7 +339,7 @@ Partial Public Class ProjectSetup
                         'LOAD UP THE DEPENDENT VIEW SETUP GRID:
                         Dim ViewDependAsmt As Parameter = elem.Parameter(BuiltInParameter.VIEW_ASSOCIATE_ELEM_ID)
                         Dim ViewDependString As String = ""
-                        If ViewDependAsmt IsNot Nothing Then ViewDependString = ViewDependAsmt.AsString
+                        If ViewDependAsmt IsNot Nothing Then ViewDependString = If(ViewDependAsmt.AsString, "")
                         ' When the association text contains "prim" in any case, the template
                         ' label is replaced with "[USE DEPENDENTS]".
                         If ViewDependString.ToLower.Contains("prim") Then TemplateName = "[USE DEPENDENTS]"

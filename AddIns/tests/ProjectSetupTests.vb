@@ -182,6 +182,24 @@ Public Class ProjectSetupTests
     End Sub
 
     <Fact>
+    Public Sub LinkedPlanWithNoAssociationTextIsListedInBothPlanGrids()
+        GetType(Revit.GARRILOR.ProjectSetup).Assembly.GetName()
+        Dim Model = CopyModels("ProjectSetup.xml", "PSArch.xml"), Arch = Path.Combine(Path.GetDirectoryName(Model), "PSArch.xml")
+        ' The linked plan "A Level 1" has the association parameter, holding an element id and so no text.
+        File.WriteAllText(Arch, File.ReadAllText(Arch).Replace("viewType=""FloorPlan"" />", "viewType=""FloorPlan""><param name=""Dependency"" storage=""ElementId"" bip=""VIEW_ASSOCIATE_ELEM_ID"">-1</param></element>"))
+        Dim Output = Drive(Model, "Project Setup",
+                           Sub(F)
+                               For Each Grid In {"LinkedDependentViewsForReferenceDataGridView", "LinkedViewPlansForCreateTabDataGridView"}
+                                   For Each Row As DataGridViewRow In Find(F, Grid).Rows
+                                       Console.WriteLine(Grid & ": " & Row.Cells(0).Value)
+                                   Next
+                               Next
+                           End Sub)
+        Assert.Contains("LinkedDependentViewsForReferenceDataGridView: A Level 1" & Environment.NewLine, Output)
+        Assert.Contains("LinkedViewPlansForCreateTabDataGridView: A Level 1" & Environment.NewLine, Output)
+    End Sub
+
+    <Fact>
     Public Sub ManageViewsAppliesTheEditedCells()
         Dim Output = Run(Sub(F)
                              Find(F, "TabControl1").SelectedIndex = 4
