@@ -224,9 +224,10 @@ Partial Public Class ProjectSetup
             Dim TotalDependentViewsNotCreated As String = ""
             Dim MyTran As Transaction
             ' One transaction covers every view created, named or cropped below, and it is
-            ' committed only after all rows are done.
+            ' committed only after all rows are done; an error that escapes a row rolls it back.
             MyTran = New Transaction(MyDoc, "Create Dependent Views")
             MyTran.Start()
+            Try
             With SelectParentViewsDataGridView
                 For Each MyRow As DataGridViewRow In .SelectedRows
                     ProgressBarBottom.Value = ProgressBarBottom.Value + 1
@@ -489,6 +490,10 @@ Partial Public Class ProjectSetup
                     End If
                 Next
             End With
+            Catch ex As Exception
+                MyTran.RollBack()
+                Throw
+            End Try
             ' The progress display is reset and hidden before the commit.
             ProgressBottomLabel.Text = "Idle..."
             ProgressBarBottom.Value = 0
