@@ -1990,6 +1990,7 @@ Public Class JalbeNix
                                         ' removal of this task's line do not run.
                                         WriteorCreateLog(stJalbeNixLogPath, "[Revit " & uiapp.Application.VersionNumber & ": NO CATEGORIES TO CLASH AGAINST ARE SELECTED IN YOUR DEFAULTS.  OPEN THE DISPLAY CLASHES TOOL TO SET DEFAULTS.]")
                                         'exit the task as there is nothing that can be done
+                                        t.RollBack()
                                         Exit Sub
                                     End If
 

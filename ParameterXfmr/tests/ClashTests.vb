@@ -110,4 +110,33 @@ Public Class ClashTests
         Assert.True(File.Exists(Path.Combine(Pdfs, "Clashes.pdf")) And File.Exists(Path.Combine(Pdfs, "Clashes-Report.html")) And File.Exists(Path.Combine(Pdfs, "Sheets.pdf")))
         Assert.Equal({"ModelName" & vbTab & "CentralPath"}, File.ReadAllLines(TaskList))
     End Sub
+
+    ''' <summary>Runs one task line in a user's session, one that has a main window (Mono finds none); gives the session.</summary>
+    Shared Function RunTaskInASession(Line As String) As Autodesk.Revit.UI.UIApplication
+        Dim TaskList = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RFTools Files", "JalbeNix", "JalbeNixTaskList.txt")
+        Directory.CreateDirectory(Path.GetDirectoryName(TaskList))
+        File.WriteAllLines(TaskList, {"ModelName" & vbTab & "CentralPath", Line}, Text.Encoding.Unicode)
+        Dim UI As New Autodesk.Revit.UI.UIApplication(New Autodesk.Revit.ApplicationServices.Application())
+        Dim Runner As New JalbeNix
+        GetType(JalbeNix).GetField("_hWndRevit", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Runner, New IntPtr(1))
+        ' The session opens the log for the user: the opener's stand-in takes it.
+        Dim Before = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("RFHOST_OPENED", Path.GetTempFileName())
+        Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(OutDir, "../stubs/Shell")) & ":" & Before)
+        Try
+            Runner.Execute(UI)
+        Finally
+            Environment.SetEnvironmentVariable("PATH", Before)
+            Environment.SetEnvironmentVariable("RFHOST_OPENED", Nothing)
+            File.Delete(TaskList)
+        End Try
+        Return UI
+    End Function
+
+    <Fact>
+    Public Sub RFAutomatorLeavesAModelWithNoClashCategoriesFreeToClose()
+        FileRoutines.WriteorCreateValueAndIni(Ini(), "DefaultClashCategoryIDs", CLng(Autodesk.Revit.DB.BuiltInCategory.OST_Lines).ToString())
+        Dim UI = RunTaskInASession(String.Join(vbTab, "M", Copy(ClashModel), "2027", "", "", "Display Clashes", "", "AllSheets,,0,AllSheetsCombined,0," & Path.GetTempPath() & "Clashes.pdf,0,0", "", "me", "0", "", "0", "1", "", ""))
+        Assert.True(UI.ActiveUIDocument.Document.Close(False))
+    End Sub
 End Class
