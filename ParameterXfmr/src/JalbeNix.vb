@@ -352,6 +352,9 @@ Public Class JalbeNix
             ' The version number in each log prefix tells apart entries written by different
             ' installed host versions that share the one monthly log file.
             WriteorCreateLog(stJalbeNixLogPath, "[Revit " & uiapp.Application.VersionNumber & ": ERROR RUNNING AUTOMATION]" & vbTab & ex.Message)
+            ' A failed run hands dialogs and failures back to the host as the end of the block does.
+            RemoveHandler uiapp.DialogBoxShowing, AddressOf AppDialogShowingHandler
+            RemoveHandler uiapp.Application.FailuresProcessing, AddressOf Application_FailuresProcessing
         End Try
 
         'close this instance of Revit if this is what opened it

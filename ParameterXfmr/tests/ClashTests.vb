@@ -139,4 +139,12 @@ Public Class ClashTests
         Dim UI = RunTaskInASession(String.Join(vbTab, "M", Copy(ClashModel), "2027", "", "", "Display Clashes", "", "AllSheets,,0,AllSheetsCombined,0," & Path.GetTempPath() & "Clashes.pdf,0,0", "", "me", "0", "", "0", "1", "", ""))
         Assert.True(UI.ActiveUIDocument.Document.Close(False))
     End Sub
+
+    <Fact>
+    Public Sub RFAutomatorGivesDialogsAndFailuresBackToTheSessionWhenAModelGuidIsMistyped()
+        Dim UI = RunTaskInASession(String.Join(vbTab, "M", "", "2027", "2f1a6c3e-5b7d-4e9a-8c2f-1d3b5a7e9c0a", "9d8c7b6a-5f4e-3d2c-1b0a-9f8e7d6c5b4", "Open", "", "", "", "me", "0", "US", "0", "1", "", ""))
+        Dim Handlers = Function(Owner As Object, Name As String) Owner.GetType().GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Owner)
+        Assert.Null(Handlers(UI, "DialogBoxShowing"))
+        Assert.Null(Handlers(UI.Application, "FailuresProcessing"))
+    End Sub
 End Class
