@@ -49,16 +49,15 @@ Partial Public Class PSched2
                 For Each param As ParameterInfo In currentToRemove
                     CurrentParameterList.Remove(param)
                 Next
-                ' The master list no longer holds this template, so only entries not shown in the
-                ' grid return. With 5 template entries and 3 of them in the grid, 2 are added
-                ' back.
+                ' The master list no longer holds this template, and none of its entries return,
+                ' also those the search keeps out of the grid.
                 For Each param As ParameterInfo In CurrentParameterList
-                    AllParametersFromTemplateList.Add(param)
+                    If param.TemplateName <> templateName Then AllParametersFromTemplateList.Add(param)
                 Next
 
-                ' The template name leaves the list box and CurrentTemplateList only when none of
-                ' its parameters remain.
-                If CurrentParameterList.Count = 0 Then
+                ' The template name leaves the list box and CurrentTemplateList once none of its
+                ' parameters remain in the master list.
+                If Not AllParametersFromTemplateList.Any(Function(param) param.TemplateName = templateName) Then
                     ScheduleTypeListBox.Items.Remove(templateName)
                     CurrentTemplateList.Remove(templateName)
                 End If

@@ -134,6 +134,32 @@ Public Class PSchedTests
     End Sub
 
     <Fact>
+    Public Sub DeletesTheWholeTemplateWhileTheSearchHidesSomeOfItsParameters()
+        Dim Output = Run("Project.xml", Sub(F, D)
+                                            Click(F, "ScheduleTemplatesRadioButton")
+                                            Find(F, "ScheduleTypeListBox").SelectedIndex = 0
+                                            ' The search leaves RF_Load listed, not RF_Circuit Description.
+                                            Find(F, "SPListSearchBox").Text = "Load"
+                                            ' The user confirms with Yes.
+                                            Dim Confirm As New Timer With {.Interval = 1}
+                                            AddHandler Confirm.Tick, Sub()
+                                                                         For Each Box In Application.OpenForms.Cast(Of Form)().ToList()
+                                                                             Dim Yes = Box.Controls.OfType(Of Button)().FirstOrDefault(Function(B) B.Text.Replace("&", "") = "Yes")
+                                                                             If Yes Is Nothing Then Continue For
+                                                                             Confirm.Stop()
+                                                                             Yes.PerformClick()
+                                                                         Next
+                                                                     End Sub
+                                            Confirm.Start()
+                                            Click(F, "DeleteTemplateButton")
+                                            Console.WriteLine("Templates: " & String.Join("|", CType(Find(F, "ScheduleTypeListBox"), ListBox).Items.Cast(Of Object)()))
+                                        End Sub)
+        Assert.Contains("[Finished Delete] Selected template has been deleted.", Output)
+        Assert.Contains("Templates: Mechanical Equipment" & vbLf, Output)
+        Assert.DoesNotContain(vbLf & "Electrical Fixtures" & vbTab, Output)
+    End Sub
+
+    <Fact>
     Public Sub ConvertsATemplatesWorkbookWhoseExtensionIsInCapitals()
         Dim Output = Run("Project.xml", Function(Folder)
                                             Using Book As New XLWorkbook()
