@@ -635,9 +635,9 @@ Public Class PowerSuite
                 PrimaryFolder = MyDocsFolder & "\BradeRia Files\"
             End If
         End If
-        ' Project names of four characters or fewer leave DatabaseFilePath empty. "Tower", at five
-        ' characters, gives the project folder followed by "Power Suite_Tower.accdb".
-        If Len(SecondaryFolder) > 4 Then
+        ' A model with no path (never saved) leaves DatabaseFilePath empty. "Tower" gives the
+        ' project folder followed by "Power Suite_Tower.accdb".
+        If Len(SecondaryFolder) > 0 Then
             DatabaseFilePath = PrimaryFolder & "Power Suite_" & SecondaryFolder & ".accdb"
         Else
             DatabaseFilePath = ""

@@ -163,6 +163,18 @@ Public Class SmallCommandsTests
     End Sub
 
     <Fact>
+    Public Sub PowerSuiteCreatesAndOpensTheDatabaseOfAProjectWithAShortName()
+        Dim folder As String = Nothing
+        Directory.CreateDirectory("C:/Revit/Common")
+        Dim model = ModelInFolder(folder)
+        File.WriteAllText(model, File.ReadAllText(model).Replace("/Tower.rvt""", "/Lab.rvt"""))
+        ' The project folder's Power Suite, which a new project's database is copied from.
+        File.WriteAllText(Path.Combine(folder, "Power Suite.mde"), "mde")
+        Assert.Equal("xdg-open opens: " & folder & "/Power Suite_Lab.accdb", RunHostOpening(model, "Power Suite").Trim())
+        Assert.Equal("mde", File.ReadAllText(Path.Combine(folder, "Power Suite_Lab.accdb")))
+    End Sub
+
+    <Fact>
     Public Sub OpenXMLTestRefusesOutsideTheCompanyDomain()
         Assert.Contains("[Missing Components] Unable to load components.", RunHost(Electrical(), "Open XML Test"))
     End Sub
