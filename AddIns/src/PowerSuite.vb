@@ -718,8 +718,9 @@ Public Class PowerSuite
         StreamW3.WriteLine("[CurrentPSFile]=" & DatabaseFilePath)
         StreamW3.Close()
 
-        ' The registry change and the opening happen only when the database file now exists.
-        If Not Dir(DatabaseFilePath) = "" Then
+        ' The registry change and the opening happen only when the database file now exists. An
+        ' empty path is tested first, as Dir("") gives a file of the current folder.
+        If DatabaseFilePath <> "" AndAlso Not Dir(DatabaseFilePath) = "" Then
             ' Opens the per-user security key named here for writing, creating it if absent, and
             ' sets VBAWarnings to 1 before the database is opened.
             Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\12.0\Access\Security", True)

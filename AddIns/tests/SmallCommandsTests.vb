@@ -175,6 +175,16 @@ Public Class SmallCommandsTests
     End Sub
 
     <Fact>
+    Public Sub PowerSuiteFindsNoDatabaseForAModelNeverSaved()
+        Directory.CreateDirectory("C:/Revit/Common")
+        Dim model = Electrical()
+        File.WriteAllText(model, File.ReadAllText(model).Replace("path=""Electrical.rvt""", "path="""""))
+        Dim output = RunHost(model, "Power Suite")
+        Assert.Contains("[2027AddIns] Could not find the database on your computer or the network drive.", output)
+        Assert.Contains("Power Suite: Succeeded", output)
+    End Sub
+
+    <Fact>
     Public Sub OpenXMLTestRefusesOutsideTheCompanyDomain()
         Assert.Contains("[Missing Components] Unable to load components.", RunHost(Electrical(), "Open XML Test"))
     End Sub
